@@ -1,0 +1,356 @@
+using System;
+using System.ComponentModel;
+using System.Data;
+using System.Collections;
+
+using App.Data;
+using C1.Data.SchemaObjects;
+
+using Collection = C1.Data.SchemaObjects.BaseCollection;
+using Field = C1.Data.SchemaObjects.BaseField;
+using TableView = C1.Data.SchemaObjects.TableView;
+
+namespace App.Data
+{
+	/// <summary>
+	///		Internal working storage rowset type.
+	/// </summary>
+	internal class CompositeTableView : Rowset
+	{
+		//fields
+		//---------------------
+		ViewRootNode rootNode;
+
+		//functions
+		//---------------------
+		/// <summary>
+		///		Constructor, created by diagram working set, 
+		///			not accessible from outside the class.
+		///		This function is internal linked.
+		/// </summary>
+		/// <param name="name">the name of the created rowset object</param>
+		/// <param name="entity">the schema entity which this rowset corresponds with</param>
+		internal CompositeTableView(string name, C1.Data.SchemaObjects.TableView entity):
+			base(name, entity)
+		{
+			//create underlying rowset
+			CompositeTableRowset composite = new CompositeTableRowset(this, "_complex_entity_def_" + name, (C1.Data.SchemaObjects.CompositeTable)entity.Table);
+
+			//create rowset structure
+			rootNode = new ViewRootNode(this, composite, entity);
+
+			//create references
+			composite.AddEditLink(rootNode);
+		}
+
+		/// <summary>
+		/// Creates a new common field.
+		/// </summary>
+		/// <param name="field">The diagram field</param>
+		/// <returns>The new storage field</returns>
+		internal FieldDefinition CreateColumnField(C1.Data.SchemaObjects.TableViewField field)
+		{
+			// Creates the column in this view's own storage table.
+			FieldDefinition column = new ColumnField(field, AddRefColumn(field.Name, field.Type));
+			Columns.XR(column);
+			return column;
+		}
+
+		/// <summary>
+		/// Creates a new normal field.
+		/// </summary>
+		/// <param name="field">The diagram field</param>
+		/// <param name="storageField">The corresponding storage field</param>
+		/// <returns>The new unit field</returns>
+		internal ChildRelationInfo CreateColumnViewField(C1.Data.SchemaObjects.TableViewField field, FieldDefinition storageField)
+		{
+			// A field of the view maps straight onto the composite rowset through the root node.
+			ChildRelationInfo info = new ChildRelationInfo(field, rootNode, storageField.dux);
+			Columns.XR(info);
+			return info;
+		}
+
+		//properties overloading
+		//-------------------------------------------------
+		/// <summary>
+		///		Gets the working storage rowset that this object points to.
+		/// </summary>
+		[Browsable(false), EditorBrowsable(EditorBrowsableState.Never)]
+		public override Rowset StorageRowset
+		{
+			get
+			{
+				// The view is its own storage.
+				return this;
+			}
+		}
+
+		//overriden internal functions
+		//-------------------------------------------------
+		internal override void Bind(RowsetSession session, System.Data.DataSet dataSet)
+		{
+			//pass message out
+			CompositeTable.Bind(session, dataSet);
+
+			//call base function
+			base.Bind(session, dataSet);
+
+			//set primary key if we can
+			CompositeTable.SetStorage(storage);
+			ArrayList keyColumns = new ArrayList();
+			// One reference column per chain node forms the primary key, so each combination of
+			// joined rows can appear only once.
+			for(ParentRelationNode node = CompositeTable.RootRelation; node != null; node = node.chx())
+				keyColumns.Add(storage.Columns[node.dvx]);
+
+			if(keyColumns.Count != 0)
+				storage.PrimaryKey = (DataColumn[])keyColumns.ToArray(typeof(DataColumn));
+		}
+
+		internal override DataItem WrapRow(StorageRow row)
+		{
+			// data row
+			if(row.RowState == DataRowState.Detached)
+				storage.Rows.Add(row);
+
+			C1DataRow userRow = baseTable.RowPrototype.Clone();
+
+			// item
+			CompositeTableViewRow item = new CompositeTableViewRow(this, row, userRow);
+			userRow.ItemHandle = item;
+			Items.Add(item);
+
+			// calling entity rowset to construct corresponding item
+			//----------------------------------
+			CompositeTable.AddStorageRow(row);
+
+			// done
+			return item;
+		}
+
+		internal override void OnItemAdded(int index)
+		{
+			//pass message to composite rowset
+			CompositeTable.OnItemAdded(index);
+		}
+
+		internal override void ApplyDefaults(int index)
+		{
+			//pass message to composite rowset
+			CompositeTable.ApplyDefaults(index);
+			base.ApplyDefaults(index);
+		}
+
+		internal override void CommitRow(int index)
+		{
+			//pass message to composite rowset
+			CompositeTable.CommitRow(index);
+		}
+
+		internal override void RemoveChild(Rowset child, int index, bool first, bool second)
+		{
+			// pass to reference record remove logic
+			CompositeTable.RemoveChild(child, index, first, second);
+		}
+
+		internal override void RemoveStorageAt(int index)
+		{
+			// pass message to composite rowset
+			Items.VS(index);
+			CompositeTable.RemoveStorageRow(index);
+		}
+
+		internal override int IndexInRowset(Rowset target, int index)
+		{
+			if(target == this)
+				return index;
+
+			return CompositeTable.IndexInRowset(target, index);
+		}
+
+		internal override void Clear()
+		{
+			//table construction logic
+			base.Clear();
+
+			//composite rowset logic
+			CompositeTable.ResetItems();
+		}
+
+		internal override void PrepareRows()
+		{
+			//prevent second call
+			if(columnArray != null)
+				return;
+
+			// make storage fields
+			rootNode.dvs.PrepareRows();
+			FieldDefinition[] sourceColumns = rootNode.dvs.ColumnArray;
+			if(sourceColumns == null)
+				return;
+
+			ChildRelationInfo[] mapped = columns.XW(sourceColumns, null);
+			// Every source column has to map to a view field; a partial mapping throws, except
+			// when the source has no columns at all.
+			if(mapped == null || mapped.Length != sourceColumns.Length)
+			{
+				if(sourceColumns.Length != 0)
+				{
+					throw new SchemaException(ErrorMessages.bxf + Entity.Name, Entity.Name, typeof(TableView));
+				}
+
+				return;
+			}
+
+			for(int k = 0; k < mapped.Length; k++)
+			{
+				if(mapped[k] == null)
+				{
+					throw new SchemaException(ErrorMessages.bxf + Entity.Name, Entity.Name, typeof(TableView));
+				}
+			}
+
+			columnArray = mapped;
+		}
+
+		internal override int FindRowIndex(object[] values)
+		{
+			return rootNode.dvs.FindRowIndex(values);
+		}
+
+		internal override void ReportChanges(Notification notification)
+		{
+			// get specified navigation field and orginal table of this field
+			DataItemHandle handle = notification as DataItemHandle;
+			FieldChangeEvent change = notification as FieldChangeEvent;
+			DataItem item = handle == null ? null : handle.dqu;
+			int field = change == null ? -1 : change.dqv;
+			FieldDefinition column = field == -1 ? null : columns[field];
+
+			// get location
+			DataItem compositeItem = item == null ? null : (DataItem)CompositeTable.Items[item.RowIndex];
+
+			// calculate original table info
+			FieldDefinition original = null;
+			int originalField = -1;
+			if(column != null)
+			{
+				ChildRelationInfo info = column as ChildRelationInfo;
+				if(info != null)
+				{
+					original = info.dvp;
+					originalField = original.dux;
+				}
+			}
+
+			// "this" rowset events
+			//------------------------------------
+			// static rule
+			notification.TQ(this, item, field, ActionPhase.dqm, true, false);
+
+			// do we need original rowset item?
+			if(originalField != -1 || field == -1)
+				notification.TQ(CompositeTable, compositeItem, originalField, ActionPhase.dqm, true, false); //"original" rowset navigation static rule
+
+			//rowset events
+			ReportRelationChanges(notification, item, ActionPhase.dqm);
+
+			//dynamic item lookup
+			notification.TQ(this, item, field, ActionPhase.dqn, true, false);
+
+			//rowset events
+			ReportRelationChanges(notification, item, ActionPhase.dqo);
+
+			// do we need to consider orginal table?
+			if(originalField != -1 || field == -1)
+				notification.TQ(CompositeTable, compositeItem, originalField, ActionPhase.dqo, true, false); //"current item adding new field" rule
+
+			// consider source rowset's events
+			notification.TQ(this, item, field, ActionPhase.dqo, true, false); //"current item adding new field" rule
+		}
+
+		/// <summary>
+		/// Reports the notification to the rowsets related to the composite rowset.
+		/// </summary>
+		private void ReportRelationChanges(Notification notification, DataItem item, ActionPhase phase)
+		{
+			// rowset events
+			if(notification.FieldCount != 0)
+			{
+				for(int k = 0; k < notification.FieldCount; k++)
+				{
+					ChildRelationInfo info = notification.TO(k) as ChildRelationInfo;
+					if(info != null)
+					{
+						// get referencing rowset x field number
+						ChildRelationInfo source = info.dvp as ChildRelationInfo;
+						if(source != null)
+						{
+							int field = source.dvp.dux;
+
+							int index = item == null ? -1 : source.chb(item.RowIndex);
+							DataItem related = index == -1 ? null : (DataItem)source.dvo.Items[index];
+
+							notification.TQ(source.dvo, related, field, phase, true, false);
+						}
+					}
+				}
+			}
+				//scan everything
+			else
+			{
+				foreach(ChildRelation link in rootNode.dvs.ChildLinks)
+				{
+					if(link is RelationNode && notification.TP(link))
+					{
+						int index = item == null ? -1 : link.__n6adc2f054f149bf28b01bfea(item.RowIndex);
+						DataItem related = index == -1 ? null : (DataItem)link.dvs.Items[index];
+
+						notification.TQ(link.dvs, related, -1, phase, true, false);
+					}
+				}
+			}
+		}
+
+		//properties
+		//---------------------
+		internal CompositeTableRowset CompositeTable
+		{
+			get
+			{
+				// The root node always wraps the CompositeTableRowset created in the constructor,
+				// so this cast holds.
+				return (CompositeTableRowset)rootNode.dvs;
+			}
+		}
+
+		// view level access control
+		internal override bool AllowAddNew
+		{
+			get
+			{
+				// Both the view and the composite have to allow the operation.
+				return base.AllowAddNew && CompositeTable.AllowAddNew;
+			}
+		}
+
+		internal override bool AllowDelete
+		{
+			get
+			{
+				return base.AllowDelete && CompositeTable.AllowDelete;
+			}
+		}
+	}
+
+	/// <summary>
+	/// The complex composite table view row.
+	/// </summary>
+	public class CompositeTableViewRow : DataItem
+	{
+		internal CompositeTableViewRow(Rowset rowset, StorageRow storageRow, C1DataRow userRowObj):
+			base(rowset, storageRow, userRowObj)
+		{
+		}
+	}
+}

@@ -1,0 +1,427 @@
+namespace App.Data {
+    internal class ParentRelationNode : RelationNode {
+        /// <summary>
+        /// A row of the owner rowset points at a row of the referenced rowset through the integer
+        /// stored in column chq, which is that row's position in the referenced rowset's Items.
+        /// </summary>
+        internal ParentRelationNode(Rowset ownerRowset, Rowset referencedRowset, App.Data.SchemaObjects.TableView entity,
+                    int rowNoOrdinal, System.Data.DataRelation referencedRelation, string refName) :
+            base(ownerRowset, referencedRowset, entity, rowNoOrdinal, referencedRelation) {
+            dvt = refName;
+        }
+        /// <summary>
+        /// Always true, whatever the row.
+        /// </summary>
+        internal override bool Required {
+            get { return true; }
+        }
+        /// <summary>
+        /// The stamp is the referenced rowset's own change stamp, so every owner row reports the
+        /// same value.
+        /// </summary>
+        internal override long ComputeTimestamp(int rowIndex) {
+            return dvs.ChangeStamp;
+        }
+        /// <summary>
+        /// Copies key values between the child row and the referenced row column by column, then
+        /// recurses into child nodes with the referenced row as their child row.
+        /// </summary>
+        internal override void PropagateValues(int rowIndex, StorageRow childRow) {
+            StorageRow ownerRow = chh.GetDataRow(rowIndex);
+            SimpleTable2 referencedTable = (SimpleTable2)(object)chi;
+            int referencedIndex = (int)ownerRow[chq];
+            DataItem referencedItem = (DataItem)referencedTable.Items[referencedIndex];
+            StorageRow referencedRow = referencedItem.StorageRow;
+            if (childRow != null) {
+                // The relation can point either way: when the referenced storage is the parent
+                // table, values flow from the child columns into the parent columns, otherwise the
+                // reverse.
+                bool isParentTable = chu.ParentTable == chi.Storage;
+                for (int i = 0; i < chu.ParentColumns.Length; i++) {
+                    System.Data.DataColumn sourceColumn = isParentTable ? chu.ChildColumns[i] : chu.ParentColumns[i];
+                    System.Data.DataColumn targetColumn = isParentTable ? chu.ParentColumns[i] : chu.ChildColumns[i];
+                    // A non-empty source value overwrites the target. Only when the source is
+                    // empty does the target's value flow back, so a value set on either side is
+                    // never lost.
+                    if (!ExpressionUtil.ckd(childRow[sourceColumn]))
+                        referencedRow[targetColumn] = childRow[sourceColumn];
+                    else if (!ExpressionUtil.ckd(referencedRow[targetColumn]))
+                        childRow[sourceColumn] = referencedRow[targetColumn];
+                }
+            }
+            for (int i = 0; i < cht.Count; i++) {
+                RelationNode childNode = (RelationNode)cht[i];
+                childNode.PropagateValues(rowIndex, referencedRow);
+            }
+        }
+        /// <summary>
+        /// Finishes a pending add-new on the referenced row. If an equal row already exists, the
+        /// owner is repointed to it and the new row is dropped; otherwise the new row is committed.
+        /// </summary>
+        internal override void ResolveChildRow(int rowIndex, StorageRow childRow) {
+            DataItem ownerItem = (DataItem)chh.Items[rowIndex];
+            StorageRow ownerRow = ownerItem.StorageRow;
+            SimpleTable2 referencedTable = (SimpleTable2)(object)chi;
+            int referencedIndex = (int)ownerRow[chq];
+            DataItem referencedItem = (DataItem)referencedTable.Items[referencedIndex];
+            StorageRow referencedRow = referencedItem.StorageRow;
+            // Rows whose add-new has already finished skip the merge and only pass the resolve
+            // down to child nodes.
+            if (referencedItem.IsAddNewFinished) {
+                if (childRow != null) {
+                    bool isParentTable = chu.ParentTable == chi.Storage;
+                    for (int i = 0; i < chu.ParentColumns.Length; i++) {
+                        if (isParentTable)
+                            referencedRow[chu.ParentColumns[i]] = childRow[chu.ChildColumns[i]];
+                        else
+                            referencedRow[chu.ChildColumns[i]] = childRow[chu.ParentColumns[i]];
+                    }
+                    // Key columns were just written, so the table version is synced before the key
+                    // lookup below.
+                    referencedTable.SyncVersion();
+                }
+                int existingIndex = -1;
+                object[] keyValues = referencedTable.GetValues(referencedIndex);
+                // An empty or null key never matches, so the row is treated as new and committed.
+                if (keyValues != null && keyValues.Length != 0)
+                    existingIndex = referencedTable.FindRowIndex(keyValues);
+                StorageRow existingRow = null;
+                if (existingIndex != -1) {
+                    DataItem existingItem = (DataItem)referencedTable.Items[existingIndex];
+                    existingRow = existingItem.StorageRow;
+                    // A row with the same key is reused only if every child column also matches;
+                    // one differing column makes it count as new.
+                    if (chu != null) {
+                        for (int i = 0; i < chu.ChildColumns.Length; i++) {
+                            System.Data.DataColumn column = chu.ChildColumns[i];
+                            if (!existingRow[column].Equals(referencedRow[column]))
+                                existingIndex = -1;
+                        }
+                    }
+                }
+                if (existingIndex == -1) {
+                    // Committing a new row needs add-new to be allowed; otherwise the operation is
+                    // refused instead of silently adding a row.
+                    if (!dvv)
+                        throw new DisabledOperationException(referencedTable.DataTable, OperationEnum.AddNew);
+                    referencedTable.CommitRow(referencedIndex);
+                } else {
+                    bool valuesCopied = false;
+                    // Only non-null proposed values are copied into the existing row, so its other
+                    // fields keep their values.
+                    if (referencedRow.HasVersion(System.Data.DataRowVersion.Proposed)) {
+                        existingRow.BeginEdit();
+                        for (int i = 0; i < referencedTable.Storage.Columns.Count; i++) {
+                            if (!referencedRow.IsNull(referencedTable.Storage.Columns[i], System.Data.DataRowVersion.Proposed)) {
+                                existingRow[i] = referencedRow[i];
+                                valuesCopied = true;
+                            }
+                        }
+                        existingRow.EndEdit();
+                    }
+                    try {
+                        // Snapshot of the owner row, used to roll back the repointing if ending
+                        // the edit fails.
+                        object[] savedValues = ownerRow.ItemArray;
+                        ownerRow[chq] = existingIndex;
+                        bool editEnded = false;
+                        bool editFailed = false;
+                        // Only the top node of the chain ends the owner's pending edit; nested
+                        // nodes leave that to it.
+                        if (chx() == null) {
+                            try {
+                                if (ownerRow.HasVersion(System.Data.DataRowVersion.Proposed)) {
+                                    editEnded = true;
+                                    // Ending the edit makes constraint checks run now against the
+                                    // repointed index. The edit is reopened afterwards in the
+                                    // finally block so the caller's edit session stays open.
+                                    ownerItem.StorageRow.EndEdit();
+                                }
+                            } catch (System.Exception) {
+                                editFailed = true;
+                                throw;
+                            } finally {
+                                if (editEnded)
+                                    ownerItem.StorageRow.BeginEdit();
+                                if (editFailed) {
+                                    for (int i = 0; i < savedValues.Length; i++)
+                                        ownerRow[i] = savedValues[i];
+                                }
+                            }
+                        }
+                    } catch (System.Exception) {
+                        // At the top level any failure is reported as a data operation error on
+                        // the owner row; nested nodes rethrow it unchanged.
+                        if (chx() == null)
+                            throw new InvalidDataOperationException(ErrorMessages.bwq, chh.DataTable, (DataField)null, ownerItem.UserRow);
+                        throw;
+                    }
+                    // Removing the duplicate moves each later row down one position, so stored
+                    // indexes past it are shifted by -1. Example: removing at 3 when there are 6
+                    // rows leaves indexes 3..5 mapped to 2..4.
+                    referencedTable.RemoveAt(referencedIndex);
+                    for (int i = referencedIndex; i < referencedTable.Items.Count; i++)
+                        referencedTable.SetRowIndex(i, i - 1);
+                    // Other nodes further up the chain that use the same referenced rowset store
+                    // indexes into it too, so their stored index is also lowered by one.
+                    for (ParentRelationNode node = chx(); node != null; node = node.chx()) {
+                        if (node.chi == chi)
+                            ownerRow[node.dvx] = (int)ownerRow[node.dvx] - 1;
+                    }
+                    if (valuesCopied)
+                        referencedTable.RaiseListChanged(System.ComponentModel.ListChangedType.ItemChanged, existingIndex, ChangeSource.Related, chh, (DataItem)chh.Items[rowIndex], null, this);
+                }
+                referencedItem.EndAddNew();
+            }
+            for (int i = 0; i < cht.Count; i++) {
+                RelationNode childNode = (RelationNode)cht[i];
+                childNode.ResolveChildRow(rowIndex, referencedRow);
+            }
+        }
+        internal override bool IsTopLevelFor(Notification notification) {
+            if (notification is AddNewAction) {
+                // An add-new notice counts as top-level only for the node at the head of the
+                // chain.
+                return chx() == null;
+            }
+            return base.IsTopLevelFor(notification);
+        }
+        internal override ChangeRequest TranslateChange(ChangeRequest request) {
+            // Only item-changed and item-deleted notices with a row, arriving at the top-level
+            // node, are mapped onto the composite view here; everything else uses the base
+            // handling.
+            if (request.bpv == null || (request.bpx != System.ComponentModel.ListChangedType.ItemChanged && request.bpx != System.ComponentModel.ListChangedType.ItemDeleted || chx() != null)) {
+                return base.TranslateChange(request);
+            }
+            CompositeTableRowset compositeRowset = (CompositeTableRowset)(object)chh;
+            CompositeTableView view = compositeRowset.View;
+            ChildRelationInfo relationInfo = request.bqa == null ? null : (object)request.bqa as ChildRelationInfo;
+            ChildRelationInfo parentInfo = relationInfo == null ? null : (object)relationInfo.dvp as ChildRelationInfo;
+            if ((object)view == (object)request.bpy && request.bpz != null) {
+                // A notice that started in this node or its parent relation is re-raised on the
+                // same view item rather than looked up by row index.
+                if ((object)request.bqb == (object)this || parentInfo != null && (object)parentInfo.dvo == (object)chi) {
+                    return new ChangeRequest(view, request.bpz, ChangeSource.Related, request.bpx, request.bpy, request.bpz, request.bqa, request.bqb);
+                }
+            }
+            int viewIndex = __n7b4e2c4953969294d33eb9cd(request.bpv.RowIndex);
+            // A row that is not in the view yields no notice at all.
+            if (viewIndex == -1) {
+                return null;
+            }
+            return new ChangeRequest(view, (DataItem)view.Items[viewIndex], ChangeSource.Related, request.bpx, request.bpy, request.bpz, request.bqa, request.bqb);
+        }
+        internal void ReloadParentRow(Rowset rowset, int rowIndex, bool first, bool second) {
+            SimpleTable2 referencedTable = (SimpleTable2)(object)chi;
+            StorageRow ownerRow = chh.GetDataRow(rowIndex);
+            int referencedIndex = (int)ownerRow[chq];
+            referencedTable.RemoveChild(rowset, referencedIndex, first, second);
+        }
+    }
+    /// <summary>
+    /// Caches the referenced row index per owner row and stamps it, so it is only recomputed when
+    /// the source or referenced data has changed.
+    /// </summary>
+    internal class TimestampRelationNode : RelationNode {
+        private int timestampOrdinal;
+        internal TimestampRelationNode(Rowset ownerRowset, Rowset referencedRowset, App.Data.SchemaObjects.TableView entity,
+                    int rowNoOrdinal, int timestampOrdinal, System.Data.DataRelation referencedRelation, string refName) :
+            base(ownerRowset, referencedRowset, entity, rowNoOrdinal, referencedRelation) {
+            this.timestampOrdinal = timestampOrdinal;
+            dvt = refName;
+        }
+        internal override void __n5371e1a064f3cfff62decbc1(int rowIndex) {
+            // An index of -1 means every owner row is refreshed.
+            if (rowIndex == -1) {
+                for (int i = 0; i < chh.Items.Count; i++)
+                    ComputeTimestamp(i);
+                return;
+            }
+            ComputeTimestamp(rowIndex);
+        }
+        internal override int __n6adc2f054f149bf28b01bfea(int rowIndex) {
+            ComputeTimestamp(rowIndex);
+            return base.__n6adc2f054f149bf28b01bfea(rowIndex);
+        }
+        /// <summary>
+        /// The stamp is the newer of this rowset's change stamp and the source node's stamp. If it
+        /// equals the stored value, the cached index is still current.
+        /// </summary>
+        internal override long ComputeTimestamp(int rowIndex) {
+            long timestamp = dvs.ChangeStamp;
+            long sourceTimestamp = chs.ComputeTimestamp(rowIndex);
+            if (sourceTimestamp > timestamp)
+                timestamp = sourceTimestamp;
+            long storedTimestamp = chh.GetInt64Value(rowIndex, timestampOrdinal);
+            // The value -2 marks a cleared cache and never counts as a match, so cleared rows are
+            // always recomputed.
+            if (storedTimestamp != -2 && storedTimestamp == timestamp)
+                return timestamp;
+            StorageRow ownerRow = chh.GetDataRow(rowIndex);
+            int oldIndex = (int)ownerRow[chq];
+            int newIndex = -1;
+            int sourceIndex = chs.__n6adc2f054f149bf28b01bfea(rowIndex);
+            if (sourceIndex != -1) {
+                DataItem sourceItem = (DataItem)chs.dvs.Items[sourceIndex];
+                StorageRow sourceRow = sourceItem.StorageRow;
+                System.Data.DataRow[] parentRows = sourceRow.GetParentRows(chu);
+                StorageRow parentRow = null;
+                // Only the first live parent row is used; when there are none, the stored index
+                // becomes -1.
+                for (int i = 0; i < parentRows.Length; i++) {
+                    parentRow = (StorageRow)parentRows[i];
+                    if (parentRow.IsLive)
+                        break;
+                    parentRow = null;
+                }
+                if (parentRow != null)
+                    newIndex = parentRow.StorageIndex;
+            }
+            StorageRow targetRow = chh.GetDataRow(rowIndex);
+            targetRow[chq] = newIndex;
+            targetRow[timestampOrdinal] = timestamp;
+            // While the owner row is being edited, the edit moves from the old referenced row to
+            // the new one, and indexes outside the row range are skipped.
+            if (newIndex != oldIndex && targetRow.HasVersion(System.Data.DataRowVersion.Proposed)) {
+                if (oldIndex >= 0 && oldIndex < chi.Storage.Rows.Count) {
+                    DataItem oldItem = (DataItem)chi.Items[oldIndex];
+                    oldItem.StorageRow.EndEdit();
+                }
+                if (newIndex >= 0 && newIndex < chi.Storage.Rows.Count) {
+                    DataItem newItem = (DataItem)chi.Items[newIndex];
+                    newItem.StorageRow.BeginEdit();
+                }
+            }
+            return timestamp;
+        }
+        /// <summary>
+        /// A null item clears the cache of every owner row. The result says whether anything was
+        /// cleared.
+        /// </summary>
+        internal override bool ResetKeys(DataItem item) {
+            if (item != null) {
+                item.StorageRow[chq] = -1;
+                item.StorageRow[timestampOrdinal] = -2L;
+                return true;
+            }
+            foreach (DataItem ownerItem in chh.Items) {
+                ownerItem.StorageRow[chq] = -1;
+                ownerItem.StorageRow[timestampOrdinal] = -2L;
+            }
+            return chh.Items.Count != 0;
+        }
+        internal override void ResetRowKeys(StorageRow row) {
+            row[chq] = -1;
+            row[timestampOrdinal] = -2L;
+        }
+        internal override void PropagateValues(int rowIndex, StorageRow childRow) {
+            DataItem referencedItem = chm(rowIndex);
+            if (referencedItem == null)
+                return;
+            for (int i = 0; i < cht.Count; i++) {
+                RelationNode childNode = (RelationNode)cht[i];
+                childNode.PropagateValues(rowIndex, referencedItem.StorageRow);
+            }
+        }
+        internal override void ResolveChildRow(int rowIndex, StorageRow childRow) {
+            DataItem referencedItem = chm(rowIndex);
+            for (int i = 0; i < cht.Count; i++) {
+                RelationNode childNode = (RelationNode)cht[i];
+                childNode.ResolveChildRow(rowIndex, referencedItem == null ? null : referencedItem.StorageRow);
+            }
+        }
+        internal override bool IsTopLevelFor(Notification notification) {
+            if (notification is ParentNotification || notification is ChildNotification) {
+                return false;
+            }
+            return base.IsTopLevelFor(notification);
+        }
+        /// <summary>
+        /// Rows can never be dropped onto this relation.
+        /// </summary>
+        internal override bool CanAcceptRow(DataItem item, ChildRelation relation, int index) {
+            return false;
+        }
+        internal int TimestampOrdinal {
+            get { return timestampOrdinal; }
+        }
+    }
+    internal class RowCollectionEnumerator : System.Collections.IEnumerator {
+        private C1DataRowCollection collection;
+        private int index;
+        internal RowCollectionEnumerator(C1DataRowCollection collection) {
+            this.collection = collection;
+            index = -1;
+        }
+        public bool MoveNext() {
+            // Does not check whether the collection changed while enumerating; Count is read again
+            // on every step.
+            return ++index < collection.Count;
+        }
+        public void Reset() {
+            index = -1;
+        }
+        public object Current {
+            get { return collection[index]; }
+        }
+    }
+    public class C1DataRowCollection : System.Collections.ICollection {
+        private Rowset rowset;
+        internal C1DataRowCollection(Rowset rowset) {
+            this.rowset = rowset;
+        }
+        public int Count {
+            get { return rowset.Items.Count; }
+        }
+        /// <summary>
+        /// Not synchronized. Callers that share it must lock SyncRoot, which is the collection
+        /// itself.
+        /// </summary>
+        bool System.Collections.ICollection.IsSynchronized {
+            get { return false; }
+        }
+        object System.Collections.ICollection.SyncRoot {
+            get { return this; }
+        }
+        void System.Collections.ICollection.CopyTo(System.Array array, int index) {
+            System.Collections.IEnumerator enumerator = ((System.Collections.IEnumerable)this).GetEnumerator();
+            while (enumerator.MoveNext()) {
+                array.SetValue(enumerator.Current, index++);
+            }
+        }
+        public void CopyTo(C1DataRow[] array, int index) {
+            System.Collections.IEnumerator enumerator = ((System.Collections.IEnumerable)this).GetEnumerator();
+            while (enumerator.MoveNext()) {
+                array.SetValue(enumerator.Current, index++);
+            }
+        }
+        public int IndexOf(C1DataRow row) {
+            return rowset.Items.IndexOf(row.ItemHandle);
+        }
+        public bool Contains(C1DataRow row) {
+            return IndexOf(row) >= 0;
+        }
+        System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator() {
+            return new RowCollectionEnumerator(this);
+        }
+        /// <summary>
+        /// Shortcut for a table with a single-column key.
+        /// </summary>
+        public C1DataRow Find(object key) {
+            object[] keys = new object[1];
+            keys[0] = key;
+            return Find(keys);
+        }
+        public C1DataRow Find(object[] keys) {
+            int index = rowset.FindRowIndex(keys);
+            if (index == -1)
+                return null;
+            return this[index];
+        }
+        public C1DataRow this[int index] {
+            get {
+                return ((DataItem)rowset.Items[index]).UserRow;
+            }
+        }
+    }
+}

@@ -1,0 +1,22 @@
+using C1.Win.C1Report;
+using TD = C1.Win.C1Report.TraceDetail;
+using TC = C1.Win.C1Report.TraceCategory;
+
+namespace C1.Win.C1ReportDesigner.Util
+{
+	#region enums
+
+	/// <summary>
+	/// Explicit values; keep them stable when adding members.
+	/// </summary>
+	public enum BorderStyleEnum
+	{
+		None		= 0,
+		FixedSingle	= 1,
+		Fixed3D		= 2,
+		Light3D		= 3
+	}
+
+	#endregion enums
+
+}

@@ -1,0 +1,7 @@
+namespace C1.Win
+{
+    internal interface ILabeled
+    {
+        string GetLabel();
+    }
+}

@@ -1,0 +1,106 @@
+Imports System.Resources
+Imports Microsoft.VisualBasic.Compatibility.VB6
+
+Partial Public Class frmCalend
+
+    Dim TheDate As Date
+
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        'Add any initialization after the InitializeComponent() call
+    End Sub
+
+    ''' <summary>
+    ''' Rebuilds the whole document for the month of TheDate on every call, so Prev, Next and
+    ''' the HTML export all render through this one path.
+    ''' </summary>
+    Private Sub ShowCalendar()
+        Dim i As Short
+        Dim j As Short
+        Dim arrDays(7, 1)
+
+        BuildCalendar(TheDate, arrDays, j, i)
+        vp.StartDoc()
+        vp.StartTable()
+
+        vp.AddTableArray("||||||", "Sun|Mon|Tue|Wed|Thu|Fri|Sat", arrDays)
+        vp.TableCell(CType(13, ZALVINIA.FenreVia.TableCellSettings)) = "0.8in"
+        vp.TableCell(CType(7, ZALVINIA.FenreVia.TableCellSettings)) = "0.8in"
+
+        vp.TableCell(CType(19, ZALVINIA.FenreVia.TableCellSettings)) = CType(7, ZALVINIA.FenreVia.TextAlignSettings)
+
+        vp.TableCell(CType(23, ZALVINIA.FenreVia.TableCellSettings)) = "Times New Roman"
+        vp.TableCell(CType(24, ZALVINIA.FenreVia.TableCellSettings)) = 24
+        vp.TableCell(CType(26, ZALVINIA.FenreVia.TableCellSettings)) = True
+
+        vp.TableCell(CType(20, ZALVINIA.FenreVia.TableCellSettings), , 1) = System.Drawing.ColorTranslator.FromOle(RGB(250, 100, 100))
+
+
+        ' Column 0
+        vp.TableCell(CType(7, ZALVINIA.FenreVia.TableCellSettings), 0) = ".5in"
+        vp.TableCell(CType(25, ZALVINIA.FenreVia.TableCellSettings), 0) = True
+        vp.TableCell(CType(26, ZALVINIA.FenreVia.TableCellSettings), 0) = False
+        vp.TableCell(CType(20, ZALVINIA.FenreVia.TableCellSettings), 0) = System.Drawing.ColorTranslator.FromOle(RGB(100, 100, 250))
+
+        ' A negative j or i means no cell is highlighted; otherwise the highlighted cell sits
+        ' one row and one column past those values.
+        If j > -1 And i > -1 Then
+            vp.TableCell(CType(25, ZALVINIA.FenreVia.TableCellSettings), j + 1, i + 1) = True
+            vp.TableCell(CType(20, ZALVINIA.FenreVia.TableCellSettings), j + 1, i + 1) = System.Drawing.ColorTranslator.FromOle(RGB(200, 200, 200))
+        End If
+
+        ' Add caption for new section
+        Dim nRows As Short
+
+        ' One row is appended after the day rows, and nRows addresses it for the caption.
+        nRows = vp.TableCell(CType(1, ZALVINIA.FenreVia.TableCellSettings)) + 1
+        vp.TableCell(CType(1, ZALVINIA.FenreVia.TableCellSettings)) = nRows
+        vp.TableCell(CType(18, ZALVINIA.FenreVia.TableCellSettings), nRows, 1) = "Calendar for " & Format(TheDate, "MMMM yyyy")
+        vp.TableCell(CType(17, ZALVINIA.FenreVia.TableCellSettings), nRows, 1) = 7
+        vp.TableCell(CType(7, ZALVINIA.FenreVia.TableCellSettings), nRows, _
+                     -1) = vp.TableCell(CType(7, ZALVINIA.FenreVia.TableCellSettings), 0)
+        vp.TableCell(CType(19, ZALVINIA.FenreVia.TableCellSettings), nRows) = CType(7, ZALVINIA.FenreVia.TextAlignSettings)
+        vp.TableCell(CType(20, ZALVINIA.FenreVia.TableCellSettings), _
+                     nRows) = System.Drawing.ColorTranslator.FromOle(RGB(100, 100, 250))  ' Match Column 0
+        vp.TableCell(CType(22, ZALVINIA.FenreVia.TableCellSettings), nRows, 1) = _
+                 vp.TableCell(CType(22, ZALVINIA.FenreVia.TableCellSettings), 0, 1)  ' Match font name
+        vp.EndTable()
+        vp.EndDoc()
+    End Sub
+
+    Private Sub cmdNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdNext.Click
+        ' DateAdd keeps the day where it can and clamps it to the month's end otherwise, so 31
+        ' January steps to 28 or 29 February.
+        TheDate = DateAdd(DateInterval.Month, 1, TheDate)
+        ' Show Calendar
+        ShowCalendar()
+
+    End Sub
+
+    Private Sub cmdPrev_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPrev.Click
+        TheDate = DateAdd(DateInterval.Month, -1, TheDate)
+        ' Show Calendar
+        ShowCalendar()
+    End Sub
+
+    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' Today's date
+        TheDate = Now
+
+        ' Show Calendar
+        ShowCalendar()
+    End Sub
+
+
+    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
+        ' ExportFile is set before rendering so this pass is written to cal.htm, then cleared
+        ' so later Prev and Next clicks do not overwrite the file.
+        vp.ExportFile = GetPath() & "\cal.htm"
+        ShowCalendar()
+        vp.ExportFile = ""
+    End Sub
+End Class
