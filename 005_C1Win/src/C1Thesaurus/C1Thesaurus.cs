@@ -130,7 +130,7 @@ namespace C1.Win.C1Thesaurus
 					thesaurusEngine = null;
 				}
 			}
-			this.license.Dispose();
+			this.license?.Dispose();
 			base.Dispose( disposing );
 		}
 		#endregion
