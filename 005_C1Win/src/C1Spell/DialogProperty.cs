@@ -85,7 +85,9 @@ namespace C1.Win.C1Spell
 				// Pieces that do not split into exactly one name and one value are skipped, and
 				// unknown names are ignored. Any property not read keeps its default: a null title
 				// and font, and location 0,0.
-				string[] properties = str.Split(',');
+				// Splits only at the commas that start a name: the font and location texts hold
+				// commas of their own.
+				string[] properties = System.Text.RegularExpressions.Regex.Split(str, ",(?=Title=|Font=|Location=)");
 				if( properties != null )
 				{
 					foreach(string property in properties)
