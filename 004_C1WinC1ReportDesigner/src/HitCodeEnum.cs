@@ -41,6 +41,11 @@ namespace C1.Win.C1ReportDesigner
 		SectionHdr,
 
 		/// <summary>
+		/// Sets SectionHdrRight HitCode (the right edge of the report on a section header).
+		/// </summary>
+		SectionHdrRight,
+
+		/// <summary>
 		/// Sets SectionBox HitCode.
 		/// </summary>
 		SectionBox,

@@ -69,6 +69,18 @@ namespace C1.Win.C1ReportDesigner
 		//-------------------------------------------------------------------------
 		#region Implementation
 
+		/// <summary>Runs a hit test on the owner at the given point.</summary>
+		internal HitTestInfo(C1ReportDesigner owner, int x, int y)
+		{
+			_owner = owner;
+			_pt = Point.Empty;
+			_code = HitCodeEnum.Nowhere;
+			_hdl = HitHandleFlags.None;
+			_hdr = false;
+			_sec = _fld = -1;
+			TestPoint(x, y);
+		}
+
 		/// <summary>Test the specified point for hits.</summary>
 		/// <param name="x">X coordinate of point to test.</param>
 		/// <param name="y">Y coordinate of point to test.</param>
@@ -173,11 +185,10 @@ namespace C1.Win.C1ReportDesigner
 			}
 
             // bottom of previous section if over section header?
-            if (_sec > 1 && _hdr)
+            if (_sec > 0 && _hdr)
             {
                 // A header's top line is also the previous section's bottom, so that edge goes to
-                // the previous section; the test needs _sec > 1, so section 0's bottom is never
-                // taken here.
+                // the previous section.
                 bottomEdge = SI(_sec - 1)._rc.Bottom + _owner.ScrollPosition.Y;
                 if (Math.Abs(y - bottomEdge) < EDGE_TOLERANCE)
                 {

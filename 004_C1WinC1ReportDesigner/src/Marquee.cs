@@ -22,6 +22,12 @@ namespace C1.Win.C1ReportDesigner
 
 		#endregion // Fields
 
+		internal Marquee(C1ReportDesigner owner)
+		{
+			_owner = owner;
+			_rects = new ArrayList();
+		}
+
 		//-------------------------------------------------------------------------
 		#region Object Model
 

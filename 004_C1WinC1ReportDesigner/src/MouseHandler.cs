@@ -362,6 +362,17 @@ namespace C1.Win.C1ReportDesigner
 			HandleDownMoveField(ht);
 			return true;
 		}
+		// Handle down on a selected field: prepare to move the selection
+		internal void HandleDownMoveField(HitTestInfo ht)
+		{
+			_state = MouseStateEnum.PreMoveField;
+			// one rectangle per selected field, in selection order
+			_marquee._rects.Clear();
+			foreach (Field fld in _owner._selection)
+				_marquee.AddRect(_owner.GetFieldRect(fld, true));
+			Rectangle rc = _marquee.Bounds;
+			_marqueeOffset = new Point(rc.X - ht.X, rc.Y - ht.Y);
+		}
 		// Handle active field move
 		internal void HandleMoveField(MouseEventArgs e)
 		{

@@ -114,7 +114,7 @@ namespace C1.Win.C1ReportDesigner
 
 		public bool Redo()
 		{
-			if (!_enabled)
+			if (!_enabled || !this.CanRedo)
 				return false;
 
 			// if this is first redo after an undo, don't go too far!

@@ -6,16 +6,6 @@ namespace C1.Win.C1ReportDesigner.Util
 	using System.ComponentModel;
 	using C1.Util.Localization;
 
-	#region BorderStyleEnum
-	public enum BorderStyleEnum
-	{
-		None,
-		FixedSingle,
-		Fixed3D,
-		Light3D
-	}
-	#endregion
-
 	[EditorBrowsable(EditorBrowsableState.Never)]
 	public abstract class ScrollableControl : Control
 	{
@@ -47,6 +37,14 @@ namespace C1.Win.C1ReportDesigner.Util
 		private bool _useScrollWindow = false;
 		private bool _settingScrollSize = false;
 		private XpTheme _theme;
+
+		/// <summary>Creates the theme and sets the declared defaults.</summary>
+		protected ScrollableControl()
+		{
+			_theme = new XpTheme();
+			_borderStyle = BorderStyleEnum.Fixed3D;
+			ScrollBars = System.Windows.Forms.ScrollBars.Both;
+		}
 
 		#region dispose
 
