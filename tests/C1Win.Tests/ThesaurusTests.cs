@@ -123,6 +123,33 @@ namespace C1Win.Tests
 			}
 		}
 
+		[Fact]
+		public void EngineFindsWordsBetweenTheSamplesOfALargeIndex()
+		{
+			// 400 blocks of three entries make an index larger than the 512 samples, so a lookup
+			// goes through the sampled binary search and then scans between two samples.
+			var entries = new SortedDictionary<string, string[]>(StringComparer.Create(CultureInfo.InvariantCulture, true));
+			for (int i = 0; i < 400; i++)
+				entries.Add("w" + (i * 2).ToString("D4"), new[] { "a" + i, "b" + i });
+			string path = WriteThesFile(0, 1, entries);
+			ThesaurusEngine engine = new ThesaurusEngine(path);
+			try
+			{
+				Assert.Equal(CheckMode.OK, engine.Load());
+				for (int i = 0; i < 400; i++)
+				{
+					Assert.True(engine.Find("w" + (i * 2).ToString("D4")) > 0, "w" + (i * 2));
+					StringCollectionAssert(new[] { "a" + i, "b" + i }, engine.GetSynonyms("w" + (i * 2)));
+					Assert.Equal(-1, engine.Find("w" + (i * 2 + 1).ToString("D4")));
+				}
+			}
+			finally
+			{
+				engine.Close2();
+				File.Delete(path);
+			}
+		}
+
 		static void StringCollectionAssert(string[] expected, System.Collections.Specialized.StringCollection actual)
 		{
 			string[] got = new string[actual.Count];
