@@ -257,8 +257,9 @@ namespace C1.Win.C1ReportDesigner
 							else if (Math.Abs(y - rc.Bottom) < SizingEdge) hdl |= HitHandleFlags.Bottom;
 							else if (Math.Abs(y - (rc.Top + rc.Height / 2)) < SizingEdge) hdl |= HitHandleFlags.CenterV;
 
-							// if mouse is over a resizing edge, this is a resizing hit
-							if ((hdl & HitHandleFlags.Horz) != 0 && (hdl & HitHandleFlags.Vert) != 0)
+							// if mouse is over a resizing edge, this is a resizing hit (the centre is no handle)
+							if ((hdl & HitHandleFlags.Horz) != 0 && (hdl & HitHandleFlags.Vert) != 0 &&
+								hdl != (HitHandleFlags.Center | HitHandleFlags.CenterV))
 							{
 								_code = HitCodeEnum.Field;
 								_fld  = i;
