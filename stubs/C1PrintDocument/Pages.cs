@@ -1,0 +1,184 @@
+// Stand-in for the C1.C1PrintDocument library (not available here): a document is kept as pages of
+// placed items (in points, from the page's top left corner), drawn on any Graphics.
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Drawing.Drawing2D;
+using System.Linq;
+using System.Text;
+
+namespace C1.C1PrintDocument
+{
+    [Serializable]
+    internal class PageData
+    {
+        public SizeF Size;
+        public readonly List<PageItem> Items = new List<PageItem>();
+
+        public void Draw(Graphics g, int pageNo, int pageCount)
+        {
+            g.PageUnit = GraphicsUnit.Point;
+            g.SmoothingMode = SmoothingMode.AntiAlias;
+            g.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias;
+            foreach (PageItem item in Items.OrderBy(i => LayerOrder(i.Layer)).ToList())
+                item.Draw(g, pageNo, pageCount);
+        }
+
+        static int LayerOrder(DocumentPageLayerEnum layer)
+        {
+            switch (layer)
+            {
+                case DocumentPageLayerEnum.Background: return 0;
+                case DocumentPageLayerEnum.NearestBelow: return 1;
+                case DocumentPageLayerEnum.MainLayer: return 2;
+                case DocumentPageLayerEnum.Foreground: return 3;
+                case DocumentPageLayerEnum.OverContent: return 4;
+                default: return 5;
+            }
+        }
+    }
+
+    [Serializable]
+    internal abstract class PageItem
+    {
+        public DocumentPageLayerEnum Layer = DocumentPageLayerEnum.MainLayer;
+        public RectangleF Bounds;
+        public abstract void Draw(Graphics g, int pageNo, int pageCount);
+        /// <summary>The item as HTML, or null when it has none.</summary>
+        public virtual string Html(int pageNo, int pageCount) { return null; }
+
+        internal static string Fill(string text, int pageNo, int pageCount)
+        {
+            return text.Replace("[@@PageNo@@]", pageNo.ToString()).Replace("[@@PageCount@@]", pageCount.ToString());
+        }
+    }
+
+    [Serializable]
+    internal class TextItem : PageItem
+    {
+        public string Text;
+        public Font Font;
+        public Color Color, Back;
+        public AlignHorzEnum AlignHorz;
+        public AlignVertEnum AlignVert;
+        public bool WordWrap = true;
+
+        public override void Draw(Graphics g, int pageNo, int pageCount)
+        {
+            if (Back.A > 0)
+                using (Brush b = new SolidBrush(Back)) g.FillRectangle(b, Bounds);
+            using (Brush b = new SolidBrush(Color))
+            using (StringFormat f = Format(AlignHorz, AlignVert, WordWrap))
+                g.DrawString(Fill(Text, pageNo, pageCount), Font, b, Bounds, f);
+        }
+
+        public override string Html(int pageNo, int pageCount)
+        {
+            return "<p>" + Encode(Fill(Text, pageNo, pageCount)) + "</p>";
+        }
+
+        internal static StringFormat Format(AlignHorzEnum h, AlignVertEnum v, bool wrap)
+        {
+            StringFormat f = new StringFormat(StringFormat.GenericTypographic);
+            f.FormatFlags |= StringFormatFlags.MeasureTrailingSpaces | StringFormatFlags.LineLimit;
+            if (!wrap) f.FormatFlags |= StringFormatFlags.NoWrap;
+            f.Trimming = StringTrimming.None;
+            f.Alignment = h == AlignHorzEnum.Center ? StringAlignment.Center : h == AlignHorzEnum.Right ? StringAlignment.Far : StringAlignment.Near;
+            f.LineAlignment = v == AlignVertEnum.Center ? StringAlignment.Center : v == AlignVertEnum.Bottom ? StringAlignment.Far : StringAlignment.Near;
+            return f;
+        }
+
+        internal static string Encode(string s)
+        {
+            return System.Net.WebUtility.HtmlEncode(s ?? "").Replace("\r\n", "<br>").Replace("\n", "<br>");
+        }
+    }
+
+    internal enum ShapeKind { Line, Rectangle, Ellipse, Polygon, Polyline }
+
+    [Serializable]
+    internal class ShapeItem : PageItem
+    {
+        public ShapeKind Kind;
+        public PointF[] Points;
+        public Color LineColor, FillColor;
+        public float LineWidth;
+
+        public override void Draw(Graphics g, int pageNo, int pageCount)
+        {
+            if (FillColor.A > 0 && Kind != ShapeKind.Line && Kind != ShapeKind.Polyline)
+                using (Brush b = new SolidBrush(FillColor))
+                {
+                    if (Kind == ShapeKind.Rectangle) g.FillRectangle(b, Bounds);
+                    else if (Kind == ShapeKind.Ellipse) g.FillEllipse(b, Bounds);
+                    else g.FillPolygon(b, Points);
+                }
+            if (LineWidth <= 0 || LineColor.A == 0) return;
+            using (Pen p = new Pen(LineColor, LineWidth))
+            {
+                switch (Kind)
+                {
+                    case ShapeKind.Line: g.DrawLine(p, Points[0], Points[1]); break;
+                    case ShapeKind.Rectangle: g.DrawRectangle(p, Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height); break;
+                    case ShapeKind.Ellipse: g.DrawEllipse(p, Bounds); break;
+                    case ShapeKind.Polygon: g.DrawPolygon(p, Points); break;
+                    default: g.DrawLines(p, Points); break;
+                }
+            }
+        }
+
+        internal static ShapeItem Line(float x1, float y1, float x2, float y2, LineDef line)
+        {
+            return new ShapeItem
+            {
+                Kind = ShapeKind.Line, Points = new[] { new PointF(x1, y1), new PointF(x2, y2) },
+                Bounds = RectangleF.FromLTRB(Math.Min(x1, x2), Math.Min(y1, y2), Math.Max(x1, x2), Math.Max(y1, y2)),
+                LineColor = line.Color, LineWidth = (float)line.WidthPt
+            };
+        }
+    }
+
+    [Serializable]
+    internal class ImageItem : PageItem
+    {
+        public Image Image;
+        public bool Tile;
+
+        public override void Draw(Graphics g, int pageNo, int pageCount)
+        {
+            if (Image == null) return;
+            if (Tile)
+                using (TextureBrush b = new TextureBrush(Image))
+                {
+                    b.TranslateTransform(Bounds.X, Bounds.Y);
+                    g.FillRectangle(b, Bounds);
+                }
+            else g.DrawImage(Image, Bounds);
+        }
+    }
+
+    /// <summary>A table: its cells' items, and its rows' texts for HTML.</summary>
+    [Serializable]
+    internal class TableItem : PageItem
+    {
+        public readonly List<PageItem> Parts = new List<PageItem>();
+        public readonly List<List<string>> Rows = new List<List<string>>();
+
+        public override void Draw(Graphics g, int pageNo, int pageCount)
+        {
+            foreach (PageItem p in Parts) p.Draw(g, pageNo, pageCount);
+        }
+
+        public override string Html(int pageNo, int pageCount)
+        {
+            StringBuilder sb = new StringBuilder("<table border=\"1\" cellspacing=\"0\">");
+            foreach (List<string> row in Rows)
+            {
+                sb.Append("<tr>");
+                foreach (string cell in row) sb.Append("<td>").Append(TextItem.Encode(Fill(cell, pageNo, pageCount))).Append("</td>");
+                sb.Append("</tr>");
+            }
+            return sb.Append("</table>").ToString();
+        }
+    }
+}

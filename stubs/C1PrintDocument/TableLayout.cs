@@ -1,0 +1,302 @@
+// Stand-in for the C1.C1PrintDocument library (not available here): tables laid out as rows and
+// columns of cells, with spans, borders and back colours, split between pages at row boundaries.
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Linq;
+
+namespace C1.C1PrintDocument
+{
+    internal class TableLayout
+    {
+        class Row { public TableBand Band; public TableRow Element; public float Height; }
+
+        readonly C1PrintDocument _doc;
+        readonly RenderTable _table;
+        readonly List<Row> _rows = new List<Row>();
+        readonly float[] _colW;
+        readonly bool[,] _covered;
+        readonly int _headerRows;
+        public float Width { get { return _colW.Sum(); } }
+        public int RowCount { get { return _rows.Count; } }
+        public float TotalHeight { get { return _rows.Sum(r => r.Height); } }
+
+        public TableLayout(C1PrintDocument doc, RenderTable table, float availW)
+        {
+            _doc = doc;
+            _table = table;
+            foreach (TableBand band in table.Bands)
+                foreach (TableRow row in band.Rows)
+                    _rows.Add(new Row { Band = band, Element = row });
+            _headerRows = table.Header.Rows.Count;
+            int n = Math.Max(table.Columns.Count, _rows.Count == 0 ? 0 : _rows.Max(r => r.Element.Cells.Count));
+            while (table.Columns.Count < n) table.Columns.Add();
+            _colW = new float[n];
+            _covered = new bool[_rows.Count, n];
+            for (int i = 0; i < _rows.Count; i++)
+                for (int c = 0; c < n; c++)
+                {
+                    TableCell cell = CellAt(i, c);
+                    if (cell == null || _covered[i, c]) continue;
+                    for (int r = i; r < Math.Min(_rows.Count, i + Math.Max(1, cell.SpanRows)); r++)
+                        for (int k = c; k < Math.Min(n, c + Math.Max(1, cell.SpanColumns)); k++)
+                            if (r != i || k != c) _covered[r, k] = true;
+                }
+            ColumnWidths(availW);
+            RowHeights();
+        }
+
+        TableCell CellAt(int row, int col) { Row r = _rows[row]; return col < r.Element.Cells.Count ? r.Element.Cells[col] : null; }
+        int SpanCols(TableCell cell, int c) { return Math.Min(_colW.Length - c, Math.Max(1, cell.SpanColumns)); }
+        int SpanRows(TableCell cell, int i) { return Math.Min(_rows.Count - i, Math.Max(1, cell.SpanRows)); }
+
+        C1DocStyle[] Chain(int i, int c)
+        {
+            Row row = _rows[i];
+            TableColumn col = _table.Columns[c];
+            TableCell cell = CellAt(i, c);
+            return new[]
+            {
+                cell == null || cell.RenderObject == null ? null : cell.RenderObject.StyleIfMade,
+                cell == null ? null : cell.StyleIfMade, cell == null ? null : cell.StyleTableCellIfMade,
+                row.Element.StyleTableCellIfMade, row.Element.StyleIfMade, col.StyleTableCellIfMade, col.StyleIfMade,
+                row.Band.StyleTableCellIfMade, row.Band.StyleIfMade, _table.StyleTableCellIfMade, _table.StyleIfMade
+            };
+        }
+
+        RectangleF Padding(int i, int c)
+        {
+            TableCell cell = CellAt(i, c);
+            foreach (C1DocStyle s in new[] { cell == null ? null : cell.StyleIfMade, _rows[i].Element.StyleIfMade })
+                if (s != null && (s.Padding.LeftPt + s.Padding.RightPt + s.Padding.TopPt + s.Padding.BottomPt) > 0)
+                    return RectangleF.FromLTRB(s.Padding.LeftPt, s.Padding.TopPt, s.Padding.RightPt, s.Padding.BottomPt);
+            return RectangleF.FromLTRB(2, 1, 2, 1);
+        }
+
+        SizeF Content(int i, int c, float width)
+        {
+            TableCell cell = CellAt(i, c);
+            RectangleF pad = Padding(i, c);
+            SizeF s;
+            RenderImage image = cell == null ? null : cell.RenderObject as RenderImage;
+            if (image != null && image.Image != null)
+            {
+                float dpi = image.Image.HorizontalResolution > 0 ? image.Image.HorizontalResolution : 96;
+                s = new SizeF(image.Image.Width * 72f / dpi, image.Image.Height * 72f / dpi);
+                if (!float.IsNaN(width) && s.Width > width - pad.Left - pad.Width) s = new SizeF(width, s.Height * (width - pad.Left - pad.Width) / s.Width);
+            }
+            else
+            {
+                string text = cell == null || !(cell.RenderObject is RenderText) ? "" : ((RenderText)cell.RenderObject).Text;
+                s = TextLook.Of(_doc, Chain(i, c)).Measure(text, float.IsNaN(width) ? width : Math.Max(1, width - pad.Left - pad.Width));
+            }
+            return new SizeF(s.Width + pad.Left + pad.Width, s.Height + pad.Top + pad.Height);
+        }
+
+        void ColumnWidths(float availW)
+        {
+            int n = _colW.Length;
+            if (n == 0) return;
+            float tableW = _table.FixedWidth(availW);
+            float basis = tableW > 0 ? tableW : availW;
+            float[] fixedW = _table.Columns.Items.Select(col => col.FixedWidth(basis)).ToArray();
+            List<int> auto = Enumerable.Range(0, n).Where(c => fixedW[c] <= 0).ToList();
+            float rest = basis - fixedW.Sum();
+            if (tableW > 0 || !_table.AutoWidth)
+            {
+                for (int c = 0; c < n; c++) _colW[c] = fixedW[c] > 0 ? fixedW[c] : Math.Max(4, rest / Math.Max(1, auto.Count));
+                return;
+            }
+            for (int c = 0; c < n; c++)
+            {
+                if (fixedW[c] > 0) { _colW[c] = fixedW[c]; continue; }
+                float w = 8;
+                for (int i = 0; i < _rows.Count; i++)
+                {
+                    TableCell cell = CellAt(i, c);
+                    if (cell != null && !_covered[i, c] && cell.SpanColumns <= 1) w = Math.Max(w, Content(i, c, float.NaN).Width);
+                }
+                _colW[c] = w;
+            }
+            float autoSum = auto.Sum(c => _colW[c]);
+            if (autoSum > rest && autoSum > 0)
+                foreach (int c in auto) _colW[c] = Math.Max(4, _colW[c] * Math.Max(rest, 4 * auto.Count) / autoSum);
+        }
+
+        void RowHeights()
+        {
+            float max = _table.MaxRowHeightPt;
+            for (int i = 0; i < _rows.Count; i++)
+            {
+                Row row = _rows[i];
+                float h = row.Element.FixedHeight(0);
+                if (row.Element.Cells.Count == 0)
+                    h = Math.Max(h, TextLook.Of(_doc, row.Element.StyleTableCellIfMade, row.Band.StyleTableCellIfMade, _table.StyleTableCellIfMade, _table.StyleIfMade).Measure("", float.NaN).Height + 2);
+                for (int c = 0; c < _colW.Length; c++)
+                {
+                    TableCell cell = CellAt(i, c);
+                    if (_covered[i, c]) continue;
+                    h = Math.Max(h, _table.Columns[c].FixedHeight(0));
+                    if (cell == null) { h = Math.Max(h, Content(i, c, _colW[c]).Height); continue; }
+                    h = Math.Max(h, cell.FixedHeight(0));
+                    if (SpanRows(cell, i) == 1) h = Math.Max(h, Content(i, c, SpannedWidth(c, SpanCols(cell, c))).Height);
+                }
+                row.Height = max > 0 ? Math.Min(h, max) : h;
+            }
+            for (int i = 0; i < _rows.Count; i++)
+                for (int c = 0; c < _colW.Length; c++)
+                {
+                    TableCell cell = CellAt(i, c);
+                    if (cell == null || _covered[i, c] || SpanRows(cell, i) == 1) continue;
+                    int last = i + SpanRows(cell, i) - 1;
+                    float need = Content(i, c, SpannedWidth(c, SpanCols(cell, c))).Height - Enumerable.Range(i, last - i + 1).Sum(r => _rows[r].Height);
+                    if (need > 0) _rows[last].Height += need;
+                }
+        }
+
+        float SpannedWidth(int c, int span) { return _colW.Skip(c).Take(span).Sum(); }
+
+        /// <summary>Places the rows from the top of the body, starting new pages as needed; returns the last part's area.</summary>
+        public RectangleF Place(C1PrintDocument doc, float left, float top, float bodyH, Action breakPage, Func<PointF> origin)
+        {
+            List<int> part = new List<int>();
+            float y = top;
+            RectangleF last = RectangleF.Empty;
+            bool any = false;
+            float firstH = _rows.Take(_headerRows + 1).Sum(r => r.Height);
+            if (top > 0 && top + firstH > bodyH) { breakPage(); y = top = 0; }
+            for (int i = 0; i < _rows.Count; i++)
+            {
+                if (part.Any(p => p >= _headerRows || _headerRows == 0) && y + _rows[i].Height > bodyH && i >= _headerRows)
+                {
+                    Emit(doc, part, left, top, origin);
+                    breakPage();
+                    part.Clear();
+                    y = top = 0;
+                    if (_table.Header.Reprint)
+                        for (int h = 0; h < _headerRows; h++) { part.Add(h); y += _rows[h].Height; }
+                }
+                part.Add(i);
+                y += _rows[i].Height;
+                any = true;
+            }
+            if (any) last = Emit(doc, part, left, top, origin);
+            else { PointF o = origin(); last = new RectangleF(o.X + left, o.Y + top, 0, 0); }
+            return last;
+        }
+
+        RectangleF Emit(C1PrintDocument doc, List<int> rows, float left, float top, Func<PointF> origin)
+        {
+            PointF o = origin();
+            TableItem item = Build(o.X + left, o.Y + top, rows);
+            doc.AddItem(item);
+            return item.Bounds;
+        }
+
+        public TableItem Build(float x, float y, int from, int count) { return Build(x, y, Enumerable.Range(from, count).ToList()); }
+
+        TableItem Build(float x0, float y0, List<int> rows)
+        {
+            TableItem item = new TableItem();
+            float[] xs = new float[_colW.Length + 1];
+            for (int c = 0; c < _colW.Length; c++) xs[c + 1] = xs[c] + _colW[c];
+            float[] ys = new float[rows.Count + 1];
+            for (int k = 0; k < rows.Count; k++) ys[k + 1] = ys[k] + _rows[rows[k]].Height;
+            List<PageItem> lines = new List<PageItem>();
+            for (int k = 0; k < rows.Count; k++)
+            {
+                int i = rows[k];
+                Row row = _rows[i];
+                List<string> texts = new List<string>();
+                for (int c = 0; c < _colW.Length; c++)
+                {
+                    if (_covered[i, c]) continue;
+                    TableCell cell = CellAt(i, c);
+                    int sc = cell == null ? 1 : SpanCols(cell, c), sr = cell == null ? 1 : SpanRows(cell, i);
+                    int lastK = k;
+                    while (lastK + 1 < rows.Count && lastK - k + 1 < sr && rows[lastK + 1] == rows[lastK] + 1) lastK++;
+                    RectangleF rect = RectangleF.FromLTRB(x0 + xs[c], y0 + ys[k], x0 + xs[c + sc], y0 + ys[lastK + 1]);
+                    C1DocStyle[] chain = Chain(i, c);
+                    TextLook look = TextLook.Of(_doc, chain);
+                    if (look.Back.A > 0) item.Parts.Add(new ShapeItem { Kind = ShapeKind.Rectangle, Bounds = rect, FillColor = look.Back });
+                    RectangleF pad = Padding(i, c);
+                    RectangleF inner = RectangleF.FromLTRB(rect.Left + pad.Left, rect.Top + pad.Top, rect.Right - pad.Width, rect.Bottom - pad.Height);
+                    string text = "";
+                    if (cell != null && cell.RenderObject is RenderImage)
+                        item.Parts.Add(CellImage((RenderImage)cell.RenderObject, inner, chain));
+                    else if (cell != null && cell.RenderObject is RenderText)
+                    {
+                        text = ((RenderText)cell.RenderObject).Text;
+                        look.Back = Color.Transparent;
+                        item.Parts.Add(look.Item(text, inner, DocumentPageLayerEnum.MainLayer));
+                    }
+                    texts.Add(text);
+                    if (cell != null) AddBorders(lines, rect, cell.StyleIfMade, cell.StyleTableCellIfMade, row.Element.StyleTableCellIfMade, _table.Columns[c].StyleTableCellIfMade);
+                    // grid lines after this cell and below it
+                    if (c + sc < _colW.Length && Visible(_table.StyleIfMade, _table.StyleTableCellIfMade, _table.Columns[c + sc - 1].StyleTableCellIfMade, v: true))
+                        lines.Add(ShapeItem.Line(rect.Right, rect.Top, rect.Right, rect.Bottom, _table.Style.BorderTableVert));
+                    if (lastK + 1 < rows.Count && Visible(_table.StyleIfMade, _table.StyleTableCellIfMade, _rows[rows[lastK]].Element.StyleTableCellIfMade, v: false))
+                        lines.Add(ShapeItem.Line(rect.Left, rect.Bottom, rect.Right, rect.Bottom, _table.Style.BorderTableHorz));
+                }
+                item.Rows.Add(texts);
+                RectangleF rowRect = RectangleF.FromLTRB(x0, y0 + ys[k], x0 + xs[_colW.Length], y0 + ys[k + 1]);
+                C1DocStyle rs = row.Element.StyleIfMade;
+                if (rs != null) AddBorders(lines, rowRect, rs);
+                C1DocStyle bs = row.Band.StyleIfMade;
+                if (bs != null && bs.Borders.Top.Visible && (k == 0 || _rows[rows[k - 1]].Band != row.Band))
+                    lines.Add(ShapeItem.Line(rowRect.Left, rowRect.Top, rowRect.Right, rowRect.Top, bs.Borders.Top));
+                if (bs != null && bs.Borders.Bottom.Visible && (k == rows.Count - 1 || _rows[rows[k + 1]].Band != row.Band))
+                    lines.Add(ShapeItem.Line(rowRect.Left, rowRect.Bottom, rowRect.Right, rowRect.Bottom, bs.Borders.Bottom));
+            }
+            item.Bounds = new RectangleF(x0, y0, xs[_colW.Length], ys[rows.Count]);
+            AddBorders(lines, item.Bounds, _table.Style);
+            item.Parts.AddRange(lines);
+            return item;
+        }
+
+        static bool Visible(C1DocStyle a, C1DocStyle b, C1DocStyle c, bool v)
+        {
+            foreach (C1DocStyle s in new[] { a, b, c })
+                if (s != null && !(v ? s.BorderTableVert : s.BorderTableHorz).Visible) return false;
+            return true;
+        }
+
+        static void AddBorders(List<PageItem> lines, RectangleF r, params C1DocStyle[] styles)
+        {
+            LineDef top = null, bottom = null, left = null, right = null;
+            foreach (C1DocStyle s in styles.Where(s => s != null))
+            {
+                if (top == null && s.Borders.Top.Visible) top = s.Borders.Top;
+                if (bottom == null && s.Borders.Bottom.Visible) bottom = s.Borders.Bottom;
+                if (left == null && s.Borders.Left.Visible) left = s.Borders.Left;
+                if (right == null && s.Borders.Right.Visible) right = s.Borders.Right;
+            }
+            if (top != null) lines.Add(ShapeItem.Line(r.Left, r.Top, r.Right, r.Top, top));
+            if (bottom != null) lines.Add(ShapeItem.Line(r.Left, r.Bottom, r.Right, r.Bottom, bottom));
+            if (left != null) lines.Add(ShapeItem.Line(r.Left, r.Top, r.Left, r.Bottom, left));
+            if (right != null) lines.Add(ShapeItem.Line(r.Right, r.Top, r.Right, r.Bottom, right));
+        }
+
+        static ImageItem CellImage(RenderImage image, RectangleF area, C1DocStyle[] chain)
+        {
+            C1DocStyle withAlign = chain.FirstOrDefault(s => s != null) ?? image.Style;
+            ImageAlignDef a = withAlign.ImageAlign;
+            ImageItem item = new ImageItem { Image = image.Image, Bounds = area };
+            if (image.Image == null) return item;
+            if (a.TileHorz || a.TileVert) { item.Tile = true; return item; }
+            float dpi = image.Image.HorizontalResolution > 0 ? image.Image.HorizontalResolution : 96;
+            SizeF size = new SizeF(image.Image.Width * 72f / dpi, image.Image.Height * 72f / dpi);
+            if (a.StretchHorz) size.Width = area.Width;
+            if (a.StretchVert) size.Height = area.Height;
+            if (a.BestFit || size.Width > area.Width || size.Height > area.Height)
+            {
+                float k = Math.Min(area.Width / size.Width, area.Height / size.Height);
+                size = a.KeepAspectRatio || !a.BestFit ? new SizeF(size.Width * k, size.Height * k) : area.Size;
+            }
+            float x = a.AlignHorz == ImageAlignHorzEnum.Center ? (area.Width - size.Width) / 2 : a.AlignHorz == ImageAlignHorzEnum.Right ? area.Width - size.Width : 0;
+            float y = a.AlignVert == ImageAlignVertEnum.Middle ? (area.Height - size.Height) / 2 : a.AlignVert == ImageAlignVertEnum.Bottom ? area.Height - size.Height : 0;
+            item.Bounds = new RectangleF(area.X + x, area.Y + y, size.Width, size.Height);
+            return item;
+        }
+    }
+}
