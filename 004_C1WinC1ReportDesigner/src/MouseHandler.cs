@@ -560,8 +560,9 @@ namespace C1.Win.C1ReportDesigner
 			if ((_htDown._hdl & HitHandleFlags.Top) != 0)
 			{
 				int top = Math.Min(ht.Y, rc.Bottom);
-				// The top edge cannot go above the top of the section the drag started in.
-				int minY = _owner.SI(_htDown._sec)._rc.Y;
+				// The top edge cannot go above the top of the section the drag started in (on
+				// screen, so the scroll position is added).
+				int minY = _owner.SI(_htDown._sec)._rc.Y + _owner.ScrollPosition.Y;
 				if (top < minY)
 					top = minY;
 				rc.Height = rc.Bottom - top;

@@ -29,6 +29,9 @@ namespace C1WinC1ReportDesigner.Tests
 				Move(x1, y1);
 				Up(x1, y1);
 			}
+			public void Wheel(int delta) { OnMouseWheel(new MouseEventArgs(MouseButtons.None, 0, 100, 100, delta)); }
+			public void DoubleClickAt(int x, int y) { Down(x, y); Up(x, y); Down(x, y); OnDoubleClick(EventArgs.Empty); Up(x, y); }
+			public void Type(char c) { OnKeyPress(new KeyPressEventArgs(c)); }
 			public void Key(Keys keys) { OnKeyDown(new KeyEventArgs(keys)); }
 			public void KeyUp(Keys keys) { OnKeyUp(new KeyEventArgs(keys)); }
 		}
@@ -248,6 +251,37 @@ namespace C1WinC1ReportDesigner.Tests
 		}
 
 		[Fact]
+		public void DoubleClickSizesToTextOrEditsAndTypingEditsInPlace()
+		{
+			_designer.Down(40, 197);
+			_designer.Up(40, 197);
+			_designer.DoubleClickAt(115, 207);
+			Assert.InRange(F("A").Width, 15, 600);
+			Assert.InRange(F("A").Height, 15, 299);
+
+			// typing opens an editor over the field; a click elsewhere commits it
+			_designer.Down(307, 197);
+			_designer.Up(307, 197);
+			_designer.Type('Q');
+			TextBox editor = null;
+			foreach (Control c in _designer.Controls)
+				if (c is TextBox && c.Visible)
+					editor = (TextBox)c;
+			Assert.Equal("Q", editor.Text);
+			editor.Text = "Qty";
+			_designer.Down(125, 180);
+			Assert.False(editor.Visible);
+			Assert.Equal("Qty", F("C").Text);
+
+			// a double click inside the field edits its text
+			_designer.DoubleClickAt(287, 197);
+			Assert.True(editor.Visible);
+			Assert.Equal("Qty", editor.Text);
+			_designer.UndoStack.Undo();
+			Assert.Equal("C", F("C").Text);
+		}
+
+		[Fact]
 		public void UndoAndRedoRestoreFieldPositions()
 		{
 			Assert.False(_designer.UndoStack.CanUndo);
@@ -284,6 +318,28 @@ namespace C1WinC1ReportDesigner.Tests
 			_designer.Drag(300, 80, 300, 50);
 			Assert.Equal(480, _designer.Report.Sections[SectionTypeEnum.Header].Height, 3);
 			Assert.Equal(3, _valuesChanged);
+		}
+
+		[Fact]
+		public void WheelScrollsAndHitsAndSizingFollowTheScrollPosition()
+		{
+			_form.ClientSize = new Size(800, 200);
+			Application.DoEvents();
+			_designer.Wheel(-120);
+			int sy = _designer.ScrollPosition.Y;
+			Assert.True(sy < 0);
+			Assert.Equal(0, _designer.ScrollPosition.X);
+			Assert.Equal("A", _designer.HitTest(40, 197 + sy).Field.Name);
+
+			// the top handle stops at the top of the band on screen
+			_designer.Down(40, 197 + sy);
+			_designer.Up(40, 197 + sy);
+			_designer.Drag(67, 187 + sy, 67, 165 + sy);
+			Assert.Equal(0, F("A").Top, 3);
+			Assert.Equal(480, F("A").Height, 3);
+
+			_designer.Wheel(120);
+			Assert.Equal(0, _designer.ScrollPosition.Y);
 		}
 
 		[Fact]
