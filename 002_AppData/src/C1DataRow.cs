@@ -490,8 +490,8 @@ namespace App.Data
 		[R("C1DataRow.GetFieldError", "Gets the error description for a field.")]
 		public string GetFieldError(string fieldName)
 		{
-			// TryFindDataField returns -1 for an unknown name, and that case throws.
-			int index = m_dataItem.Rowset.Columns.TryFindDataField(fieldName);
+			// FindColumnIndex returns -1 for an unknown name, and that case throws.
+			int index = m_dataItem.Rowset.Columns.FindColumnIndex(fieldName);
 			if (index == -1)
 			{
 				throw new ArgumentException();
@@ -535,7 +535,7 @@ namespace App.Data
 		[R("C1DataRow.SetFieldError", "Sets the error description for a field in the row.")]
 		public void SetFieldError(string fieldName, string errorMsg)
 		{
-			int index = m_dataItem.Rowset.Columns.TryFindDataField(fieldName);
+			int index = m_dataItem.Rowset.Columns.FindColumnIndex(fieldName);
 			if (index == -1)
 			{
 				throw new ArgumentException();

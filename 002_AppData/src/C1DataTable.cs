@@ -6,7 +6,7 @@ using System.ComponentModel.Design;
 using System.Globalization;
 
 using App.Data;
-using C1.Data.SchemaObjects;
+using App.Data.SchemaObjects;
 
 using DataTable = System.Data.DataTable;
 
@@ -128,7 +128,7 @@ namespace App.Data
 			AggregateEvaluator filterEvaluator = null;
 			// An empty filter skips the filter evaluator, so every row takes part in the
 			// aggregate.
-			if(!ExpressionUtil.ckd(filter))
+			if(!ExpressionUtil.IsEmpty(filter))
 			{
 				AggregateExpression filterExpression = new AggregateExpression(filter, typeof(bool));
 				filterEvaluator = new AggregateEvaluator(filterExpression, rowset);
@@ -153,14 +153,14 @@ namespace App.Data
 			//-------------------------------------
 			if(!(rowset is SimpleTable2))
 			{
-				throw new InvalidDataOperationException(ErrorMessages.byg);
+				throw new InvalidDataOperationException(ErrorMessages.ChangesAllowedOnlyForDesignerObjects);
 			}
 
 			foreach(ChildRelation link in rowset.EditLinks)
 			{
 				if(link is ParentRelationNode)
 				{
-					throw new InvalidDataOperationException(ErrorMessages.bye);
+					throw new InvalidDataOperationException(ErrorMessages.ChangesAreNotAllowedIfChildsExist);
 				}
 			}
 
@@ -173,7 +173,7 @@ namespace App.Data
 			// entity changed event
 			C1DataSet dataSet = DataSet;
 			// Listeners are notified only after the edits have been accepted.
-			dataSet.SchemaDefComp.rx(dataSet.DiagramSession, dataSet.DataSetDef, this, null);
+			dataSet.SchemaDefComp.DataSet_AfterTablesAccept(dataSet.DiagramSession, dataSet.DataSetDef, this, null);
 		}
 
 		/// <summary>
@@ -187,14 +187,14 @@ namespace App.Data
 			//-------------------------------------
 			if(!(rowset is SimpleTable2))
 			{
-				throw new InvalidDataOperationException(ErrorMessages.byh);
+				throw new InvalidDataOperationException(ErrorMessages.RejectChangesAllowedOnlyForDesignerObjects);
 			}
 
 			foreach(ChildRelation link in rowset.EditLinks)
 			{
 				if(link is ParentRelationNode)
 				{
-					throw new InvalidDataOperationException(ErrorMessages.byf);
+					throw new InvalidDataOperationException(ErrorMessages.ChangesAreNotAllowedIfNotAllChildsCollapsed);
 				}
 			}
 
@@ -206,7 +206,7 @@ namespace App.Data
 			//--------------------------------
 			// entity changed event
 			C1DataSet dataSet = DataSet;
-			dataSet.SchemaDefComp.ry(dataSet.DiagramSession, dataSet.DataSetDef, this, null);
+			dataSet.SchemaDefComp.DataSet_AfterTablesReject(dataSet.DiagramSession, dataSet.DataSetDef, this, null);
 		}
 
 		/// <summary>
@@ -384,7 +384,7 @@ namespace App.Data
 				for(int i = 0; i < keyColumns.Length; i++)
 				{
 					FieldDefinition temp = keyColumns[i];
-					keyFields[i] = temp.dve;
+					keyFields[i] = temp.Field;
 				}
 
 				return keyFields;

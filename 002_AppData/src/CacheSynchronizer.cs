@@ -74,9 +74,9 @@ namespace App.Data
                 this.m_table.CollectRequired(diagrams, false);
                 foreach (ChildRelation fkey in diagrams)
                 {
-                    if (!storageDiagramRequired.Contains(fkey.m_parentTable.TableName))
+                    if (!storageDiagramRequired.Contains(fkey.ChildRowset.TableName))
                     {
-                        storageDiagramRequired.Add(fkey.m_parentTable.TableName);
+                        storageDiagramRequired.Add(fkey.ChildRowset.TableName);
                     }
                 }
                 foreach (DataTable srcTable in exposedDataSet.Tables)
@@ -87,7 +87,7 @@ namespace App.Data
                 }
             }
 
-            Rowset rowset = diagramSession.getDiagram(this.m_cache.m_rowsetTable);
+            Rowset rowset = diagramSession.GetDataGenerator(this.m_cache.m_rowsetTable);
 
             if (this.m_cache.m_rowsetSortOrder != null)
             {
@@ -318,7 +318,7 @@ namespace App.Data
                     // A row of this table that is still referenced through the required relation
                     // from any other bound diagram is marked matched, so its slot is never
                     // overwritten by a new row.
-                    foreach (Rowset diagram in this.m_cache.m_diagramSession.RowsetSession.diagrams)
+                    foreach (Rowset diagram in this.m_cache.m_diagramSession.RowsetSession.Rowsets)
                     {
                         if ((object)diagram != (object)this.m_table)
                         {
@@ -329,7 +329,7 @@ namespace App.Data
                                 ChildRelation matchedFKey = null;
                                 foreach (ChildRelation key in fkeys)
                                 {
-                                    if ((object)key.m_parentTable == (object)table)
+                                    if ((object)key.ChildRowset == (object)table)
                                     {
                                         matchedFKey = key;
                                         break;
@@ -469,7 +469,7 @@ namespace App.Data
                 // When refreshAll is false, added rows are saved before Clear so they can be
                 // inserted again after the rowset rows are reloaded.
                 DataTable oldChanges = refreshAll ? null : this.m_table.Storage.GetChanges(DataRowState.Added);
-                Rowset rowset = this.m_cache.m_internalSession.getDiagram(this.m_cache.m_rowsetTable);
+                Rowset rowset = this.m_cache.m_internalSession.GetDataGenerator(this.m_cache.m_rowsetTable);
                 if (false == refreshAll)
                 {
                     this.m_table.Clear();
@@ -497,9 +497,9 @@ namespace App.Data
                     {
                         int storedRow = -1;
                         ChildRelation foreignKey = (ChildRelation)foreignKeyArray[i];
-                        if (foreignKey.m_parentTable is SimpleTable2)
+                        if (foreignKey.ChildRowset is SimpleTable2)
                         {
-                            string foreignTableName = foreignKey.m_parentTable.TableName;
+                            string foreignTableName = foreignKey.ChildRowset.TableName;
                             DataItem foreignRowsetRow = rowsetRow.FindRelatedItem(foreignKey);
                             if (foreignRowsetRow != null)
                             {
@@ -566,7 +566,7 @@ namespace App.Data
             DataItem neighborhoodCatchupRow;
             foreach (ChildRelation fkey in xtypeRow.Rowset.ChildLinks)
             {
-                neighborhoodCatchupRow = fkey.getForeignRow(xtypeRow.RowIndex);
+                neighborhoodCatchupRow = fkey.FindSlaveItem(xtypeRow.RowIndex);
                 if (neighborhoodCatchupRow != null)
                 {
                     undoDirtyRow(neighborhoodCatchupRow, true);

@@ -6,12 +6,12 @@ using System.ComponentModel;
 using System.ComponentModel.Design;
 
 using App.Data;
-using C1.Data.InternalImpl;
-using C1.Data.SchemaObjects;
+using App.Data.InternalImpl;
+using App.Data.SchemaObjects;
 
-using Field = C1.Data.SchemaObjects.BaseField;
-using Table = C1.Data.SchemaObjects.Table;
-using TableView = C1.Data.SchemaObjects.TableView;
+using Field = App.Data.SchemaObjects.Field;
+using Table = App.Data.SchemaObjects.Table;
+using TableView = App.Data.SchemaObjects.TableView;
 using DataTable = System.Data.DataTable;
 
 namespace App.Data
@@ -44,7 +44,7 @@ namespace App.Data
 		/// <param name="complexDiagramEntity">the corresponding entity in a diagram</param>
 		/// <param name="name">the name of the constructed rowset object</param>
 		/// <param name="entity">the corresponding entity in a schema</param>
-		internal CompositeTableRowset(CompositeTableView complexDiagramEntity, string name, C1.Data.SchemaObjects.CompositeTable entity):
+		internal CompositeTableRowset(CompositeTableView complexDiagramEntity, string name, App.Data.SchemaObjects.CompositeTable entity):
 			base(name, entity)
 		{
 			view = complexDiagramEntity;
@@ -60,7 +60,7 @@ namespace App.Data
 		/// <param name="relation">the data relation object that defines linked fields of parent and referencing rowsets</param>
 		/// <param name="name">the name of the relation</param>
 		/// <returns>the joined RowsetRef instance</returns>
-		internal ParentRelationNode CreateRootRelation(SimpleTable2 table, RelationNode parent, C1.Data.SchemaObjects.TableView tableView, System.Data.DataRelation relation, string name)
+		internal ParentRelationNode CreateRootRelation(SimpleTable2 table, RelationNode parent, App.Data.SchemaObjects.TableView tableView, System.Data.DataRelation relation, string name)
 		{
 			// the rowset is being defined for the first time
 			if(rootRelation == null)
@@ -95,7 +95,7 @@ namespace App.Data
 		/// <param name="relation">the data relation object that defines linked fields of parent and referencing rowsets</param>
 		/// <param name="name">the name of the relation</param>
 		/// <returns>the joined RowsetRef instance</returns>
-		internal TimestampRelationNode CreateDualRelation(SimpleTable2 table, RelationNode parent, C1.Data.SchemaObjects.TableView tableView, System.Data.DataRelation relation, string name)
+		internal TimestampRelationNode CreateDualRelation(SimpleTable2 table, RelationNode parent, App.Data.SchemaObjects.TableView tableView, System.Data.DataRelation relation, string name)
 		{
 			// A dual relation adds two reference columns to the view, one of IntType and one of
 			// LongType, unlike a parent relation, which adds only one.
@@ -112,12 +112,12 @@ namespace App.Data
 		/// </summary>
 		/// <param name="field">The diagram field</param>
 		/// <returns>The new storage field</returns>
-		internal FieldDefinition CreateField(C1.Data.SchemaObjects.TableField field)
+		internal FieldDefinition CreateField(App.Data.SchemaObjects.TableField field)
 		{
 			// The column is added to the owning view's storage, not to this rowset; the view keeps
 			// the actual values.
 			FieldDefinition column = new ColumnField(field, view.AddRefColumn(field.Name, field.Type));
-			Columns.XR(column);
+			Columns.AddColumn(column);
 			return column;
 		}
 
@@ -128,7 +128,7 @@ namespace App.Data
 		/// <param name="storageField">The corresponding storage field</param>
 		/// <param name="link">The relation the field belongs to</param>
 		/// <returns>The new unit field</returns>
-		internal ChildRelationInfo CreateViewField(C1.Data.SchemaObjects.TableField field, FieldDefinition storageField, ChildRelation link)
+		internal ChildRelationInfo CreateViewField(App.Data.SchemaObjects.TableField field, FieldDefinition storageField, ChildRelation link)
 		{
 			RelationNode node = link as RelationNode;
 
@@ -137,8 +137,8 @@ namespace App.Data
 			if(node == null)
 				node = rootRelation.chw(storageField.duy);
 
-			ChildRelationInfo info = new ChildRelationInfo(field, node, storageField.dux);
-			Columns.XR(info);
+			ChildRelationInfo info = new ChildRelationInfo(field, node, storageField.No);
+			Columns.AddColumn(info);
 			return info;
 		}
 
@@ -162,13 +162,13 @@ namespace App.Data
 		{
 			base.Bind(session, dataSet);
 
-			// LeafRelation is null when no root relation exists, and leaf.dvs would then throw;
+			// LeafRelation is null when no root relation exists, and leaf.ChildRowset would then throw;
 			// Bind therefore expects at least one relation to have been created.
 			ParentRelationNode leaf = LeafRelation();
 			// The loop stops before the leaf node itself, so only earlier nodes are compared with
 			// the leaf's rowset.
 			for(ParentRelationNode node = rootRelation; node != null && node.chx() != null; node = node.chx())
-				if(node.dvs == leaf.dvs)
+				if(node.ChildRowset == leaf.ChildRowset)
 					leafRowsetRepeated = true;
 		}
 
@@ -226,7 +226,7 @@ namespace App.Data
 
 			// Returns -1 when target is neither this rowset nor reachable through the relation
 			// tree.
-			return node.__n6adc2f054f149bf28b01bfea(index);
+			return node.GetChildIndex(index);
 		}
 
 		internal override void PrepareRows()
@@ -243,14 +243,14 @@ namespace App.Data
 			// FindRowIndex depends on that order.
 			for(ParentRelationNode node = rootRelation; node != null; node = node.chx())
 			{
-				node.dvs.PrepareRows();
-				FieldDefinition[] sourceColumns = node.dvs.ColumnArray;
+				node.ChildRowset.PrepareRows();
+				FieldDefinition[] sourceColumns = node.ChildRowset.ColumnArray;
 				// If any joined rowset has no columns yet, columnArray stays null, so the next
 				// call tries again.
 				if(sourceColumns == null)
 					return;
 
-				ChildRelationInfo[] mapped = columns.XW(sourceColumns, node);
+				ChildRelationInfo[] mapped = columns.FindLookups(sourceColumns, node);
 				if(mapped != null)
 				{
 					for(int i = 0; i < mapped.Length; i++)
@@ -279,7 +279,7 @@ namespace App.Data
 				return -1;
 
 			// make input value array for simple rowset
-			SimpleTable2 table = (SimpleTable2)rootRelation.dvs;
+			SimpleTable2 table = (SimpleTable2)rootRelation.ChildRowset;
 			FieldDefinition[] keyColumns = table.ColumnArray;
 			if(keyColumns == null || keyColumns.Length == 0)
 				return -1;
@@ -314,7 +314,7 @@ namespace App.Data
 				{
 					// Equals is called on the stored value, so a null in a compared column would
 					// throw.
-					if(!allColumns[col].cgp(rowIndex).Equals(values[col]))
+					if(!allColumns[col].GetValue(rowIndex).Equals(values[col]))
 						match = false;
 				}
 
@@ -331,22 +331,22 @@ namespace App.Data
 			// get specified navigation field and orginal table of this field
 			DataItemHandle handle = notification as DataItemHandle;
 			FieldChangeEvent change = notification as FieldChangeEvent;
-			DataItem item = handle == null ? null : handle.dqu;
-			int field = change == null ? -1 : change.dqv;
+			DataItem item = handle == null ? null : handle.Item;
+			int field = change == null ? -1 : change.Index;
 			if (field != -1) {
 				FieldDefinition column = columns[field];
 			}
 
 			// static rule
-			notification.TQ(this, item, field, ActionPhase.dqm, true, false);
-			ReportRelationChanges(notification, item, ActionPhase.dqm);
+			notification.Propagate(this, item, field, ActionPhase.Prepare, true, false);
+			ReportRelationChanges(notification, item, ActionPhase.Prepare);
 
 			// dynamic item lookup
-			notification.TQ(this, item, field, ActionPhase.dqn, true, false);
-			ReportRelationChanges(notification, item, ActionPhase.dqo);
+			notification.Propagate(this, item, field, ActionPhase.Check, true, false);
+			ReportRelationChanges(notification, item, ActionPhase.Perform);
 
 			// current item adding new
-			notification.TQ(this, item, field, ActionPhase.dqo, true, false);
+			notification.Propagate(this, item, field, ActionPhase.Perform, true, false);
 		}
 
 		/// <summary>
@@ -364,12 +364,12 @@ namespace App.Data
 					ChildRelationInfo info = notification.TO(k) as ChildRelationInfo;
 					if(info != null)
 					{
-						int field = info.dvp.dux;
+						int field = info.SourceColumn.No;
 
 						int index = item == null ? -1 : info.chb(item.RowIndex);
 						DataItem related = index == -1 ? null : (DataItem)info.dvo.Items[index];
 
-						notification.TQ(info.dvo, related, field, phase, true, false);
+						notification.Propagate(info.dvo, related, field, phase, true, false);
 					}
 				}
 			}
@@ -382,10 +382,10 @@ namespace App.Data
 				{
 					if(link is RelationNode && notification.TP(link))
 					{
-						int index = item == null ? -1 : link.__n6adc2f054f149bf28b01bfea(item.RowIndex);
-						DataItem related = index == -1 ? null : (DataItem)link.dvs.Items[index];
+						int index = item == null ? -1 : link.GetChildIndex(item.RowIndex);
+						DataItem related = index == -1 ? null : (DataItem)link.ChildRowset.Items[index];
 
-						notification.TQ(link.dvs, related, -1, phase, true, false);
+						notification.Propagate(link.ChildRowset, related, -1, phase, true, false);
 					}
 				}
 			}
@@ -429,7 +429,7 @@ namespace App.Data
 		internal RelationNode FindRelationIn(RelationNode node, Rowset target)
 		{
 			// Depth-first search; the first match found in child order is returned.
-			if(node.dvs == target)
+			if(node.ChildRowset == target)
 				return node;
 
 			for(int k = 0; k < node.dwa; k++)

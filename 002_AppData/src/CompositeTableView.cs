@@ -4,11 +4,11 @@ using System.Data;
 using System.Collections;
 
 using App.Data;
-using C1.Data.SchemaObjects;
+using App.Data.SchemaObjects;
+using App.Data.InternalImpl;
 
-using Collection = C1.Data.SchemaObjects.BaseCollection;
-using Field = C1.Data.SchemaObjects.BaseField;
-using TableView = C1.Data.SchemaObjects.TableView;
+using Field = App.Data.SchemaObjects.Field;
+using TableView = App.Data.SchemaObjects.TableView;
 
 namespace App.Data
 {
@@ -30,11 +30,11 @@ namespace App.Data
 		/// </summary>
 		/// <param name="name">the name of the created rowset object</param>
 		/// <param name="entity">the schema entity which this rowset corresponds with</param>
-		internal CompositeTableView(string name, C1.Data.SchemaObjects.TableView entity):
+		internal CompositeTableView(string name, App.Data.SchemaObjects.TableView entity):
 			base(name, entity)
 		{
 			//create underlying rowset
-			CompositeTableRowset composite = new CompositeTableRowset(this, "_complex_entity_def_" + name, (C1.Data.SchemaObjects.CompositeTable)entity.Table);
+			CompositeTableRowset composite = new CompositeTableRowset(this, "_complex_entity_def_" + name, (App.Data.SchemaObjects.CompositeTable)entity.Table);
 
 			//create rowset structure
 			rootNode = new ViewRootNode(this, composite, entity);
@@ -48,11 +48,11 @@ namespace App.Data
 		/// </summary>
 		/// <param name="field">The diagram field</param>
 		/// <returns>The new storage field</returns>
-		internal FieldDefinition CreateColumnField(C1.Data.SchemaObjects.TableViewField field)
+		internal FieldDefinition CreateColumnField(App.Data.SchemaObjects.TableViewField field)
 		{
 			// Creates the column in this view's own storage table.
 			FieldDefinition column = new ColumnField(field, AddRefColumn(field.Name, field.Type));
-			Columns.XR(column);
+			Columns.AddColumn(column);
 			return column;
 		}
 
@@ -62,11 +62,11 @@ namespace App.Data
 		/// <param name="field">The diagram field</param>
 		/// <param name="storageField">The corresponding storage field</param>
 		/// <returns>The new unit field</returns>
-		internal ChildRelationInfo CreateColumnViewField(C1.Data.SchemaObjects.TableViewField field, FieldDefinition storageField)
+		internal ChildRelationInfo CreateColumnViewField(App.Data.SchemaObjects.TableViewField field, FieldDefinition storageField)
 		{
 			// A field of the view maps straight onto the composite rowset through the root node.
-			ChildRelationInfo info = new ChildRelationInfo(field, rootNode, storageField.dux);
-			Columns.XR(info);
+			ChildRelationInfo info = new ChildRelationInfo(field, rootNode, storageField.No);
+			Columns.AddColumn(info);
 			return info;
 		}
 
@@ -101,7 +101,7 @@ namespace App.Data
 			// One reference column per chain node forms the primary key, so each combination of
 			// joined rows can appear only once.
 			for(ParentRelationNode node = CompositeTable.RootRelation; node != null; node = node.chx())
-				keyColumns.Add(storage.Columns[node.dvx]);
+				keyColumns.Add(storage.Columns[node.Index]);
 
 			if(keyColumns.Count != 0)
 				storage.PrimaryKey = (DataColumn[])keyColumns.ToArray(typeof(DataColumn));
@@ -184,19 +184,19 @@ namespace App.Data
 				return;
 
 			// make storage fields
-			rootNode.dvs.PrepareRows();
-			FieldDefinition[] sourceColumns = rootNode.dvs.ColumnArray;
+			rootNode.ChildRowset.PrepareRows();
+			FieldDefinition[] sourceColumns = rootNode.ChildRowset.ColumnArray;
 			if(sourceColumns == null)
 				return;
 
-			ChildRelationInfo[] mapped = columns.XW(sourceColumns, null);
+			ChildRelationInfo[] mapped = columns.FindLookups(sourceColumns, null);
 			// Every source column has to map to a view field; a partial mapping throws, except
 			// when the source has no columns at all.
 			if(mapped == null || mapped.Length != sourceColumns.Length)
 			{
 				if(sourceColumns.Length != 0)
 				{
-					throw new SchemaException(ErrorMessages.bxf + Entity.Name, Entity.Name, typeof(TableView));
+					throw new SchemaException(ErrorMessages.ViewErrFromView + Entity.Name, Entity.Name, typeof(TableView));
 				}
 
 				return;
@@ -206,7 +206,7 @@ namespace App.Data
 			{
 				if(mapped[k] == null)
 				{
-					throw new SchemaException(ErrorMessages.bxf + Entity.Name, Entity.Name, typeof(TableView));
+					throw new SchemaException(ErrorMessages.ViewErrFromView + Entity.Name, Entity.Name, typeof(TableView));
 				}
 			}
 
@@ -215,7 +215,7 @@ namespace App.Data
 
 		internal override int FindRowIndex(object[] values)
 		{
-			return rootNode.dvs.FindRowIndex(values);
+			return rootNode.ChildRowset.FindRowIndex(values);
 		}
 
 		internal override void ReportChanges(Notification notification)
@@ -223,8 +223,8 @@ namespace App.Data
 			// get specified navigation field and orginal table of this field
 			DataItemHandle handle = notification as DataItemHandle;
 			FieldChangeEvent change = notification as FieldChangeEvent;
-			DataItem item = handle == null ? null : handle.dqu;
-			int field = change == null ? -1 : change.dqv;
+			DataItem item = handle == null ? null : handle.Item;
+			int field = change == null ? -1 : change.Index;
 			FieldDefinition column = field == -1 ? null : columns[field];
 
 			// get location
@@ -238,35 +238,35 @@ namespace App.Data
 				ChildRelationInfo info = column as ChildRelationInfo;
 				if(info != null)
 				{
-					original = info.dvp;
-					originalField = original.dux;
+					original = info.SourceColumn;
+					originalField = original.No;
 				}
 			}
 
 			// "this" rowset events
 			//------------------------------------
 			// static rule
-			notification.TQ(this, item, field, ActionPhase.dqm, true, false);
+			notification.Propagate(this, item, field, ActionPhase.Prepare, true, false);
 
 			// do we need original rowset item?
 			if(originalField != -1 || field == -1)
-				notification.TQ(CompositeTable, compositeItem, originalField, ActionPhase.dqm, true, false); //"original" rowset navigation static rule
+				notification.Propagate(CompositeTable, compositeItem, originalField, ActionPhase.Prepare, true, false); //"original" rowset navigation static rule
 
 			//rowset events
-			ReportRelationChanges(notification, item, ActionPhase.dqm);
+			ReportRelationChanges(notification, item, ActionPhase.Prepare);
 
 			//dynamic item lookup
-			notification.TQ(this, item, field, ActionPhase.dqn, true, false);
+			notification.Propagate(this, item, field, ActionPhase.Check, true, false);
 
 			//rowset events
-			ReportRelationChanges(notification, item, ActionPhase.dqo);
+			ReportRelationChanges(notification, item, ActionPhase.Perform);
 
 			// do we need to consider orginal table?
 			if(originalField != -1 || field == -1)
-				notification.TQ(CompositeTable, compositeItem, originalField, ActionPhase.dqo, true, false); //"current item adding new field" rule
+				notification.Propagate(CompositeTable, compositeItem, originalField, ActionPhase.Perform, true, false); //"current item adding new field" rule
 
 			// consider source rowset's events
-			notification.TQ(this, item, field, ActionPhase.dqo, true, false); //"current item adding new field" rule
+			notification.Propagate(this, item, field, ActionPhase.Perform, true, false); //"current item adding new field" rule
 		}
 
 		/// <summary>
@@ -283,15 +283,15 @@ namespace App.Data
 					if(info != null)
 					{
 						// get referencing rowset x field number
-						ChildRelationInfo source = info.dvp as ChildRelationInfo;
+						ChildRelationInfo source = info.SourceColumn as ChildRelationInfo;
 						if(source != null)
 						{
-							int field = source.dvp.dux;
+							int field = source.SourceColumn.No;
 
 							int index = item == null ? -1 : source.chb(item.RowIndex);
 							DataItem related = index == -1 ? null : (DataItem)source.dvo.Items[index];
 
-							notification.TQ(source.dvo, related, field, phase, true, false);
+							notification.Propagate(source.dvo, related, field, phase, true, false);
 						}
 					}
 				}
@@ -299,14 +299,14 @@ namespace App.Data
 				//scan everything
 			else
 			{
-				foreach(ChildRelation link in rootNode.dvs.ChildLinks)
+				foreach(ChildRelation link in rootNode.ChildRowset.ChildLinks)
 				{
 					if(link is RelationNode && notification.TP(link))
 					{
-						int index = item == null ? -1 : link.__n6adc2f054f149bf28b01bfea(item.RowIndex);
-						DataItem related = index == -1 ? null : (DataItem)link.dvs.Items[index];
+						int index = item == null ? -1 : link.GetChildIndex(item.RowIndex);
+						DataItem related = index == -1 ? null : (DataItem)link.ChildRowset.Items[index];
 
-						notification.TQ(link.dvs, related, -1, phase, true, false);
+						notification.Propagate(link.ChildRowset, related, -1, phase, true, false);
 					}
 				}
 			}
@@ -320,7 +320,7 @@ namespace App.Data
 			{
 				// The root node always wraps the CompositeTableRowset created in the constructor,
 				// so this cast holds.
-				return (CompositeTableRowset)rootNode.dvs;
+				return (CompositeTableRowset)rootNode.ChildRowset;
 			}
 		}
 

@@ -286,6 +286,7 @@ namespace App.Data
 		internal static readonly string CustomConnectionNotSupported = T.Translate("Connecting to database is not supported for ConnectionType=Custom.");
 		internal static readonly string CustomImportNotSupported = T.Translate("Database structure import is not supported for ConnectionType=Custom.");
 		internal static readonly string CustomDataLinkNotSupported = T.Translate("Data Link dialog is not supported for ConnectionType=Custom. Type ConnectionString manually.");
+		internal static readonly string SC_ERR_NO_CONN_TYPE = T.Translate("ConnectionType is not specified for the connection.");
 		internal static readonly string LicenseMessage = T.Translate("VelteNor DataObjects for .NET is not licensed for design-time use on this computer.");
 		internal static readonly string RetrieveFieldsCommand = T.Translate("Retrieve fields");
 		internal static readonly string RetrieveAllFieldsCommand = T.Translate("Retrieve all fields");

@@ -791,7 +791,7 @@ namespace App.Data
 
 			CheckSuspended();
 			m_rowset.RemoveChild(m_rowset, m_no, false, false);
-            foreach (BaseDataTableSource dataSource in this.m_rowset.DataTable.DataBindings)
+            foreach (BaseDataTableSource dataSource in this.m_rowset.DataTable.Sources)
                 dataSource.UpdateRowCount();
 		}
 
@@ -1035,13 +1035,13 @@ namespace App.Data
 
 		internal object GetValueByName(string strName)
 		{
-			FieldDefinition f = m_rowset.Columns.GetField(strName);
+			FieldDefinition f = m_rowset.Columns.GetColumn(strName);
 			return GetCurrentValue(f.No);
 		}
 
 		internal void SetValueByName(string strName, object value)
 		{
-			FieldDefinition f = m_rowset.Columns.GetField(strName);
+			FieldDefinition f = m_rowset.Columns.GetColumn(strName);
 			SetFieldValue(f.No, value);
 		}
 
@@ -1052,7 +1052,7 @@ namespace App.Data
 
 		internal object GetValueByNameAndVersion(string strName, DataRowVersionEnum version)
 		{
-			FieldDefinition f = m_rowset.Columns.GetField(strName);
+			FieldDefinition f = m_rowset.Columns.GetColumn(strName);
 			return GetFieldValue(f.No, true, version, true);
 		}
 

@@ -2,7 +2,7 @@ namespace App.Data {
     internal class ParentRelationNode : RelationNode {
         /// <summary>
         /// A row of the owner rowset points at a row of the referenced rowset through the integer
-        /// stored in column chq, which is that row's position in the referenced rowset's Items.
+        /// stored in column Index, which is that row's position in the referenced rowset's Items.
         /// </summary>
         internal ParentRelationNode(Rowset ownerRowset, Rowset referencedRowset, App.Data.SchemaObjects.TableView entity,
                     int rowNoOrdinal, System.Data.DataRelation referencedRelation, string refName) :
@@ -20,32 +20,32 @@ namespace App.Data {
         /// same value.
         /// </summary>
         internal override long ComputeTimestamp(int rowIndex) {
-            return dvs.ChangeStamp;
+            return ChildRowset.ChangeStamp;
         }
         /// <summary>
         /// Copies key values between the child row and the referenced row column by column, then
         /// recurses into child nodes with the referenced row as their child row.
         /// </summary>
         internal override void PropagateValues(int rowIndex, StorageRow childRow) {
-            StorageRow ownerRow = chh.GetDataRow(rowIndex);
-            SimpleTable2 referencedTable = (SimpleTable2)(object)chi;
-            int referencedIndex = (int)ownerRow[chq];
+            StorageRow ownerRow = dvr.GetDataRow(rowIndex);
+            SimpleTable2 referencedTable = (SimpleTable2)(object)ChildRowset;
+            int referencedIndex = (int)ownerRow[Index];
             DataItem referencedItem = (DataItem)referencedTable.Items[referencedIndex];
             StorageRow referencedRow = referencedItem.StorageRow;
             if (childRow != null) {
                 // The relation can point either way: when the referenced storage is the parent
                 // table, values flow from the child columns into the parent columns, otherwise the
                 // reverse.
-                bool isParentTable = chu.ParentTable == chi.Storage;
+                bool isParentTable = chu.ParentTable == ChildRowset.Storage;
                 for (int i = 0; i < chu.ParentColumns.Length; i++) {
                     System.Data.DataColumn sourceColumn = isParentTable ? chu.ChildColumns[i] : chu.ParentColumns[i];
                     System.Data.DataColumn targetColumn = isParentTable ? chu.ParentColumns[i] : chu.ChildColumns[i];
                     // A non-empty source value overwrites the target. Only when the source is
                     // empty does the target's value flow back, so a value set on either side is
                     // never lost.
-                    if (!ExpressionUtil.ckd(childRow[sourceColumn]))
+                    if (!ExpressionUtil.IsEmpty(childRow[sourceColumn]))
                         referencedRow[targetColumn] = childRow[sourceColumn];
-                    else if (!ExpressionUtil.ckd(referencedRow[targetColumn]))
+                    else if (!ExpressionUtil.IsEmpty(referencedRow[targetColumn]))
                         childRow[sourceColumn] = referencedRow[targetColumn];
                 }
             }
@@ -59,17 +59,17 @@ namespace App.Data {
         /// owner is repointed to it and the new row is dropped; otherwise the new row is committed.
         /// </summary>
         internal override void ResolveChildRow(int rowIndex, StorageRow childRow) {
-            DataItem ownerItem = (DataItem)chh.Items[rowIndex];
+            DataItem ownerItem = (DataItem)dvr.Items[rowIndex];
             StorageRow ownerRow = ownerItem.StorageRow;
-            SimpleTable2 referencedTable = (SimpleTable2)(object)chi;
-            int referencedIndex = (int)ownerRow[chq];
+            SimpleTable2 referencedTable = (SimpleTable2)(object)ChildRowset;
+            int referencedIndex = (int)ownerRow[Index];
             DataItem referencedItem = (DataItem)referencedTable.Items[referencedIndex];
             StorageRow referencedRow = referencedItem.StorageRow;
             // Rows whose add-new has already finished skip the merge and only pass the resolve
             // down to child nodes.
             if (referencedItem.IsAddNewFinished) {
                 if (childRow != null) {
-                    bool isParentTable = chu.ParentTable == chi.Storage;
+                    bool isParentTable = chu.ParentTable == ChildRowset.Storage;
                     for (int i = 0; i < chu.ParentColumns.Length; i++) {
                         if (isParentTable)
                             referencedRow[chu.ParentColumns[i]] = childRow[chu.ChildColumns[i]];
@@ -123,7 +123,7 @@ namespace App.Data {
                         // Snapshot of the owner row, used to roll back the repointing if ending
                         // the edit fails.
                         object[] savedValues = ownerRow.ItemArray;
-                        ownerRow[chq] = existingIndex;
+                        ownerRow[Index] = existingIndex;
                         bool editEnded = false;
                         bool editFailed = false;
                         // Only the top node of the chain ends the owner's pending edit; nested
@@ -153,7 +153,7 @@ namespace App.Data {
                         // At the top level any failure is reported as a data operation error on
                         // the owner row; nested nodes rethrow it unchanged.
                         if (chx() == null)
-                            throw new InvalidDataOperationException(ErrorMessages.bwq, chh.DataTable, (DataField)null, ownerItem.UserRow);
+                            throw new InvalidDataOperationException(ErrorMessages.bwq, dvr.DataTable, (DataField)null, ownerItem.UserRow);
                         throw;
                     }
                     // Removing the duplicate moves each later row down one position, so stored
@@ -165,11 +165,11 @@ namespace App.Data {
                     // Other nodes further up the chain that use the same referenced rowset store
                     // indexes into it too, so their stored index is also lowered by one.
                     for (ParentRelationNode node = chx(); node != null; node = node.chx()) {
-                        if (node.chi == chi)
-                            ownerRow[node.dvx] = (int)ownerRow[node.dvx] - 1;
+                        if (node.ChildRowset == ChildRowset)
+                            ownerRow[node.Index] = (int)ownerRow[node.Index] - 1;
                     }
                     if (valuesCopied)
-                        referencedTable.RaiseListChanged(System.ComponentModel.ListChangedType.ItemChanged, existingIndex, ChangeSource.Related, chh, (DataItem)chh.Items[rowIndex], null, this);
+                        referencedTable.RaiseListChanged(System.ComponentModel.ListChangedType.ItemChanged, existingIndex, ChangeSource.Related, dvr, (DataItem)dvr.Items[rowIndex], null, this);
                 }
                 referencedItem.EndAddNew();
             }
@@ -193,14 +193,14 @@ namespace App.Data {
             if (request.bpv == null || (request.bpx != System.ComponentModel.ListChangedType.ItemChanged && request.bpx != System.ComponentModel.ListChangedType.ItemDeleted || chx() != null)) {
                 return base.TranslateChange(request);
             }
-            CompositeTableRowset compositeRowset = (CompositeTableRowset)(object)chh;
+            CompositeTableRowset compositeRowset = (CompositeTableRowset)(object)dvr;
             CompositeTableView view = compositeRowset.View;
             ChildRelationInfo relationInfo = request.bqa == null ? null : (object)request.bqa as ChildRelationInfo;
-            ChildRelationInfo parentInfo = relationInfo == null ? null : (object)relationInfo.dvp as ChildRelationInfo;
+            ChildRelationInfo parentInfo = relationInfo == null ? null : (object)relationInfo.SourceColumn as ChildRelationInfo;
             if ((object)view == (object)request.bpy && request.bpz != null) {
                 // A notice that started in this node or its parent relation is re-raised on the
                 // same view item rather than looked up by row index.
-                if ((object)request.bqb == (object)this || parentInfo != null && (object)parentInfo.dvo == (object)chi) {
+                if ((object)request.bqb == (object)this || parentInfo != null && (object)parentInfo.dvo == (object)ChildRowset) {
                     return new ChangeRequest(view, request.bpz, ChangeSource.Related, request.bpx, request.bpy, request.bpz, request.bqa, request.bqb);
                 }
             }
@@ -212,9 +212,9 @@ namespace App.Data {
             return new ChangeRequest(view, (DataItem)view.Items[viewIndex], ChangeSource.Related, request.bpx, request.bpy, request.bpz, request.bqa, request.bqb);
         }
         internal void ReloadParentRow(Rowset rowset, int rowIndex, bool first, bool second) {
-            SimpleTable2 referencedTable = (SimpleTable2)(object)chi;
-            StorageRow ownerRow = chh.GetDataRow(rowIndex);
-            int referencedIndex = (int)ownerRow[chq];
+            SimpleTable2 referencedTable = (SimpleTable2)(object)ChildRowset;
+            StorageRow ownerRow = dvr.GetDataRow(rowIndex);
+            int referencedIndex = (int)ownerRow[Index];
             referencedTable.RemoveChild(rowset, referencedIndex, first, second);
         }
     }
@@ -233,36 +233,36 @@ namespace App.Data {
         internal override void __n5371e1a064f3cfff62decbc1(int rowIndex) {
             // An index of -1 means every owner row is refreshed.
             if (rowIndex == -1) {
-                for (int i = 0; i < chh.Items.Count; i++)
+                for (int i = 0; i < dvr.Items.Count; i++)
                     ComputeTimestamp(i);
                 return;
             }
             ComputeTimestamp(rowIndex);
         }
-        internal override int __n6adc2f054f149bf28b01bfea(int rowIndex) {
+        internal override int GetChildIndex(int rowIndex) {
             ComputeTimestamp(rowIndex);
-            return base.__n6adc2f054f149bf28b01bfea(rowIndex);
+            return base.GetChildIndex(rowIndex);
         }
         /// <summary>
         /// The stamp is the newer of this rowset's change stamp and the source node's stamp. If it
         /// equals the stored value, the cached index is still current.
         /// </summary>
         internal override long ComputeTimestamp(int rowIndex) {
-            long timestamp = dvs.ChangeStamp;
+            long timestamp = ChildRowset.ChangeStamp;
             long sourceTimestamp = chs.ComputeTimestamp(rowIndex);
             if (sourceTimestamp > timestamp)
                 timestamp = sourceTimestamp;
-            long storedTimestamp = chh.GetInt64Value(rowIndex, timestampOrdinal);
+            long storedTimestamp = dvr.GetInt64Value(rowIndex, timestampOrdinal);
             // The value -2 marks a cleared cache and never counts as a match, so cleared rows are
             // always recomputed.
             if (storedTimestamp != -2 && storedTimestamp == timestamp)
                 return timestamp;
-            StorageRow ownerRow = chh.GetDataRow(rowIndex);
-            int oldIndex = (int)ownerRow[chq];
+            StorageRow ownerRow = dvr.GetDataRow(rowIndex);
+            int oldIndex = (int)ownerRow[Index];
             int newIndex = -1;
-            int sourceIndex = chs.__n6adc2f054f149bf28b01bfea(rowIndex);
+            int sourceIndex = chs.GetChildIndex(rowIndex);
             if (sourceIndex != -1) {
-                DataItem sourceItem = (DataItem)chs.dvs.Items[sourceIndex];
+                DataItem sourceItem = (DataItem)chs.ChildRowset.Items[sourceIndex];
                 StorageRow sourceRow = sourceItem.StorageRow;
                 System.Data.DataRow[] parentRows = sourceRow.GetParentRows(chu);
                 StorageRow parentRow = null;
@@ -277,18 +277,18 @@ namespace App.Data {
                 if (parentRow != null)
                     newIndex = parentRow.StorageIndex;
             }
-            StorageRow targetRow = chh.GetDataRow(rowIndex);
-            targetRow[chq] = newIndex;
+            StorageRow targetRow = dvr.GetDataRow(rowIndex);
+            targetRow[Index] = newIndex;
             targetRow[timestampOrdinal] = timestamp;
             // While the owner row is being edited, the edit moves from the old referenced row to
             // the new one, and indexes outside the row range are skipped.
             if (newIndex != oldIndex && targetRow.HasVersion(System.Data.DataRowVersion.Proposed)) {
-                if (oldIndex >= 0 && oldIndex < chi.Storage.Rows.Count) {
-                    DataItem oldItem = (DataItem)chi.Items[oldIndex];
+                if (oldIndex >= 0 && oldIndex < ChildRowset.Storage.Rows.Count) {
+                    DataItem oldItem = (DataItem)ChildRowset.Items[oldIndex];
                     oldItem.StorageRow.EndEdit();
                 }
-                if (newIndex >= 0 && newIndex < chi.Storage.Rows.Count) {
-                    DataItem newItem = (DataItem)chi.Items[newIndex];
+                if (newIndex >= 0 && newIndex < ChildRowset.Storage.Rows.Count) {
+                    DataItem newItem = (DataItem)ChildRowset.Items[newIndex];
                     newItem.StorageRow.BeginEdit();
                 }
             }
@@ -300,18 +300,18 @@ namespace App.Data {
         /// </summary>
         internal override bool ResetKeys(DataItem item) {
             if (item != null) {
-                item.StorageRow[chq] = -1;
+                item.StorageRow[Index] = -1;
                 item.StorageRow[timestampOrdinal] = -2L;
                 return true;
             }
-            foreach (DataItem ownerItem in chh.Items) {
-                ownerItem.StorageRow[chq] = -1;
+            foreach (DataItem ownerItem in dvr.Items) {
+                ownerItem.StorageRow[Index] = -1;
                 ownerItem.StorageRow[timestampOrdinal] = -2L;
             }
-            return chh.Items.Count != 0;
+            return dvr.Items.Count != 0;
         }
         internal override void ResetRowKeys(StorageRow row) {
-            row[chq] = -1;
+            row[Index] = -1;
             row[timestampOrdinal] = -2L;
         }
         internal override void PropagateValues(int rowIndex, StorageRow childRow) {

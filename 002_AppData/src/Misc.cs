@@ -165,6 +165,7 @@ namespace App.Data {
     }
 }
 namespace App.Data {
+    internal delegate void NameConflictHandler(object sender, NameConflictEventArgs e);
     internal class NameGenerator {
         private NameConflictHandler nameConflict;
         private object currentUserData;

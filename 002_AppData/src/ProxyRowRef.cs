@@ -1,5 +1,5 @@
 using App.Data;
-using C1.Data.SchemaObjects;
+using App.Data.SchemaObjects;
 
 namespace App.Data
 {

@@ -1,7 +1,7 @@
 using System.Collections;
 
 using App.Data;
-using C1.Data.SchemaObjects;
+using App.Data.SchemaObjects;
 
 namespace App.Data
 {

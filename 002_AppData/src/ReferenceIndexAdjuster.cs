@@ -24,7 +24,7 @@ namespace App.Data
 			this.source = source;
 
 			//allocate enough memory for locating
-			Rowset parent = rowsetRef.dvs;
+			Rowset parent = rowsetRef.ChildRowset;
 			Rowset referencing = rowsetRef.dvr;
 			int parentItemCount = parent.Items.Count;
 			int referencingItemCount = referencing.Items.Count;
@@ -38,7 +38,7 @@ namespace App.Data
 			for(int i = 0; i < referencingItemCount; i++)
 			{
 				//get the target member that this item refers to
-				int refNum = (int)referencing.GetDataRow(i)[rowsetRef.dvx];
+				int refNum = (int)referencing.GetDataRow(i)[rowsetRef.Index];
 				
 				// Values outside the parent range, such as -1 for a cleared link, are left out.
 				if(refNum >= 0 && refNum < parentItemCount)
@@ -118,16 +118,16 @@ namespace App.Data
 						{
 							RowEventSink sink = reference.dvr.Session.GetCurrentThreadContext();
 							// The thread's event sink brackets the delete; the finally block
-							// always runs T6 after a T5.
+							// always runs Resume after a Suspend.
 							if(sink != null) {
-								sink.T5(reference.dvr);
+								sink.Suspend(reference.dvr);
 							}
 							try {
 								childRow.Delete();
 							}
 							finally {
 								if(sink != null) {
-									sink.T6();
+									sink.Resume();
 								}
 							}
 							rowsDeleted = true;
@@ -139,7 +139,7 @@ namespace App.Data
 							bool editing = childRow.HasVersion(DataRowVersion.Proposed);
 							if(editing)
 								childRow.EndEdit();
-							childRow[reference.dvx] = isRemoved ? -1 : (int)childRow[reference.dvx] - removed - 1;
+							childRow[reference.Index] = isRemoved ? -1 : (int)childRow[reference.Index] - removed - 1;
 							if(editing)
 								childRow.BeginEdit();
 						}

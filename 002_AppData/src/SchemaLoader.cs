@@ -288,7 +288,7 @@ namespace App.Data
 								virtuals.Add(compositeView,cGen);
 								if(diagSession.CachedDataManager != null)
 								{
-									ParentRelationNode ep = compositeView.CompositeTable.GetRootNode();
+									ParentRelationNode ep = compositeView.CompositeTable.RootRelation;
 									if(ep != null)
 									{
 										// Root entities marked as fake are recorded and stored
@@ -843,7 +843,7 @@ namespace App.Data
 			treg.m_parent = null;
 			SimpleTable2 dtParent = diagSession.GetDataTable((SimpleTable) start.Table) as SimpleTable2;
 			string relName0 = ErrorMessages.CompositeRelationPrefix + relIndex.ToString(System.Globalization.CultureInfo.InvariantCulture) + node.Name;
-			treg.m_tableViewGenerator = vdt.CompositeTable.AddTableView(dtParent,null,start,null,relName0);
+			treg.m_tableViewGenerator = vdt.CompositeTable.CreateRootRelation(dtParent,null,start,null,relName0);
 			treg.m_rel = null;
 
 			// Pass 0 attaches many-to-one children through reversed relations and pass 1 attaches
@@ -886,9 +886,9 @@ namespace App.Data
 											+ (++relIndex).ToString(System.Globalization.CultureInfo.InvariantCulture) 
 											+ node.Name;
 										if(pc == 0)
-											tpVector.m_tableViewGenerator = vdt.CompositeTable.AddTableViewReversed(dtParent,tp.m_tableViewGenerator,view,relRel,relName);
+											tpVector.m_tableViewGenerator = vdt.CompositeTable.CreateDualRelation(dtParent,tp.m_tableViewGenerator,view,relRel,relName);
 										else
-											tpVector.m_tableViewGenerator = vdt.CompositeTable.AddTableView(dtParent,tp.m_tableViewGenerator,view,relRel,relName);
+											tpVector.m_tableViewGenerator = vdt.CompositeTable.CreateRootRelation(dtParent,tp.m_tableViewGenerator,view,relRel,relName);
 										done = true;
 									}
 								}
@@ -919,11 +919,11 @@ namespace App.Data
 					CompositeRow provider = ctm.FindConnectionTableView(cTableField.TableViewField.TableView);
 					// A field whose view is not in the tree is added with no provider.
 					ChildRelation tmItem = provider == null?null:provider.m_tableViewGenerator;
-					vdt.CompositeTable.AddTableField(cTableField,tblColumn,tmItem);
+					vdt.CompositeTable.CreateViewField(cTableField,tblColumn,tmItem);
 				}
 				else
 				{
-					vdt.CompositeTable.AddStaticTableField(cTableField);
+					vdt.CompositeTable.CreateField(cTableField);
 				}
 			}
 
@@ -935,7 +935,7 @@ namespace App.Data
 					FieldDefinition column = null;
 					foreach(FieldDefinition c in vdt.CompositeTable.Columns)
 					{
-						if(c.m_columnMapping == tvField.TableField)
+						if(c.SchemaField == tvField.TableField)
 						{
 							column = c;
 							break;
@@ -980,7 +980,7 @@ namespace App.Data
 			tview.CollectRequired(all,true);
 			foreach(ChildRelation rel in all)
 			{
-				Rowset child = rel.ChildTable;
+				Rowset child = rel.ChildRowset;
 				if(!child.ReadOnly)
 					throw new SchemaException(ErrorMessages.RelationBeforeGenerate,tview.Entity.Name,tview.Entity.GetType());
 			}

@@ -26,14 +26,14 @@ namespace App.Data
 	internal FieldDefinition AddViewField(TableViewField te)
 	{
 	  FieldDefinition field = new ColumnField(te, AddRefColumn(te.Name, te.Type));
-	  Columns.Add(field);
+	  Columns.AddColumn(field);
 	  return field;
 	}
 
 	internal ChildRelationInfo AddRelatedField(TableViewField vf, ColumnField egObj)
 	{
 	  ChildRelationInfo field = new ChildRelationInfo(vf, m_viewExtension, egObj.No);
-	  Columns.Add(field);
+	  Columns.AddColumn(field);
 	  return field;
 	}
 
@@ -93,7 +93,7 @@ namespace App.Data
         FieldDefinition[] pks = m_viewExtension.SimpleEntity.ColumnArray;
 		if (pks==null)
 			return;
-		ChildRelationInfo[] vPks = columns.FindSuperfields(pks, null);
+		ChildRelationInfo[] vPks = columns.FindLookups(pks, null);
 
 		// The view must carry one field for each key field of the table; a missing one fails,
 		// unless the table has no key fields.
@@ -121,8 +121,8 @@ namespace App.Data
 	{
 		DataItemHandle handle = p as DataItemHandle;
 		FieldChangeEvent fieldEvent = p as FieldChangeEvent;
-	  	DataItem owner = (handle == null ? null : handle.Owner);
-		int changed = (fieldEvent == null ? -1 : fieldEvent.FieldIndex);
+	  	DataItem owner = (handle == null ? null : handle.Item);
+		int changed = (fieldEvent == null ? -1 : fieldEvent.Index);
 	  	FieldDefinition fobj = (changed == -1 ? null : columns[changed]);
 
         // Looks up the table item behind this view item so the change can be applied to both.
@@ -132,18 +132,18 @@ namespace App.Data
         // cause no table-side field change.
         if (fobj != null && fobj is ChildRelationInfo)
         {
-            superChanged = ((ChildRelationInfo)fobj).Field.No;
+            superChanged = ((ChildRelationInfo)fobj).SourceColumn.No;
         }
 
 		// Phase order is prepare view then table, check view, perform table then view; a change
 		// with no field index also goes to the table.
-		p.StitchObtainValues(this, owner, changed, ActionPhase.Prepare, true, false);
+		p.Propagate(this, owner, changed, ActionPhase.Prepare, true, false);
 		if (superChanged != -1 || changed == -1)
-            p.StitchObtainValues(m_viewExtension.SimpleEntity, superOwner, superChanged, ActionPhase.Prepare, true, false);			
-         p.StitchObtainValues(this, owner, changed, ActionPhase.Check, true, false);
+            p.Propagate(m_viewExtension.SimpleEntity, superOwner, superChanged, ActionPhase.Prepare, true, false);			
+         p.Propagate(this, owner, changed, ActionPhase.Check, true, false);
          if (superChanged != -1 || changed == -1)
-             p.StitchObtainValues(m_viewExtension.SimpleEntity, superOwner, superChanged, ActionPhase.Perform, true, false);
-         p.StitchObtainValues(this, owner, changed, ActionPhase.Perform, true, false);
+             p.Propagate(m_viewExtension.SimpleEntity, superOwner, superChanged, ActionPhase.Perform, true, false);
+         p.Propagate(this, owner, changed, ActionPhase.Perform, true, false);
 	}
 
     internal ViewLink ViewLink

@@ -124,7 +124,7 @@ namespace App.Data
 		internal FieldDefinition AddField(TableField te)
 		{
 		  ColumnField field = new ColumnField(te, Columns.Count);
-		  Columns.Add(field);
+		  Columns.AddColumn(field);
 		  AddRefColumn(field.Name, field.DataType);
 		  return field;
 		}

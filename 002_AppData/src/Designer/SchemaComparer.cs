@@ -4,7 +4,6 @@ using System.Windows.Forms;
 using System.ComponentModel;
 
 using C1.Util;
-using App.Data.DataProviders;
 using App.Data.SchemaObjects;
 using C1.Util.Localization;
 using System.Globalization;

@@ -2,7 +2,6 @@ using System;
 using System.IO;
 using System.Xml.Serialization;
 using C1.Util.Localization;
-using Ss = C1.Util.Localization.Strings;
 using C1.Util.Xml.Serialization;
 using App.Data.SchemaObjects;
 

@@ -5,13 +5,9 @@ using System.Xml.Serialization;
 using System.Data.Common;
 using System.Resources;
 using C1.Util;
-using C1.Util.Data;
 using C1.Util.Xml;
-using C1.Util.Misc;
 using App.Data;
-using C1.Drawing;
 using C1.Util.Localization;
-using Ss = C1.Util.Localization.Strings;
 
 namespace App.Data.SchemaObjects
 {

@@ -7,11 +7,8 @@ using System.Xml.Serialization;
 using System.Data;
 
 using C1.Util.Localization;
-using Ss = C1.Util.Localization.Strings;
-using C1.Util.Misc;
 using C1.Util.Xml.Serialization;
 using C1.Util.Xml;
-using C1.Util.Data;
 
 namespace App.Data.SchemaObjects
 {

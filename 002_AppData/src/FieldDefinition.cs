@@ -1,0 +1,183 @@
+using System;
+using System.Collections;
+using App.Data.SchemaObjects;
+
+namespace App.Data
+{
+	/// <summary>
+	/// A column of a rowset: where its value is stored and how it is read and written.
+	/// Columns attach to their rowset when added to its ColumnCollection.
+	/// </summary>
+	internal abstract class FieldDefinition
+	{
+		protected Field schemaField;
+		protected Rowset rowset;
+		protected int no = -1;
+		private DataField field;
+
+		protected FieldDefinition(Field schemaField)
+		{
+			this.schemaField = schemaField;
+		}
+
+		/// <summary>The schema field this column is made from.</summary>
+		internal Field SchemaField
+		{
+			get { return schemaField; }
+		}
+
+		/// <summary>The position of the column in its rowset.</summary>
+		internal int No
+		{
+			get { return no; }
+		}
+
+		/// <summary>The rowset the column is attached to.</summary>
+		internal Rowset duy
+		{
+			get { return rowset; }
+		}
+
+		/// <summary>The public face of the column in its C1DataTable.</summary>
+		internal DataField Field
+		{
+			get
+			{
+				if (field == null)
+					field = new DataField(this);
+				return field;
+			}
+		}
+
+		internal virtual string Name
+		{
+			get { return schemaField.Name; }
+		}
+
+		internal virtual Type DataType
+		{
+			get { return schemaField.Type; }
+		}
+
+		internal virtual bool ReadOnly
+		{
+			get { return schemaField.ReadOnly; }
+		}
+
+		internal virtual bool AllowDBNull
+		{
+			get { throw new NotImplementedException(); }
+		}
+
+		internal virtual bool AllowNull
+		{
+			get { throw new NotImplementedException(); }
+		}
+
+		internal virtual void Attach(Rowset rowset, int no)
+		{
+			this.rowset = rowset;
+			this.no = no;
+		}
+
+		internal virtual void EnsureCache() {}
+
+		internal virtual void VerifyCache() {}
+
+		internal virtual void SetPosition(int position) {}
+
+		internal virtual object InternalGet(DataItem item, bool callListeners, DataRowVersionEnum version, bool onlyAttachedItems, bool convert)
+		{
+			throw new NotImplementedException();
+		}
+
+		internal virtual object GetValue(int rowIndex)
+		{
+			throw new NotImplementedException();
+		}
+
+		internal virtual void SetValue(DataItem item, object value)
+		{
+			throw new NotImplementedException();
+		}
+
+		internal virtual string GetError(DataItem item)
+		{
+			throw new NotImplementedException();
+		}
+	}
+
+	/// <summary>
+	/// A column stored in a column of the rowset's storage table.
+	/// </summary>
+	internal class ColumnField : FieldDefinition
+	{
+		internal int m_ordinal;
+		private ArrayList boundViews;
+
+		internal ColumnField(Field schemaField, int storageColumn) : base(schemaField)
+		{
+			m_ordinal = storageColumn;
+		}
+
+		/// <summary>The ordinal of the storage column that holds the values.</summary>
+		internal int StorageColumn
+		{
+			get { return m_ordinal; }
+		}
+
+		internal string ColumnName
+		{
+			get { return rowset.Storage.Columns[m_ordinal].ColumnName; }
+		}
+
+		internal bool IsUnique
+		{
+			get { return schemaField.Unique; }
+		}
+
+		/// <summary>The views that show rows of this column's rowset; null while there are none.</summary>
+		internal ArrayList BoundViews
+		{
+			get { return boundViews; }
+		}
+	}
+
+	/// <summary>
+	/// A column whose values are those of a column of another rowset, reached through a link.
+	/// </summary>
+	internal class ChildRelationInfo : FieldDefinition
+	{
+		private ChildRelation link;
+		private int sourceNo;
+
+		internal ChildRelationInfo(Field schemaField, ChildRelation link, int sourceNo) : base(schemaField)
+		{
+			this.link = link;
+			this.sourceNo = sourceNo;
+		}
+
+		internal ChildRelation Link
+		{
+			get { return link; }
+		}
+
+		/// <summary>The rowset that holds the values.</summary>
+		internal Rowset dvo
+		{
+			get { return link.ChildRowset; }
+		}
+
+		/// <summary>The column of the rowset <see cref="dvo"/> that holds the values.</summary>
+		internal FieldDefinition SourceColumn
+		{
+			get { return dvo.Columns[sourceNo]; }
+		}
+
+		/// <summary>The index in <see cref="dvo"/> of the row behind the given row of this rowset.</summary>
+		internal int chb(int rowIndex)
+		{
+			return link.GetChildIndex(rowIndex);
+		}
+	}
+}

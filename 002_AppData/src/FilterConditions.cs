@@ -1,0 +1,100 @@
+using System;
+using System.Collections;
+using App.Data.SchemaObjects;
+
+namespace App.Data
+{
+	/// <summary>
+	/// The filter conditions a data set is filled with, one per table view at most.
+	/// </summary>
+	public class FilterConditions : CollectionBase
+	{
+		public FilterCondition this[int index]
+		{
+			get { return (FilterCondition)List[index]; }
+		}
+
+		public int Add(FilterCondition condition)
+		{
+			return List.Add(condition);
+		}
+	}
+
+	/// <summary>
+	/// A filter condition on the rows of a table view.
+	/// </summary>
+	public class FilterCondition
+	{
+		private TableView tableView;
+		private string criteria = "";
+		private bool isCustom;
+		private bool criteriaApplyDirectly;
+
+		public FilterCondition() {}
+
+		public FilterCondition(TableView tableView, string criteria)
+		{
+			this.tableView = tableView;
+			this.criteria = criteria;
+		}
+
+		/// <summary>The table view the condition filters; null for a custom condition.</summary>
+		public TableView TableView
+		{
+			get { return tableView; }
+			set { tableView = value; }
+		}
+
+		/// <summary>The condition on the rows, in the syntax of a WHERE clause.</summary>
+		public string Criteria
+		{
+			get { return criteria; }
+			set { criteria = value == null ? "" : value; }
+		}
+
+		public bool HasCriteria
+		{
+			get { return criteria.Trim().Length != 0; }
+		}
+
+		/// <summary>Whether the condition is handled by the application rather than by the SELECT.</summary>
+		public bool IsCustom
+		{
+			get { return isCustom; }
+			set { isCustom = value; }
+		}
+
+		/// <summary>Whether the criteria go into the SELECT as they are written.</summary>
+		public bool CriteriaApplyDirectly
+		{
+			get { return criteriaApplyDirectly; }
+			set { criteriaApplyDirectly = value; }
+		}
+	}
+
+	/// <summary>
+	/// What a virtual-mode fetch asks for: the table view and the sort of its rows.
+	/// </summary>
+	internal class VirtualFetchInfo
+	{
+		private string tableViewName;
+		private string sort;
+
+		internal VirtualFetchInfo(string tableViewName, string sort)
+		{
+			this.tableViewName = tableViewName;
+			this.sort = sort;
+		}
+
+		internal string TableViewName
+		{
+			get { return tableViewName; }
+		}
+
+		internal string Sort
+		{
+			get { return sort; }
+			set { sort = value; }
+		}
+	}
+}

@@ -1,0 +1,118 @@
+using System;
+using System.Collections;
+using System.ComponentModel;
+
+namespace App.Data
+{
+	/// <summary>
+	/// The bindable list of a rowset's data items: what IListSource.GetList hands to bound
+	/// controls. Change notices of the rowset are raised through NotifyListChanged.
+	/// </summary>
+	internal class ItemList : IBindingList, ITypedList
+	{
+		private Rowset rowset;
+		private ArrayList list = new ArrayList();
+		private ListChangedEventHandler listChanged;
+
+		internal ItemList(Rowset rowset)
+		{
+			this.rowset = rowset;
+		}
+
+		public event ListChangedEventHandler ListChanged
+		{
+			add { listChanged += value; }
+			remove { listChanged -= value; }
+		}
+
+		public object this[int index]
+		{
+			get { return list[index]; }
+			set { list[index] = value; }
+		}
+
+		public int Count
+		{
+			get { return list.Count; }
+		}
+
+		public int Add(object value)
+		{
+			return list.Add(value);
+		}
+
+		public void Clear()
+		{
+			list.Clear();
+		}
+
+		public int IndexOf(object value)
+		{
+			return list.IndexOf(value);
+		}
+
+		public void RemoveAt(int index)
+		{
+			list.RemoveAt(index);
+		}
+
+		/// <summary>
+		/// Removes the item at the index without a notice; the rowset raises its own.
+		/// </summary>
+		internal void VS(int index)
+		{
+			list.RemoveAt(index);
+		}
+
+		/// <summary>
+		/// Tells bound controls that the whole list has changed.
+		/// </summary>
+		internal void Reset()
+		{
+			NotifyListChanged(ChangeSource.None, ListChangedType.Reset, -1);
+		}
+
+		internal void NotifyListChanged(ChangeSource source, ListChangedType type, int index)
+		{
+			ListChangedEventArgs args = new ListChangedEventArgs(type, index);
+			if (listChanged != null && rowset.ShouldRaise(args))
+				listChanged(this, args);
+		}
+
+		public PropertyDescriptorCollection GetItemProperties(PropertyDescriptor[] listAccessors)
+		{
+			throw new NotImplementedException();
+		}
+
+		public string GetListName(PropertyDescriptor[] listAccessors)
+		{
+			return rowset.TableName;
+		}
+
+		public bool Contains(object value) { return list.Contains(value); }
+		public void Insert(int index, object value) { list.Insert(index, value); }
+		public void Remove(object value) { list.Remove(value); }
+		public bool IsFixedSize { get { return false; } }
+		public bool IsReadOnly { get { return false; } }
+		public void CopyTo(Array array, int index) { list.CopyTo(array, index); }
+		public bool IsSynchronized { get { return false; } }
+		public object SyncRoot { get { return list.SyncRoot; } }
+		public IEnumerator GetEnumerator() { return list.GetEnumerator(); }
+
+		public object AddNew() { throw new NotImplementedException(); }
+		public bool AllowEdit { get { return true; } }
+		public bool AllowNew { get { return true; } }
+		public bool AllowRemove { get { return true; } }
+		public bool SupportsChangeNotification { get { return true; } }
+		public bool SupportsSearching { get { return false; } }
+		public bool SupportsSorting { get { return false; } }
+		public bool IsSorted { get { return false; } }
+		public PropertyDescriptor SortProperty { get { return null; } }
+		public ListSortDirection SortDirection { get { return ListSortDirection.Ascending; } }
+		public void AddIndex(PropertyDescriptor property) {}
+		public void RemoveIndex(PropertyDescriptor property) {}
+		public void ApplySort(PropertyDescriptor property, ListSortDirection direction) { throw new NotSupportedException(); }
+		public void RemoveSort() { throw new NotSupportedException(); }
+		public int Find(PropertyDescriptor property, object key) { throw new NotSupportedException(); }
+	}
+}

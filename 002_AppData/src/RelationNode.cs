@@ -1,0 +1,131 @@
+using System;
+using System.Collections;
+
+namespace App.Data
+{
+	/// <summary>
+	/// One node of the relation tree of a composite rowset: the owner rowset dvr stores in its
+	/// column Index the position of its row in ChildRowset, the two being joined by the
+	/// DataRelation chu. Child nodes (cht) join further tables to ChildRowset.
+	/// </summary>
+	internal class RelationNode : RowsetReference
+	{
+		/// <summary>The relation between the storage tables of the owner and of ChildRowset.</summary>
+		internal System.Data.DataRelation chu;
+		/// <summary>The child nodes.</summary>
+		internal ArrayList cht = new ArrayList();
+		/// <summary>The node whose referenced rows this node starts from.</summary>
+		internal RelationNode chs;
+		/// <summary>The name of the relation.</summary>
+		internal string dvt;
+		/// <summary>Whether new rows may be added to ChildRowset through this node.</summary>
+		internal bool dvv = true;
+		protected App.Data.SchemaObjects.TableView entity;
+		private ParentRelationNode parentNode;
+
+		internal RelationNode(Rowset ownerRowset, Rowset referencedRowset, App.Data.SchemaObjects.TableView entity,
+			int rowNoOrdinal, System.Data.DataRelation referencedRelation)
+			: base(ownerRowset, referencedRowset, rowNoOrdinal)
+		{
+			this.entity = entity;
+			chu = referencedRelation;
+		}
+
+		/// <summary>Adds a child node.</summary>
+		internal void chv(RelationNode node)
+		{
+			cht.Add(node);
+			node.chs = this;
+			node.parentNode = this as ParentRelationNode ?? parentNode;
+		}
+
+		/// <summary>The child node at the index.</summary>
+		internal RelationNode chz(int index)
+		{
+			return (RelationNode)cht[index];
+		}
+
+		/// <summary>The number of child nodes.</summary>
+		internal int dwa
+		{
+			get { return cht.Count; }
+		}
+
+		/// <summary>The next parent node up the chain, or null at the head.</summary>
+		internal ParentRelationNode chx()
+		{
+			return parentNode;
+		}
+
+		/// <summary>The node of this subtree that references the rowset, or null.</summary>
+		internal RelationNode chw(Rowset rowset)
+		{
+			if (ChildRowset == rowset)
+				return this;
+			foreach (RelationNode child in cht)
+			{
+				RelationNode found = child.chw(rowset);
+				if (found != null)
+					return found;
+			}
+			return null;
+		}
+
+		/// <summary>The referenced item of the owner's row, or null.</summary>
+		internal DataItem chm(int rowIndex)
+		{
+			return FindSlaveItem(rowIndex);
+		}
+
+		/// <summary>The name of the table view this node joins.</summary>
+		internal string EntityName
+		{
+			get { return entity == null ? null : entity.Name; }
+		}
+
+		/// <summary>Whether the node stands for no table view of its own.</summary>
+		internal bool IsFakeEntity
+		{
+			get { return entity == null; }
+		}
+
+		/// <summary>Collects the owner rows whose chain leads to the given row of ChildRowset.</summary>
+		internal void __n00f0c31c59c96600c5f26bf8(ArrayList candidates, int tableIndex)
+		{
+			throw new NotImplementedException();
+		}
+
+		/// <summary>The index in the composite view of the given owner row, or -1.</summary>
+		internal int __n7b4e2c4953969294d33eb9cd(int rowIndex)
+		{
+			throw new NotImplementedException();
+		}
+
+		internal virtual long ComputeTimestamp(int rowIndex)
+		{
+			throw new NotImplementedException();
+		}
+
+		internal virtual void PropagateValues(int rowIndex, StorageRow childRow)
+		{
+			throw new NotImplementedException();
+		}
+
+		internal virtual void ResolveChildRow(int rowIndex, StorageRow childRow)
+		{
+			throw new NotImplementedException();
+		}
+	}
+
+	/// <summary>
+	/// The root node of a composite view's relation tree: the view's rows map one to one to
+	/// the rows of the composite rowset.
+	/// </summary>
+	internal class ViewRootNode : RelationNode
+	{
+		internal ViewRootNode(Rowset ownerRowset, Rowset referencedRowset, App.Data.SchemaObjects.TableView entity)
+			: base(ownerRowset, referencedRowset, entity, -1, null)
+		{
+		}
+	}
+}

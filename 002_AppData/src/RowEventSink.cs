@@ -1,0 +1,82 @@
+using System;
+using System.Collections;
+using System.ComponentModel;
+using System.Threading;
+
+namespace App.Data
+{
+	/// <summary>
+	/// The event state of one thread inside a rowset session: the list change notices queued
+	/// while a change runs, the rowsets whose notices are held back, the thread's action flags
+	/// (dqf) and the undo entries of its current change (dqe).
+	/// </summary>
+	internal class RowEventSink
+	{
+		/// <summary>The thread this sink belongs to.</summary>
+		internal Thread dqc = Thread.CurrentThread;
+		/// <summary>The undo entries recorded by the thread's current change, or null.</summary>
+		internal UndoLog dqe;
+		/// <summary>The action flags of the thread.</summary>
+		internal ActionFlags dqf = ActionFlags.None;
+		private Queue queue = new Queue();
+		private Stack suspended = new Stack();
+
+		/// <summary>The list change notices (ChangeRequest) waiting to be raised.</summary>
+		internal Queue Queue
+		{
+			get { return queue; }
+		}
+
+		/// <summary>Holds back the notices of the rowset until the matching Resume.</summary>
+		internal void Suspend(Rowset rowset)
+		{
+			suspended.Push(rowset);
+		}
+
+		internal void Resume()
+		{
+			suspended.Pop();
+		}
+
+		/// <summary>Ends the hold taken for the rowset a removal came from.</summary>
+		internal void ResumeFor(Rowset source)
+		{
+			throw new NotImplementedException();
+		}
+
+		/// <summary>Records that a row of the rowset was deleted while the thread's change runs.</summary>
+		internal void NotifyRowDeleted(Rowset rowset)
+		{
+			throw new NotImplementedException();
+		}
+	}
+
+	/// <summary>
+	/// A list change notice waiting in a RowEventSink: raised on rowset bpu for item bpv, coming
+	/// from source bpw, of type bpx, caused in rowset bpy on item bpz, field bqa, through link bqb.
+	/// </summary>
+	internal class ChangeRequest
+	{
+		internal Rowset bpu;
+		internal DataItem bpv;
+		internal ChangeSource bpw;
+		internal ListChangedType bpx;
+		internal Rowset bpy;
+		internal DataItem bpz;
+		internal FieldDefinition bqa;
+		internal ChildRelation bqb;
+
+		internal ChangeRequest(Rowset rowset, DataItem item, ChangeSource source, ListChangedType type,
+			Rowset originRowset, DataItem originItem, FieldDefinition field, ChildRelation relation)
+		{
+			bpu = rowset;
+			bpv = item;
+			bpw = source;
+			bpx = type;
+			bpy = originRowset;
+			bpz = originItem;
+			bqa = field;
+			bqb = relation;
+		}
+	}
+}
