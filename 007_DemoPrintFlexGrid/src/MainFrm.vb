@@ -64,7 +64,7 @@ Partial Public Class MainFrm
         pp.Dispose()
     End Sub
 
-    Private Sub doc_NewPageStarted(ByVal sender As C1.C1PrintDocument.C1PrintDocument, ByVal e As C1.C1PrintDocument.NewPageStartedEventArgs)
+    Private Sub doc_NewPageStarted(ByVal sender As C1.C1PrintDocument.C1PrintDocument, ByVal e As C1.C1PrintDocument.NewPageStartedEventArgs) Handles doc.NewPageStarted
         Dim headerBackStyle As Object = New C1DocStyle(doc)
         headerBackStyle.ShapeLine = New LineDef(Color.LimeGreen, 1)
         headerBackStyle.ShapeFillColor = Color.Honeydew

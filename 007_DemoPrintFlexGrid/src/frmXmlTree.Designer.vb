@@ -20,4 +20,82 @@ Partial Class frmXmlTree
     Friend WithEvents fg As C1.Win.C1FlexGrid.C1FlexGrid
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents btnLoad As System.Windows.Forms.Button
+
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.Panel1 = New System.Windows.Forms.Panel
+        Me.Label1 = New System.Windows.Forms.Label
+        Me.btnLoad = New System.Windows.Forms.Button
+        Me.Button1 = New System.Windows.Forms.Button
+        Me.Button2 = New System.Windows.Forms.Button
+        Me.fg = New C1.Win.C1FlexGrid.C1FlexGrid
+        CType(Me.fg, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.Panel1.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'Panel1
+        '
+        Me.Panel1.Controls.Add(Me.Label1)
+        Me.Panel1.Controls.Add(Me.btnLoad)
+        Me.Panel1.Controls.Add(Me.Button1)
+        Me.Panel1.Controls.Add(Me.Button2)
+        Me.Panel1.Dock = System.Windows.Forms.DockStyle.Top
+        Me.Panel1.Location = New System.Drawing.Point(0, 0)
+        Me.Panel1.Name = "Panel1"
+        Me.Panel1.Size = New System.Drawing.Size(600, 40)
+        Me.Panel1.TabIndex = 0
+        '
+        'Label1
+        '
+        Me.Label1.Location = New System.Drawing.Point(16, 12)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(168, 16)
+        Me.Label1.TabIndex = 0
+        Me.Label1.Text = "XML file as a tree:"
+        '
+        'btnLoad
+        '
+        Me.btnLoad.Location = New System.Drawing.Point(192, 8)
+        Me.btnLoad.Name = "btnLoad"
+        Me.btnLoad.Size = New System.Drawing.Size(128, 23)
+        Me.btnLoad.TabIndex = 1
+        Me.btnLoad.Text = "Load XML"
+        '
+        'Button1
+        '
+        Me.Button1.Enabled = False
+        Me.Button1.Location = New System.Drawing.Point(328, 8)
+        Me.Button1.Name = "Button1"
+        Me.Button1.Size = New System.Drawing.Size(128, 23)
+        Me.Button1.TabIndex = 2
+        Me.Button1.Text = "Print...."
+        '
+        'Button2
+        '
+        Me.Button2.Enabled = False
+        Me.Button2.Location = New System.Drawing.Point(464, 8)
+        Me.Button2.Name = "Button2"
+        Me.Button2.Size = New System.Drawing.Size(128, 23)
+        Me.Button2.TabIndex = 3
+        Me.Button2.Text = "Preview"
+        '
+        'fg
+        '
+        Me.fg.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.fg.Name = "fg"
+        Me.fg.TabIndex = 4
+        '
+        'frmXmlTree
+        '
+        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        Me.ClientSize = New System.Drawing.Size(600, 300)
+        Me.Controls.Add(Me.fg)
+        Me.Controls.Add(Me.Panel1)
+        Me.Name = "frmXmlTree"
+        Me.Text = "XML tree"
+        CType(Me.fg, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.Panel1.ResumeLayout(False)
+        Me.ResumeLayout(False)
+
+    End Sub
 End Class

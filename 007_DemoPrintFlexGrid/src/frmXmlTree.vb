@@ -95,12 +95,12 @@ Partial Public Class frmXmlTree
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLoad.Click
         ' load a sample xml file.
         Dim s As String = Application.ExecutablePath
-        ' The executable path must contain "\bin". If it does not, IndexOf returns -1 and
+        ' The executable path must contain a bin folder. If it does not, IndexOf returns -1 and
         ' Substring throws, so Test.xml is read from the folder above bin.
-        s = s.Substring(0, s.IndexOf("\bin"))
+        s = s.Substring(0, s.IndexOf(IO.Path.DirectorySeparatorChar & "bin"))
         Dim doc As System.Xml.XmlDocument = New System.Xml.XmlDocument
         doc.XmlResolver = Nothing
-        doc.Load(s & "\Test.xml")
+        doc.Load(IO.Path.Combine(s, "Test.xml"))
         ' Repainting is held off while rows are added one at a time.
         fg.Redraw = False
         ' Keeping only the fixed header row clears the previous load, so loading again replaces
