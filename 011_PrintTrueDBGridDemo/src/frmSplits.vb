@@ -60,8 +60,8 @@ Partial Public Class frmSplits
     End Sub
 
     ''' <summary>
-    ''' Loads the grid's print settings into the controls. Each enum value is assigned directly as
-    ''' the combo index.
+    ''' Loads the grid's print settings into the controls. PageBreak and FillAreaWidth become combo
+    ''' indexes through the same mapping that GetPrintOpt reads them back with.
     ''' </summary>
     Private Sub SetPrintOpt()
 		With C1TrueDBGrid1.PrintInfo
@@ -69,8 +69,8 @@ Partial Public Class frmSplits
          chkColHeader.Checked = .RepeatColumnHeaders
          chkGridHeader.Checked = .RepeatGridHeader
          chkSplitHeader.Checked = .RepeatSplitHeaders
-         cmbBreak.SelectedIndex = .PageBreak
-         cmbLast.SelectedIndex = .FillAreaWidth
+         cmbBreak.SelectedIndex = Array.IndexOf(New Integer() {0, 2, 3}, CInt(.PageBreak))
+         cmbLast.SelectedIndex = Array.IndexOf(New Integer() {0, 2, 1}, CInt(.FillAreaWidth))
          cmbVarRow.SelectedIndex = .VarRowHeight
          cmbWrap.SelectedIndex = .WrapText
          ' NumericUpDown throws if MaxRowHeight lies outside its Minimum and Maximum.
