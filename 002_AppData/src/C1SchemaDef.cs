@@ -26,6 +26,49 @@ namespace App.Data
 			get { return owner; }
 		}
 
+		/// <summary>Called before the changes of a data set are written to the database; a status other than Continue stops the update.</summary>
+		protected virtual DataSetEventStatusEnum OnBeforeUpdate(string diagramName, DiagramSession diagramSession)
+		{
+			return DataSetEventStatusEnum.Continue;
+		}
+
+		/// <summary>Called after the changes of a data set were written (or failed with errors).</summary>
+		protected virtual DataSetEventStatusEnum OnAfterUpdate(string diagramName, DiagramSession diagramSession,
+			DataSetEventStatusEnum status, Exception errors)
+		{
+			return status;
+		}
+
+		/// <summary>Called before a row is written; the commands may be replaced.</summary>
+		protected virtual RowEventStatusEnum OnBeforeUpdateRow(DiagramSession diagramSession, string diagramName, C1DataRow row,
+			ref object insertCommand, ref object deleteCommand, ref object updateCommand, ref object selectCommand)
+		{
+			return RowEventStatusEnum.Continue;
+		}
+
+		/// <summary>Called after a row was written (or failed with errors).</summary>
+		protected virtual RowEventStatusEnum OnAfterUpdateRow(DiagramSession diagramSession, string diagramName, C1DataRow row,
+			RowEventStatusEnum status, ref Exception errors, ref SqlResultStatusEnum sqlStatus,
+			object insertCommand, object deleteCommand, object updateCommand, object selectCommand)
+		{
+			return status;
+		}
+
+		/// <summary>Called before the SELECT of a table view is made; the command and SQL may be replaced.</summary>
+		protected virtual DataSetEventStatusEnum OnBeforeGenerateSql(TableView diagEntity, FilterConditions filter,
+			DataSetEventStatusEnum status, ref object command, ref string sql)
+		{
+			return status;
+		}
+
+		/// <summary>Called after the SELECT of a table view was made from its clauses.</summary>
+		protected virtual DataSetEventStatusEnum OnAfterGenerateSql(TableView diagEntity, FilterConditions filter,
+			DataSetEventStatusEnum status, ref object command, ref string sql, string clauseFields,
+			string clauseFrom, string clauseWhere, string clauseOrderBy)
+		{
+			return status;
+		}
+
 		/// <summary>Called after the changes of a table, or of one row when row is not null, were accepted.</summary>
 		internal void DataSet_AfterTablesAccept(DiagramSession session, DataSetDef dataSetDef, C1DataTable table, C1DataRow row)
 		{

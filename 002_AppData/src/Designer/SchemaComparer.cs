@@ -3,7 +3,6 @@ using System.Data;
 using System.Windows.Forms;
 using System.ComponentModel;
 
-using C1.Util;
 using App.Data.SchemaObjects;
 using C1.Util.Localization;
 using System.Globalization;

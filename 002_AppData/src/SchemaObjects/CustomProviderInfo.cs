@@ -4,8 +4,6 @@ using System.Xml;
 using System.Xml.Serialization;
 using System.Data.Common;
 using System.Resources;
-using C1.Util;
-using C1.Util.Xml;
 using App.Data;
 using C1.Util.Localization;
 

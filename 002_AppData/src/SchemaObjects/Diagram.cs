@@ -8,7 +8,6 @@ using System.Data;
 
 using C1.Util.Localization;
 using C1.Util.Xml.Serialization;
-using C1.Util.Xml;
 
 namespace App.Data.SchemaObjects
 {

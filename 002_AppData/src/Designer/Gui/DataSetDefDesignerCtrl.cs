@@ -5,7 +5,6 @@ namespace App.Data.Designer.Gui
 	using System.ComponentModel;
 	using System.Windows.Forms;
 	using App.Data.SchemaObjects;
-	using C1.Util;
 
 	/// <summary>
 	/// Designer tab for one DataSetDef: a diagram tab bound to the same object and a property grid
