@@ -139,6 +139,7 @@ namespace C1.C1PrintDocument
             return (float)u.ToPoints(basis);
         }
 
+        static float Given(float value) { return value > 0 ? value : float.NaN; }
         static float Or(float value, float fallback) { return float.IsNaN(value) ? fallback : value; }
 
         MeasureInfo Info(RectangleF pageRect, int page)
@@ -245,10 +246,10 @@ namespace C1.C1PrintDocument
         {
             RenderText text = ro as RenderText;
             if (text != null)
-                return FlowText(text.Text, TextLook.Of(this, text.StyleIfMade), text.FixedWidth(ColumnW), text.FixedHeight(BodyH), place);
+                return FlowText(text.Text, TextLook.Of(this, text.StyleIfMade), Given(text.FixedWidth(ColumnW)), Given(text.FixedHeight(BodyH)), place);
             RenderImage image = ro as RenderImage;
             if (image != null)
-                return FlowImage(image.Image, image.FixedWidth(ColumnW), image.FixedHeight(BodyH), image.StyleIfMade, place);
+                return FlowImage(image.Image, Given(image.FixedWidth(ColumnW)), Given(image.FixedHeight(BodyH)), image.StyleIfMade, place);
             RenderTable table = ro as RenderTable;
             if (table != null) return FlowTable(table, place);
             RenderPolygon poly = (RenderPolygon)ro;
@@ -479,7 +480,7 @@ namespace C1.C1PrintDocument
 
         // ---- controls and grids ----
         public MeasureInfo RenderBlockControlImage(System.Windows.Forms.Control control) { return RenderBlockControlImage(control, null, null, null); }
-        public MeasureInfo RenderBlockControlImage(System.Windows.Forms.Control control, object width, object height, C1DocStyle style)
+        public MeasureInfo RenderBlockControlImage(System.Windows.Forms.Control control, object width = null, object height = null, C1DocStyle style = null)
         {
             return FlowImage(ControlPrinter.Image(control), ToPoints(width, ColumnW), ToPoints(height, BodyH), style, true);
         }
@@ -497,7 +498,7 @@ namespace C1.C1PrintDocument
         public MeasureInfo RenderBlockC1Printable(object grid, object width) { return RenderBlockC1Printable(grid, width, null, null, null); }
         public MeasureInfo RenderBlockC1Printable(object grid, object width, object height) { return RenderBlockC1Printable(grid, width, height, null, null); }
         public MeasureInfo RenderBlockC1Printable(object grid, object width, object height, object printInfo) { return RenderBlockC1Printable(grid, width, height, printInfo, null); }
-        public MeasureInfo RenderBlockC1Printable(object grid, object width, object height, object printInfo, C1DocStyle style)
+        public MeasureInfo RenderBlockC1Printable(object grid, object width = null, object height = null, object printInfo = null, C1DocStyle style = null)
         {
             RenderTable table = ControlPrinter.Table(this, grid, printInfo as ControlPrinters.DataGridPrintInfo, style);
             float w = ToPoints(width, ColumnW);
@@ -513,6 +514,21 @@ namespace C1.C1PrintDocument
             return item == null ? null : item.Text;
         }
 
+        /// <summary>The texts on a page (counting from 0), page numbers filled in, each with its area in the
+        /// default unit from the top left of the printable area.</summary>
+        public IList<KeyValuePair<string, RectangleF>> PageTexts(int page)
+        {
+            return Pages[page].Items.SelectMany(i => i is TableItem ? ((TableItem)i).Parts : new List<PageItem> { i }).OfType<TextItem>()
+                .Select(t => new KeyValuePair<string, RectangleF>(PageItem.Fill(t.Text, page + 1, Pages.Count), ToDefault(t.Bounds))).ToList();
+        }
+
+        /// <summary>An area of a page (in points) in the default unit from the top left of the printable area.</summary>
+        internal RectangleF ToDefault(RectangleF pageRect)
+        {
+            float k = (float)Unit.PointsPer(DefaultUnit);
+            return new RectangleF((pageRect.X - MarginLeft) / k, (pageRect.Y - MarginTop) / k, pageRect.Width / k, pageRect.Height / k);
+        }
+
         // ---- output ----
         /// <summary>The page (counting from 0) drawn into a bitmap at the given resolution.</summary>
         internal Bitmap PageImage(int index, float dpi)
@@ -523,6 +539,8 @@ namespace C1.C1PrintDocument
             using (Graphics g = Graphics.FromImage(bmp))
             {
                 g.Clear(Color.White);
+                g.PageUnit = GraphicsUnit.Pixel;
+                g.ScaleTransform(dpi / 72, dpi / 72);
                 page.Draw(g, index + 1, Pages.Count);
             }
             return bmp;

@@ -115,7 +115,28 @@ namespace C1.C1PrintDocument
         /// <summary>The highest a row may grow, in points (0: no limit).</summary>
         internal float MaxRowHeightPt;
         internal IEnumerable<TableBand> Bands { get { yield return Header; yield return Body; yield return Footer; } }
+
+        /// <summary>Raised for each cell once it is placed on a page, while that page is the current one.</summary>
+        public event TableCellRenderedEventHandler CellRendered;
+        internal void OnCellRendered(TableCellRenderedEventArgs e) { if (CellRendered != null) CellRendered(this, e); }
     }
+
+    public class TableCellRenderedEventArgs : EventArgs
+    {
+        internal TableCellRenderedEventArgs(TableBand band, int row, int column, string text, RectangleF area)
+        {
+            Band = band; Row = row; Column = column; Text = text; Area = area;
+        }
+        public TableBand Band { get; private set; }
+        /// <summary>The row in its band and the column, counting from 0.</summary>
+        public int Row { get; private set; }
+        public int Column { get; private set; }
+        public string Text { get; private set; }
+        /// <summary>The cell's area in the document's default unit, from the top left of the page's printable area.</summary>
+        public RectangleF Area { get; private set; }
+    }
+
+    public delegate void TableCellRenderedEventHandler(object sender, TableCellRenderedEventArgs e);
 
     public class TableCell : DocumentElementWithRO
     {

@@ -15,9 +15,9 @@ namespace C1.C1PrintDocument
         public SizeF Size;
         public readonly List<PageItem> Items = new List<PageItem>();
 
+        /// <summary>Draws the page; g must measure in points.</summary>
         public void Draw(Graphics g, int pageNo, int pageCount)
         {
-            g.PageUnit = GraphicsUnit.Point;
             g.SmoothingMode = SmoothingMode.AntiAlias;
             g.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias;
             foreach (PageItem item in Items.OrderBy(i => LayerOrder(i.Layer)).ToList())
@@ -68,7 +68,7 @@ namespace C1.C1PrintDocument
             if (Back.A > 0)
                 using (Brush b = new SolidBrush(Back)) g.FillRectangle(b, Bounds);
             using (Brush b = new SolidBrush(Color))
-            using (StringFormat f = Format(AlignHorz, AlignVert, WordWrap))
+            using (StringFormat f = Format(AlignHorz, AlignVert, WordWrap, false))
                 g.DrawString(Fill(Text, pageNo, pageCount), Font, b, Bounds, f);
         }
 
@@ -77,10 +77,11 @@ namespace C1.C1PrintDocument
             return "<p>" + Encode(Fill(Text, pageNo, pageCount)) + "</p>";
         }
 
-        internal static StringFormat Format(AlignHorzEnum h, AlignVertEnum v, bool wrap)
+        internal static StringFormat Format(AlignHorzEnum h, AlignVertEnum v, bool wrap, bool wholeLines)
         {
             StringFormat f = new StringFormat(StringFormat.GenericTypographic);
-            f.FormatFlags |= StringFormatFlags.MeasureTrailingSpaces | StringFormatFlags.LineLimit;
+            f.FormatFlags |= StringFormatFlags.MeasureTrailingSpaces;
+            if (wholeLines) f.FormatFlags |= StringFormatFlags.LineLimit;
             if (!wrap) f.FormatFlags |= StringFormatFlags.NoWrap;
             f.Trimming = StringTrimming.None;
             f.Alignment = h == AlignHorzEnum.Center ? StringAlignment.Center : h == AlignHorzEnum.Right ? StringAlignment.Far : StringAlignment.Near;

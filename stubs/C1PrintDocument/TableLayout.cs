@@ -17,6 +17,7 @@ namespace C1.C1PrintDocument
         readonly float[] _colW;
         readonly bool[,] _covered;
         readonly int _headerRows;
+        readonly List<TableCellRenderedEventArgs> _placed = new List<TableCellRenderedEventArgs>();
         public float Width { get { return _colW.Sum(); } }
         public int RowCount { get { return _rows.Count; } }
         public float TotalHeight { get { return _rows.Sum(r => r.Height); } }
@@ -190,6 +191,7 @@ namespace C1.C1PrintDocument
             PointF o = origin();
             TableItem item = Build(o.X + left, o.Y + top, rows);
             doc.AddItem(item);
+            foreach (TableCellRenderedEventArgs e in _placed) _table.OnCellRendered(e);
             return item.Bounds;
         }
 
@@ -198,6 +200,7 @@ namespace C1.C1PrintDocument
         TableItem Build(float x0, float y0, List<int> rows)
         {
             TableItem item = new TableItem();
+            _placed.Clear();
             float[] xs = new float[_colW.Length + 1];
             for (int c = 0; c < _colW.Length; c++) xs[c + 1] = xs[c] + _colW[c];
             float[] ys = new float[rows.Count + 1];
@@ -231,6 +234,7 @@ namespace C1.C1PrintDocument
                         item.Parts.Add(look.Item(text, inner, DocumentPageLayerEnum.MainLayer));
                     }
                     texts.Add(text);
+                    _placed.Add(new TableCellRenderedEventArgs(row.Band, row.Band.Rows.Items.IndexOf(row.Element), c, text, _doc.ToDefault(rect)));
                     if (cell != null) AddBorders(lines, rect, cell.StyleIfMade, cell.StyleTableCellIfMade, row.Element.StyleTableCellIfMade, _table.Columns[c].StyleTableCellIfMade);
                     // grid lines after this cell and below it
                     if (c + sc < _colW.Length && Visible(_table.StyleIfMade, _table.StyleTableCellIfMade, _table.Columns[c + sc - 1].StyleTableCellIfMade, v: true))

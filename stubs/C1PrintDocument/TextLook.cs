@@ -50,11 +50,11 @@ namespace C1.C1PrintDocument
         public SizeF Measure(string text, float width)
         {
             lock (Measurer)
-                using (StringFormat f = TextItem.Format(AlignHorz, AlignVert, Wrap))
+                using (StringFormat f = TextItem.Format(AlignHorz, AlignVert, Wrap, false))
                 {
                     SizeF s = float.IsNaN(width) || !Wrap ? Measurer.MeasureString(Sample(text), Font, new PointF(0, 0), f)
                         : Measurer.MeasureString(Sample(text), Font, new SizeF(width, 100000f), f);
-                    return new SizeF((float)Math.Ceiling(s.Width + 0.5), (float)Math.Ceiling(Math.Max(s.Height, Font.SizeInPoints * 1.1f)));
+                    return new SizeF((float)Math.Ceiling(s.Width) + 2, (float)Math.Ceiling(Math.Max(s.Height, Font.SizeInPoints * 1.1f)));
                 }
         }
 
@@ -64,7 +64,7 @@ namespace C1.C1PrintDocument
             if (height <= 0 || string.IsNullOrEmpty(text)) return 0;
             int chars, lines;
             lock (Measurer)
-                using (StringFormat f = TextItem.Format(AlignHorz, AlignVertEnum.Top, Wrap))
+                using (StringFormat f = TextItem.Format(AlignHorz, AlignVertEnum.Top, Wrap, true))
                     Measurer.MeasureString(text, Font, new SizeF(width, height), f, out chars, out lines);
             return chars;
         }

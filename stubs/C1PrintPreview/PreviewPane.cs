@@ -118,7 +118,8 @@ namespace C1.Win.C1PrintPreview
         {
             if (Doc == null || PageCount == 0) { AutoScrollMinSize = Size.Empty; Invalidate(); return; }
             Rectangle last = PageRect(PageCount - 1);
-            AutoScrollMinSize = new Size(last.Right - AutoScrollPosition.X + Gap, last.Bottom - AutoScrollPosition.Y + Gap);
+            int per = PagesPerRow, w = (int)(PageSize(0).Width * Zoom);
+            AutoScrollMinSize = new Size(per * w + (per + 1) * Gap, last.Bottom - AutoScrollPosition.Y + Gap);
             Invalidate();
         }
 
