@@ -6,7 +6,7 @@ namespace App.Data
 	public enum AutoIncrementEnum { None, Client, Server, ClientAndServer }
 
 	/// <summary>Under what conditions the data of a data set definition is cached.</summary>
-	public enum CacheModeEnum { NotCached, InWebForms, Always }
+	public enum CacheModeEnum { NotCached, InWebForms }
 
 	/// <summary>The storage medium of cached data.</summary>
 	public enum CacheStorageEnum { File, Memory }
@@ -21,22 +21,22 @@ namespace App.Data
 	public enum DataModeEnum { Bound, SqlBased, Unbound }
 
 	/// <summary>Which fields are set in the database update command.</summary>
-	public enum FieldUpdateSetModeEnum { Auto, IfChanged, Always, Never }
+	public enum FieldUpdateSetModeEnum { Auto, IfChanged }
 
 	/// <summary>The action taken on child rows when a parent row changes or is deleted.</summary>
 	public enum ReferentialIntegrityRuleEnum { None, Cascade, SetNull, SetDefault }
 
 	/// <summary>The cardinality of a relation.</summary>
-	public enum RelationCardinalityEnum { OneToMany, ManyToOne, OneToOne }
+	public enum RelationCardinalityEnum { OneToMany, ManyToOne }
 
 	/// <summary>How identifiers are quoted in generated SQL.</summary>
 	public enum SqlQuoteEnum { None, Brackets, DoubleQuote, SingleQuote }
 
 	/// <summary>The SQL dialect syntax.</summary>
-	public enum SqlSyntaxEnum { SQL2, Access, Oracle, SqlServer }
+	public enum SqlSyntaxEnum { SQL2 }
 
 	/// <summary>Which field values locate the database record for update.</summary>
-	public enum TableUpdateLocateModeEnum { PrimaryKey, PrimaryKeyAndModifiedFields, PrimaryKeyAndChangedFields, AllFields }
+	public enum TableUpdateLocateModeEnum { PrimaryKey, PrimaryKeyAndChangedFields, AllFields }
 
 	/// <summary>How rows are refreshed after the database is updated.</summary>
 	public enum TableUpdateRefreshModeEnum { Never, IfPossible, Always }
@@ -61,7 +61,7 @@ namespace App.Data
 	public enum OperationEnum { AddNew, Delete, Modify }
 
 	/// <summary>The status returned by data set event handlers.</summary>
-	public enum DataSetEventStatusEnum { Continue, ErrorsOccured, SkipAll }
+	public enum DataSetEventStatusEnum { Continue, ErrorsOccured }
 
 	/// <summary>The status returned by row event handlers.</summary>
 	public enum RowEventStatusEnum { Continue, SkipCurrentRow, SkipAllRemainingRows, ErrorsOccurred }
@@ -86,6 +86,6 @@ namespace App.Data
 	/// <summary>Where a change to a row comes from.</summary>
 	internal enum ChangeSource { None, Row, Related }
 
-	/// <summary>The update a data cache is taking part in.</summary>
-	internal enum UpdateMode { None, Update, Commit }
+	/// <summary>Whether a data cache is taking part in an update of the database.</summary>
+	internal enum UpdateMode { None, Update }
 }
