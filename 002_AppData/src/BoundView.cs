@@ -39,10 +39,9 @@ namespace App.Data
 	/// </summary>
 	internal class RowsetAttachment
 	{
-		/// <summary>Detaches the object's event handlers.</summary>
+		/// <summary>Detaches the object's event handlers; the base has none.</summary>
 		internal virtual void ClearEvents()
 		{
-			throw new NotImplementedException();
 		}
 	}
 }
