@@ -288,7 +288,7 @@ namespace C1.C1PrintDocument
                     text = text.Substring(fit).TrimStart();
                 }
                 BreakPage();
-                y = 0;
+                y = _y;
             }
             MeasureInfo info = Info(box, Pages.Count);
             if (place) _y = y + sp.BottomPt;
@@ -307,7 +307,7 @@ namespace C1.C1PrintDocument
             float availW = ColumnW - s.Spacing.LeftPt - s.Spacing.RightPt;
             SizeF size = ImageSize(image, width, height, availW, BodyH);
             float y = _y + s.Spacing.TopPt;
-            if (place && y + size.Height > BodyH && _y > 0) { BreakPage(); y = s.Spacing.TopPt; }
+            if (place && y + size.Height > BodyH && _y > 0) { BreakPage(); y = _y + s.Spacing.TopPt; }
             float x = s.Spacing.LeftPt;
             AlignHorzEnum align = TextLook.Of(this, style).AlignHorz;
             if (align == AlignHorzEnum.Center) x += (availW - size.Width) / 2;
@@ -342,7 +342,7 @@ namespace C1.C1PrintDocument
             TableLayout layout = new TableLayout(this, table, ColumnW - left - right);
             float top = _y + (s == null ? 0 : s.Spacing.TopPt);
             if (!place) return Info(Box(left, top, layout.Width, layout.TotalHeight), Pages.Count);
-            RectangleF last = layout.Place(this, left, top, BodyH, BreakPage, () => Box(0, 0, 0, 0).Location);
+            RectangleF last = layout.Place(this, left, top, BodyH, () => { BreakPage(); return _y; }, () => Box(0, 0, 0, 0).Location);
             _y = last.Bottom - BodyOrigin.Y + (s == null ? 0 : s.Spacing.BottomPt);
             return Info(last, Pages.Count);
         }

@@ -61,7 +61,7 @@ namespace C1.C1PrintDocument
                 cell == null || cell.RenderObject == null ? null : cell.RenderObject.StyleIfMade,
                 cell == null ? null : cell.StyleIfMade, cell == null ? null : cell.StyleTableCellIfMade,
                 row.Element.StyleTableCellIfMade, row.Element.StyleIfMade, col.StyleTableCellIfMade, col.StyleIfMade,
-                row.Band.StyleTableCellIfMade, row.Band.StyleIfMade, _table.StyleTableCellIfMade, _table.StyleIfMade
+                row.Band.StyleTableCellIfMade, row.Band.StyleIfMade, _table.StyleTableCellIfMade, _table.StyleIfMade, _doc.StyleTableCell
             };
         }
 
@@ -158,22 +158,21 @@ namespace C1.C1PrintDocument
         float SpannedWidth(int c, int span) { return _colW.Skip(c).Take(span).Sum(); }
 
         /// <summary>Places the rows from the top of the body, starting new pages as needed; returns the last part's area.</summary>
-        public RectangleF Place(C1PrintDocument doc, float left, float top, float bodyH, Action breakPage, Func<PointF> origin)
+        public RectangleF Place(C1PrintDocument doc, float left, float top, float bodyH, Func<float> breakPage, Func<PointF> origin)
         {
             List<int> part = new List<int>();
             float y = top;
             RectangleF last = RectangleF.Empty;
             bool any = false;
             float firstH = _rows.Take(_headerRows + 1).Sum(r => r.Height);
-            if (top > 0 && top + firstH > bodyH) { breakPage(); y = top = 0; }
+            if (top > 0 && top + firstH > bodyH) y = top = breakPage();
             for (int i = 0; i < _rows.Count; i++)
             {
                 if (part.Any(p => p >= _headerRows || _headerRows == 0) && y + _rows[i].Height > bodyH && i >= _headerRows)
                 {
                     Emit(doc, part, left, top, origin);
-                    breakPage();
                     part.Clear();
-                    y = top = 0;
+                    y = top = breakPage();
                     if (_table.Header.Reprint)
                         for (int h = 0; h < _headerRows; h++) { part.Add(h); y += _rows[h].Height; }
                 }

@@ -190,6 +190,7 @@ namespace C1.Win.C1PrintPreview
                 using (PageSetupDialog dlg = new PageSetupDialog { PageSettings = settings })
                 {
                     if (dlg.ShowDialog(this) != DialogResult.OK) return false;
+                    PrinterSettings.PrinterName = ((System.Drawing.Printing.PrinterSettings)PrinterSettings).PrinterName;
                     PageSettings.CopyFrom(dlg.PageSettings);
                     return true;
                 }
@@ -210,6 +211,7 @@ namespace C1.Win.C1PrintPreview
                     PrinterSettings.FromPage = Math.Max(1, fromPage);
                     PrinterSettings.ToPage = toPage < 1 ? PageCount : toPage;
                     if (dlg.ShowDialog(this) != DialogResult.OK) return false;
+                    PrinterSettings.PrinterName = ((System.Drawing.Printing.PrinterSettings)PrinterSettings).PrinterName;
                     if (PrinterSettings.PrintRange == PrintRange.SomePages) { fromPage = PrinterSettings.FromPage; toPage = PrinterSettings.ToPage; }
                 }
             }

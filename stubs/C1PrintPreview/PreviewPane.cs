@@ -24,14 +24,14 @@ namespace C1.Win.C1PrintPreview
             BackColor = SystemColors.AppWorkspace;
             MaxZoomFactor = 5;
             MinZoomFactor = 0.1f;
-            ZoomSteps = new float[] { 25, 50, 75, 100, 150, 200, 400 };
+            ZoomSteps = new int[] { 25, 50, 75, 100, 150, 200, 400 };
             Rows = 2;
             Cols = 2;
         }
 
         public float MaxZoomFactor { get; set; }
         public float MinZoomFactor { get; set; }
-        public float[] ZoomSteps { get; set; }
+        public int[] ZoomSteps { get; set; }
         public int Rows { get; set; }
         public int Cols { get; set; }
 
