@@ -229,7 +229,7 @@ Partial Public Class FenreVia
     ' and read as twips. Values that cannot convert to Double throw InvalidCastException.
     If (TypeOf length Is String) Then
       u.UnitValue = CType(length, String)
-      Return CType(u.Value, Single)
+      Return CType(u(UnitTypeEnum.Twips), Single)
     Else
       u.Value = CType(length, Double)
       Return CType(u.Value, Single)
@@ -306,7 +306,7 @@ Partial Public Class FenreVia
     ' example, 150 becomes 1.5.
     uf = C1.C1PrintDocument.DocEngine.Src.LengthUnit.Convert(CType(val / 10 ^ 2, Single), _
       C1.C1PrintDocument.DocEngine.Src.LengthUnit.Units.Inch, _
-      C1.C1PrintDocument.DocEngine.Src.LengthUnit.Units.Millimeter)
+      C1.C1PrintDocument.DocEngine.Src.LengthUnit.Units.Twips)
 
     u.Type = Doc.DefaultUnit
     ' The result is rounded to a whole number in DefaultUnit before it is turned into a unit

@@ -369,9 +369,9 @@ End Function
    Public Sub DrawCircle(ByVal centerX As Object, ByVal centerY As Object, ByVal radius As Object, Optional ByVal cStart As Object = Nothing, Optional ByVal cEnd As Object = Nothing)
       CheckOpenState()
       ' The circle is drawn as an ellipse in its bounding box. Example: center (100,100) with
-      ' radius 50 gives a box at (50,50), 100 wide and 100 high. The arithmetic is late-bound on
+      ' radius 50 gives the box from (50,50) to (150,150). The arithmetic is late-bound on
       ' Object, so the arguments must be numeric.
-      RefreshCoords(Doc.RenderDirectEllipse(centerX - radius, centerY - radius, radius * 2, radius * 2, Doc.Style), True)
+      RefreshCoords(Doc.RenderDirectEllipse(centerX - radius, centerY - radius, centerX + radius, centerY + radius, Doc.Style), True)
    End Sub
 
    Public Sub DrawEllipse(ByVal X1 As Object, ByVal Y1 As Object, ByVal X2 As Object, ByVal Y2 As Object, Optional ByVal cStart As Object = Nothing, Optional ByVal cEnd As Object = Nothing)

@@ -19,7 +19,7 @@ Partial Public Class FenreVia
     Private Event OnEndDoc As OnEndDocEventHandler
     Private Event OnStartDoc As OnStartDocEventHandler
     Private Event OnNewColumn As OnNewColumnEventHandler
-    Private Event OnNewPage As OnNewPageEventHandler
+    Public Event OnNewPage As OnNewPageEventHandler
     Private Event ResetDC As ResetDCEventHandler
 
 #End Region
@@ -175,14 +175,8 @@ Partial Public Class FenreVia
         ' reset page-level attributes:
         RaiseEvent ResetDC()
 
-        ' new page:
+        ' new page (Doc_NewPageStarted draws its borders and raises OnNewPage):
         Doc.NewPage()
-        ' ResetDC is raised before the page break. Borders are drawn after the break and before
-        ' OnNewPage, so a handler draws on top of them on the new page.
-        DrawPageBorders()
-
-        ' execute user event:
-        RaiseEvent OnNewPage()
     End Sub
 
     Public Sub NewColumn()
@@ -300,7 +294,7 @@ Partial Public Class FenreVia
         ' The header and footer are assigned before Doc.StartDoc so that they apply from the first
         ' page. Each Before/After event pair brackets its own assignment.
         CType(Doc.PageHeader, C1.C1PrintDocument.DocumentElementWithRO).RenderObject = _
-            MakeHeader(m_headertext, False)
+            MakeHeader(m_headertext, True)
         RaiseEvent AfterHeader()
 
         RaiseEvent BeforeFooter()
@@ -488,8 +482,8 @@ Partial Public Class FenreVia
  ByVal format As String, _
  ByVal header As String, _
  ByVal body As Object(,), _
- ByVal headerShade As System.Drawing.Color, _
- ByVal bodyShade As System.Drawing.Color, _
+ Optional ByVal headerShade As System.Drawing.Color = Nothing, _
+ Optional ByVal bodyShade As System.Drawing.Color = Nothing, _
  Optional ByVal append As Boolean = False _
 ) As C1.C1PrintDocument.RenderTable
         Return Me.AddTableInternal(format, header, body, headerShade, bodyShade, append)
@@ -498,9 +492,9 @@ Partial Public Class FenreVia
     Public Function AddTable( _
  ByVal format As String, _
  ByVal header As String, _
- ByVal body As String, _
- ByVal headerShade As System.Drawing.Color, _
- ByVal bodyShade As System.Drawing.Color, _
+ Optional ByVal body As String = "", _
+ Optional ByVal headerShade As System.Drawing.Color = Nothing, _
+ Optional ByVal bodyShade As System.Drawing.Color = Nothing, _
  Optional ByVal append As Boolean = False _
 ) As C1.C1PrintDocument.RenderTable
         Return Me.AddTableInternal(format, header, body, headerShade, bodyShade, append)

@@ -122,7 +122,7 @@ Partial Public Class FenreVia
                         col = FetchTableCol(CurrentTableRO, col1)
                         ' A single alignment value stands for both the horizontal and the vertical
                         ' alignment.
-                        result = TextAlignFromC1Doc(col.StyleTableCell.TextAlignHorz, col.StyleTableCell.AlignChildrenVert)
+                        result = TextAlignFromC1Doc(col.StyleTableCell.TextAlignHorz, col.StyleTableCell.TextAlignVert)
 
                     Case TableCellSettings.tcColNoWrap
                         col = FetchTableCol(CurrentTableRO, col1)
@@ -162,7 +162,7 @@ Partial Public Class FenreVia
 
                     Case TableCellSettings.tcAlign
                         cell = FetchTableCell(CurrentTableRO, row1, col1)
-                        result = TextAlignFromC1Doc(cell.Style.TextAlignHorz, cell.Style.AlignChildrenVert)
+                        result = TextAlignFromC1Doc(cell.StyleTableCell.TextAlignHorz, cell.StyleTableCell.TextAlignVert)
 
                     Case TableCellSettings.tcBackColor
                         cell = FetchTableCell(CurrentTableRO, row1, col1)
@@ -170,36 +170,36 @@ Partial Public Class FenreVia
 
                     Case TableCellSettings.tcForeColor
                         cell = FetchTableCell(CurrentTableRO, row1, col1)
-                        result = cell.Style.TextColor
+                        result = cell.StyleTableCell.TextColor
 
                     Case TableCellSettings.tcFont
                         cell = FetchTableCell(CurrentTableRO, row1, col1)
-                        result = cell.Style.Font
+                        result = cell.StyleTableCell.Font
 
                     Case TableCellSettings.tcFontName
                         cell = FetchTableCell(CurrentTableRO, row1, col1)
-                        result = cell.Style.Font.FontFamily.Name
+                        result = cell.StyleTableCell.Font.FontFamily.Name
 
                     Case TableCellSettings.tcFontSize
                         cell = FetchTableCell(CurrentTableRO, row1, col1)
                         ' The size is in points, whatever unit the font was created in.
-                        result = cell.Style.Font.SizeInPoints
+                        result = cell.StyleTableCell.Font.SizeInPoints
 
                     Case TableCellSettings.tcFontBold
                         cell = FetchTableCell(CurrentTableRO, row1, col1)
-                        result = cell.Style.Font.Bold
+                        result = cell.StyleTableCell.Font.Bold
 
                     Case TableCellSettings.tcFontItalic
                         cell = FetchTableCell(CurrentTableRO, row1, col1)
-                        result = cell.Style.Font.Italic
+                        result = cell.StyleTableCell.Font.Italic
 
                     Case TableCellSettings.tcFontUnderline
                         cell = FetchTableCell(CurrentTableRO, row1, col1)
-                        result = cell.Style.Font.Underline
+                        result = cell.StyleTableCell.Font.Underline
 
                     Case TableCellSettings.tcFontStrikethru
                         cell = FetchTableCell(CurrentTableRO, row1, col1)
-                        result = cell.Style.Font.Strikeout
+                        result = cell.StyleTableCell.Font.Strikeout
 
                     Case TableCellSettings.tcPicture
                         cell = FetchTableCell(CurrentTableRO, row1, col1)

@@ -173,7 +173,7 @@ Partial Public Class FenreVia
 
     Public Sub EndTable()
         CheckOpenState()
-        Dim ri As RenderObject
+        Dim ri As MeasureInfo
         ' The table must be rendered before it is cleared below. RefreshCoords then takes its
         ' position from the rendered result.
         ri = Doc.RenderBlock(CurrentTableRO)
@@ -325,8 +325,10 @@ Partial Public Class FenreVia
     PropName("AbortWindowPos")> _
     Public Property AbortWindowPos() As AbortWindowPosSettings
         Get
+            Return m_AbortPos
         End Get
         Set(ByVal Value As AbortWindowPosSettings)
+            m_AbortPos = Value
         End Set
     End Property
 
@@ -459,6 +461,7 @@ Partial Public Class FenreVia
     End Property
 
     Private WithEvents CurrentImageRO As RenderImage
+    Private CurrentTextRO As RenderText
     <DescriptionAttribute("Calculates the size of a picture, in twips, and returns results in TextWid, TextHei, X1, Y1, X2, and Y1."), _
      Browsable(False), PropName("CalcPicture")> _
     Public WriteOnly Property CalcPicture() As Image
@@ -488,8 +491,11 @@ Partial Public Class FenreVia
             ' strs(1) does not exist and indexing it throws.
             strs = Value.Split(CType(CType(m_TableSepRow, String), Char()), 2)
             ' The table is only built and measured here, not rendered into Doc.
+            m_TableStarted = True
             AddTable(strs(0), "", strs(1), Color.Empty, Color.Empty, False)
             ri = Doc.MeasureBlock(CurrentTableRO)
+            ClearTable(CurrentTableRO, True)
+            m_TableStarted = False
             m_x1 = m_curx
             m_y1 = m_cury
             m_x2 = m_x1 + ri.Width
@@ -701,7 +707,7 @@ Partial Public Class FenreVia
 
     <DescriptionAttribute("Returns or sets whether printing is done on one side of the page or two."), _
     CategoryAttribute("Behavior"), Browsable(False), DefaultValue(DuplexSettings.dupDefault), PropName("Duplex")> _
-    Public ReadOnly Property Duplex(ByVal idx As Integer) As DuplexSettings
+    Public Property Duplex(ByVal idx As Integer) As DuplexSettings
         Get
             ' idx is ignored. A duplex value not listed falls through and returns the enum's
             ' default.
@@ -712,6 +718,19 @@ Partial Public Class FenreVia
                 Case System.Drawing.Printing.Duplex.Horizontal : Return DuplexSettings.dupHorizontal
             End Select
         End Get
+        Set(ByVal Value As DuplexSettings)
+            ' Values outside the four listed leave the printer's duplex mode unchanged.
+            Select Case Value
+                Case DuplexSettings.dupDefault
+                    DocPreview.PrinterSettings.Duplex = System.Drawing.Printing.Duplex.Default
+                Case DuplexSettings.dupSimplex
+                    DocPreview.PrinterSettings.Duplex = System.Drawing.Printing.Duplex.Simplex
+                Case DuplexSettings.dupVertical
+                    DocPreview.PrinterSettings.Duplex = System.Drawing.Printing.Duplex.Vertical
+                Case DuplexSettings.dupHorizontal
+                    DocPreview.PrinterSettings.Duplex = System.Drawing.Printing.Duplex.Horizontal
+            End Select
+        End Set
     End Property
 
 End Class

@@ -41,22 +41,6 @@ Partial Public Class FenreVia
 
 #Region "Translated Properties"
 
-    Public WriteOnly Property Duplex(ByVal idx As Integer) As DuplexSettings
-        Set(ByVal Value As DuplexSettings)
-            ' Values outside the four listed leave the printer's duplex mode unchanged.
-            Select Case Value
-                Case DuplexSettings.dupDefault
-                    DocPreview.PrinterSettings.Duplex = System.Drawing.Printing.Duplex.Default
-                Case DuplexSettings.dupSimplex
-                    DocPreview.PrinterSettings.Duplex = System.Drawing.Printing.Duplex.Simplex
-                Case DuplexSettings.dupVertical
-                    DocPreview.PrinterSettings.Duplex = System.Drawing.Printing.Duplex.Vertical
-                Case DuplexSettings.dupHorizontal
-                    DocPreview.PrinterSettings.Duplex = System.Drawing.Printing.Duplex.Horizontal
-            End Select
-        End Set
-    End Property
-
     <PropName("DPI"),
     Description("Returns the resolution of the printing device, in dots per inch."),
     Browsable(False)> _
@@ -194,18 +178,18 @@ Partial Public Class FenreVia
             Dim entry As OutlineEntry
             Dim found As Integer = -1
             Dim prefix As String
-            ' StartPage is one-based but the loop runs over zero-based indexes, so the value
-            ' returned is the zero-based index of the matching page, or -1 when no tag matches.
+            ' StartPage is one-based and the loop runs over zero-based indexes; the value
+            ' returned is the one-based number of the matching page, or -1 when no tag matches.
             For pageIndex = StartPage - 1 To EndPage - 1
                 entries = C1PrintPreview.FetchOutlineEntries(DocPreview.Pages(pageIndex), pageIndex)
                 For entryIndex = 0 To entries.Count - 1
                     entry = CType(entries(entryIndex), OutlineEntry)
-                    prefix = entry.Text.Substring(1, Text.Length)
+                    prefix = Strings.Left(entry.Text, Text.Length)
                     If prefix = Text Then
                         ' A match records the full tag text and its position in the page's outline
                         ' list, and leaves the tag's page area in X1, Y1, X2 and Y2. A later Draw
                         ' without new coordinates therefore works on that area.
-                        found = pageIndex
+                        found = pageIndex + 1
                         m_currenttagtext = entry.Text
                         m_currenttagnum = entryIndex
                         X1 = entry.PageArea.Left
@@ -220,6 +204,32 @@ Partial Public Class FenreVia
                 End If
             Next
             Return found
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Searches the text on pages StartPage to EndPage (one-based; -1 is the last page), on the first
+    ''' of them only below StartY. Returns the one-based page of the first match, or -1 when there is
+    ''' none, and leaves the area of the text that holds the match in X1, Y1, X2 and Y2.
+    ''' </summary>
+    Public ReadOnly Property FindText(ByVal Text As String, Optional ByVal CaseSensitive As Boolean = False, _
+    Optional ByVal StartPage As Integer = 1, Optional ByVal EndPage As Integer = -1, _
+    Optional ByVal StartY As Object = Nothing) As Integer
+        Get
+            If EndPage = -1 Then EndPage = Doc.PageCount
+            Dim comparison As StringComparison = If(CaseSensitive, StringComparison.Ordinal, StringComparison.OrdinalIgnoreCase)
+            For page As Integer = Math.Max(StartPage, 1) To EndPage
+                For Each t As KeyValuePair(Of String, RectangleF) In Doc.PageTexts(page - 1).OrderBy(Function(p) p.Value.Top)
+                    If (page > StartPage OrElse t.Value.Top >= CDbl(StartY)) AndAlso t.Key.IndexOf(Text, comparison) >= 0 Then
+                        X1 = t.Value.Left
+                        Y1 = t.Value.Top
+                        X2 = t.Value.Right
+                        Y2 = t.Value.Bottom
+                        Return page
+                    End If
+                Next
+            Next
+            Return -1
         End Get
     End Property
 
@@ -902,7 +912,7 @@ Partial Public Class FenreVia
     Public ReadOnly Property PageHeight() As Double
         Get
             ' Taken from the paper size, converted by ConvHInDoc.
-            Return CDbl(ConvHInDoc(Doc.PageSettings.PaperSize.Height))
+            Return Val(ConvHInDoc(Doc.PageSettings.PaperSize.Height))
         End Get
     End Property
 
@@ -912,7 +922,7 @@ Partial Public Class FenreVia
     Public ReadOnly Property PageWidth() As Double
         Get
             ' Taken from the paper size, converted by ConvHInDoc.
-            Return CDbl(ConvHInDoc(Doc.PageSettings.PaperSize.Width))
+            Return Val(ConvHInDoc(Doc.PageSettings.PaperSize.Width))
         End Get
     End Property
 

@@ -16,29 +16,9 @@ Partial Public Class FenreVia
     '------------------------------------------------------------------------------
 
     Friend m_PicRO As RenderImage ' Picture rendering object
-    ''' <summary>
-    ''' Text measurement in TextHeight and TextWidth uses this style.
-    ''' </summary>
-    Friend m_CurStyle As C1DocStyle  ' Custom style used for GDI-type properties
-    ''' <summary>
-    ''' The coordinate fields are typed Object, so arithmetic on them is late-bound under Option
-    ''' Strict Off. They hold the drawing rectangle and the extents read by TextWid and TextHei.
-    ''' </summary>
-    Friend m_x1 As Object
-    Friend m_y1 As Object
-    Friend m_x2 As Object
-    Friend m_y2 As Object
-    ''' <summary>
-    ''' This character splits the Table string into its two parts.
-    ''' </summary>
-    Friend m_TableSepRow As Char
-
-    Friend m_ReadyState As ReadyStateSettings
     Friend m_PenStyle As PenSettings
     Friend m_styles As FenreViaStyles
 
-    Friend WithEvents DocPreview As C1.Win.C1PrintPreview.C1PrintPreview
-    Friend WithEvents Doc As C1.C1PrintDocument.C1PrintDocument
 
 #Region " Document Properties "
 
@@ -100,7 +80,7 @@ Partial Public Class FenreVia
      Description("Returns or sets the height of a custom paper size, in twips.")> _
     Public Property PaperHeight() As Single
         Get
-            Return CSng(ConvHInDoc(Doc.PageSettings.PaperSize.Height))
+            Return Val(ConvHInDoc(Doc.PageSettings.PaperSize.Height))
         End Get
         Set(ByVal Value As Single)
             ' The height can only be changed on a custom paper size; for any other size the value
@@ -225,7 +205,7 @@ Partial Public Class FenreVia
      Description("Returns or sets the width of a custom paper size, in twips.")> _
     Public Property PaperWidth() As Single
         Get
-            Return CSng(ConvHInDoc(Doc.PageSettings.PaperSize.Width))
+            Return Val(ConvHInDoc(Doc.PageSettings.PaperSize.Width))
         End Get
         Set(ByVal Value As Single)
             ' The width can only be changed on a custom paper size; for any other size the value
@@ -504,13 +484,26 @@ Partial Public Class FenreVia
             ' matches, and the first match in page order wins; an empty string means no match.
             Dim area As RectangleF = RectangleF.FromLTRB(CSng(Left), CSng(Top), CSng(Right), CSng(Bottom))
             For pg = firstPage To lastPage
-                C1.Win.C1PrintPreview.C1PrintPreview.FetchOutlineEntries(DocPreview.Pages(pg), pg)
+                entries = C1.Win.C1PrintPreview.C1PrintPreview.FetchOutlineEntries(DocPreview.Pages(pg - 1), pg - 1)
                 For i = 0 To entries.Count - 1
                     entry = CType(entries(i), C1.C1PrintDocument.Util.OutlineEntry)
                     If area.Contains(entry.PageArea) Then Return entry.Text
                 Next
             Next
             Return ""
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Returns the texts whose areas meet the region on a page (one-based; 0 is the preview page),
+    ''' one a line, from the top of the page down.
+    ''' </summary>
+    Public ReadOnly Property RetrieveText(ByVal Left As Object, ByVal Top As Object, ByVal Right As Object, ByVal Bottom As Object, Optional ByVal Page As Integer = 0) As String
+        Get
+            If Page = 0 Then Page = PreviewPage
+            Dim area As RectangleF = RectangleF.FromLTRB(CSng(Left), CSng(Top), CSng(Right), CSng(Bottom))
+            Dim texts = From t In Doc.PageTexts(Page - 1) Where t.Value.IntersectsWith(area) Order By t.Value.Top, t.Value.Left Select t.Key
+            Return String.Join(vbCrLf, texts)
         End Get
     End Property
 

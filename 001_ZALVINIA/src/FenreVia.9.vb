@@ -24,10 +24,22 @@ Partial Public Class FenreVia
 
     ''' <summary>
     ''' There is no Handles clause either, so it must be attached to the document with AddHandler.
-    ''' The event carries no page number.
+    ''' It runs for every new page, the first one and automatic breaks included. Borders are drawn
+    ''' before OnNewPage, so a handler draws on top of them. The event carries no page number.
     ''' </summary>
     Private Sub Doc_NewPageStarted(ByVal sender As C1.C1PrintDocument.C1PrintDocument, ByVal e As C1.C1PrintDocument.NewPageStartedEventArgs)
+        DrawPageBorders()
         RaiseEvent OnNewPage()
+    End Sub
+
+    ''' <summary>
+    ''' Raises AfterTableCell for each cell of the current table as it is placed on its page, while
+    ''' that page is current: row 0 is the header and body rows count from 1, columns from 1 (as in
+    ''' TableCell); the cell's area is in twips.
+    ''' </summary>
+    Private Sub CurrentTableRO_CellRendered(ByVal sender As Object, ByVal e As TableCellRenderedEventArgs) Handles CurrentTableRO.CellRendered
+        Dim row As Integer = If(e.Band Is CurrentTableRO.Header, 0, e.Row + 1)
+        RaiseEvent AfterTableCell(row, e.Column + 1, e.Area.Left, e.Area.Top, e.Area.Right, e.Area.Bottom, e.Text, True)
     End Sub
 
 #End Region

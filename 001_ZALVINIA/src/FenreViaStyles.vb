@@ -76,11 +76,11 @@ Public Class FenreViaStyles
     End Sub
 
     Public Sub Apply(ByVal index As Integer)
-        Me.m_owner.Doc.Style = Me.Item(index)
+        Me.m_owner.Doc.Style = New C1DocStyle(Me.Item(index))
     End Sub
 
     Public Sub Apply(ByVal Name As String)
-        Me.m_owner.Doc.Style = Me.ItemByName(Name)
+        Me.m_owner.Doc.Style = New C1DocStyle(Me.ItemByName(Name))
     End Sub
 #End Region
 
