@@ -24,6 +24,7 @@ Partial Public Class Main
         Me.Button6 = New System.Windows.Forms.Button
         Me.Button7 = New System.Windows.Forms.Button
         Me.Button8 = New System.Windows.Forms.Button
+        Me.Button9 = New System.Windows.Forms.Button
         Me.SuspendLayout()
         '
         'Button1
@@ -90,11 +91,19 @@ Partial Public Class Main
         Me.Button8.TabIndex = 7
         Me.Button8.Text = "DBAware"
         '
+        'Button9
+        '
+        Me.Button9.Location = New System.Drawing.Point(136, 132)
+        Me.Button9.Name = "Button9"
+        Me.Button9.Size = New System.Drawing.Size(128, 23)
+        Me.Button9.TabIndex = 8
+        Me.Button9.Text = "Find text"
+        '
         'Main
         '
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.ClientSize = New System.Drawing.Size(424, 245)
-        Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.Button8, Me.Button7, Me.Button6, Me.Button5, Me.Button4, Me.Button3, Me.Button2, Me.Button1})
+        Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.Button9, Me.Button8, Me.Button7, Me.Button6, Me.Button5, Me.Button4, Me.Button3, Me.Button2, Me.Button1})
         Me.Name = "Main"
         Me.Text = "FenreVia-samples"
         Me.ResumeLayout(False)
@@ -109,5 +118,6 @@ Partial Public Class Main
     Friend WithEvents Button5 As System.Windows.Forms.Button
     Friend WithEvents Button4 As System.Windows.Forms.Button
     Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents Button9 As System.Windows.Forms.Button
 
 End Class

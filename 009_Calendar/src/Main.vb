@@ -83,6 +83,13 @@ Public Class Main
         frm.ShowDialog()
         frm.Dispose()
     End Sub
+
+    Private Sub Button9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button9.Click
+        ' Find text
+        Dim frm As New frmFindText
+        frm.ShowDialog()
+        frm.Dispose()
+    End Sub
 #End Region
 
 End Class

@@ -96,10 +96,15 @@ Partial Public Class frmCalend
     End Sub
 
 
+    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+        ' Prints the calendar shown.
+        vp.PrintDoc()
+    End Sub
+
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         ' ExportFile is set before rendering so this pass is written to cal.htm, then cleared
         ' so later Prev and Next clicks do not overwrite the file.
-        vp.ExportFile = GetPath() & "\cal.htm"
+        vp.ExportFile = System.IO.Path.Combine(GetPath(), "cal.htm")
         ShowCalendar()
         vp.ExportFile = ""
     End Sub

@@ -28,20 +28,20 @@ Partial Class frmDBAware
         '
         'vp
         '
-        Me.vp.AbortWindowPos = ZALVINIA.FenreVia.AbortWindowPosSettings.Screen
-        Me.vp.Action = ZALVINIA.FenreVia.ActionEnum.Preview
+        Me.vp.AbortWindowPos = ZALVINIA.FenreVia.AbortWindowPosSettings.awScreenCenter
+        Me.vp.Action = ZALVINIA.FenreVia.ActionEnum.paNone
         Me.vp.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
-        Me.vp.BackStyle = ZALVINIA.FenreVia.DrawBackStyleSettings.Opaque
+        Me.vp.BackStyle = ZALVINIA.FenreVia.DrawBackStyleSettings.bkOpaque
         Me.vp.BrushColor = System.Drawing.Color.Transparent
-        Me.vp.BrushStyle = ZALVINIA.FenreVia.BrushStyleSettings.Transparent
+        Me.vp.BrushStyle = ZALVINIA.FenreVia.BrushStyleSettings.bsTransparent
         Me.vp.Collate = False
-        Me.vp.ColorMode = ZALVINIA.FenreVia.ColorModeSettings.MonoPrint
+        Me.vp.ColorMode = ZALVINIA.FenreVia.ColorModeSettings.cmMonochrome
         Me.vp.Device = "HP DeskJet 670C"
         Me.vp.EmptyColor = System.Drawing.SystemColors.ControlDark
         Me.vp.ExportFile = Nothing
-        Me.vp.ExportFormat = ZALVINIA.FenreVia.ExportFormatSettings.Text
+        Me.vp.ExportFormat = ZALVINIA.FenreVia.ExportFormatSettings.vpxPlainHTML
         Me.vp.FontSize = 12.0!
         Me.vp.Footer = Nothing
         Me.vp.HdrColor = System.Drawing.Color.Black
@@ -55,25 +55,25 @@ Partial Class frmDBAware
         Me.vp.MarginFooter = "0tw"
         Me.vp.MarginHeader = "0tw"
         Me.vp.Name = "vp"
-        Me.vp.NavBar = ZALVINIA.FenreVia.NavBarSettings.AutoHide
-        Me.vp.Orientation = ZALVINIA.FenreVia.OrientationSettings.Portrait
-        Me.vp.PageBorder = ZALVINIA.FenreVia.PageBorderSettings.None
-        Me.vp.PaperBin = ZALVINIA.FenreVia.PaperBinSettings.MWTractor
-        Me.vp.PaperSize = ZALVINIA.FenreVia.PaperSizeSettings.A4
+        Me.vp.NavBar = ZALVINIA.FenreVia.NavBarSettings.vpnbTopPrint
+        Me.vp.Orientation = ZALVINIA.FenreVia.OrientationSettings.orPortrait
+        Me.vp.PageBorder = ZALVINIA.FenreVia.PageBorderSettings.pbNone
+        Me.vp.PaperBin = ZALVINIA.FenreVia.PaperBinSettings.binTractor
+        Me.vp.PaperSize = ZALVINIA.FenreVia.PaperSizeSettings.pprA4
         Me.vp.PenColor = System.Drawing.Color.Black
-        Me.vp.PenStyle = ZALVINIA.FenreVia.PenSettings.Solid
+        Me.vp.PenStyle = ZALVINIA.FenreVia.PenSettings.psSolid
         Me.vp.PenWidth = "1pt"
         Me.vp.Picture = Nothing
-        Me.vp.PrintQuality = ZALVINIA.FenreVia.PrintQualitySettings.high_res
+        Me.vp.PrintQuality = ZALVINIA.FenreVia.PrintQualitySettings.pqHigh
         Me.vp.Size = New System.Drawing.Size(480, 440)
         Me.vp.TabIndex = 0
-        Me.vp.TableBorder = ZALVINIA.FenreVia.TableBorderSettings.C1TableFrameAll
-        Me.vp.TextAlign = ZALVINIA.FenreVia.TextAlignSettings.Left
+        Me.vp.TableBorder = ZALVINIA.FenreVia.TableBorderSettings.tbAll
+        Me.vp.TextAlign = ZALVINIA.FenreVia.TextAlignSettings.taLeftTop
         Me.vp.TextColor = System.Drawing.Color.Black
         Me.vp.Zoom = 5
         Me.vp.ZoomMax = 10
         Me.vp.ZoomMin = 0
-        Me.vp.ZoomMode = ZALVINIA.FenreVia.ZoomModeSettings.PageWidth
+        Me.vp.ZoomMode = ZALVINIA.FenreVia.ZoomModeSettings.zmPageWidth
         '
         'cmbSource
         '

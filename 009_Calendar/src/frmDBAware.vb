@@ -34,7 +34,7 @@ Public Class frmDBAware
             .FontSize = 9
             .PenColor = Color.FromArgb(190, 190, 190)
             .Footer = "VSPrint7|Recordsets|Page %d"
-            .PageBorder = ZALVINIA.FenreVia.PageBorderSettings.L_T_R_B
+            .PageBorder = ZALVINIA.FenreVia.PageBorderSettings.pbBox
 
             .StartDoc()
             .Paragraph = "NorthWind Recordset. Query is:"
@@ -97,11 +97,11 @@ Public Class frmDBAware
                         ADODB.DataTypeEnum.adSingle, _
                         ADODB.DataTypeEnum.adDate
                         ' Field indexes start at 0 but table columns start at 1, hence c + 1.
-                        .set_TableCell(ZALVINIA.FenreVia.TableCellSettings.tccAlignment, -1, c + 1, , , ZALVINIA.FenreVia.TextAlignSettings.Right)
+                        .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcColAlign, -1, c + 1) = ZALVINIA.FenreVia.TextAlignSettings.taRightTop
                 End Select
 
                 If rs.Fields(c).Type = ADODB.DataTypeEnum.adLongVarChar Then
-                    .set_TableCell(13, -1, c + 1, , , "2.5in")
+                    .TableCell(13, -1, c + 1) = "2.5in"
                 Else
                     ' sColNames is reused here to hold the longest value in rows 0 to 100, or the
                     ' field name if that is longer. Its width is padded by 1.4.
@@ -111,18 +111,18 @@ Public Class frmDBAware
                         If Len(sColNames) < Len(avData(c, nrow)) Then sColNames = CStr(avData(c, nrow))
                     Next
                     If Len(rs.Fields(c).Name) > Len(sColNames) Then sColNames = rs.Fields(c).Name
-                    .set_TableCell(13, -1, c + 1, , , .get_TextWidth(sColNames) * 1.4)
+                    .TableCell(13, -1, c + 1) = .TextWidth(sColNames) * 1.4
                 End If
 
             Next
 
-            .set_TableCell(25, 0, , , , True)
-            .set_TableCell(20, 0, , , , Color.Yellow)
-            .set_TableCell(19, 0, , , , ZALVINIA.FenreVia.TextAlignSettings.Center)
+            .TableCell(25, 0) = True
+            .TableCell(20, 0) = Color.Yellow
+            .TableCell(19, 0) = ZALVINIA.FenreVia.TextAlignSettings.taCenterTop
 
             ' Re-scale to fit on the page
-            For i = 1 To .get_TableCell(2)
-                w = w + .get_TableCell(13, , i)
+            For i = 1 To .TableCell(2)
+                w = w + .TableCell(13, , i)
             Next
 
             .GetMargins()
@@ -131,14 +131,14 @@ Public Class frmDBAware
             ' example, 10000 wide over 8000 available gives a factor of 0.76.
             If w > .X2 - .X1 Then
                 w = (.X2 - .X1) / w * 0.95
-                For i = 1 To .get_TableCell(2)
-                    .set_TableCell(13, , i, , , w * .get_TableCell(13, , i))
+                For i = 1 To .TableCell(2)
+                    .TableCell(13, , i) = w * .TableCell(13, , i)
                 Next
             End If
 
             If maxh > 0 Then
-                For nrow = 1 To .get_TableCell(1)
-                    If .get_TableCell(7, nrow) > maxh Then .set_TableCell(7, nrow, , , , maxh)
+                For nrow = 1 To .TableCell(1)
+                    If .TableCell(7, nrow) > maxh Then .TableCell(7, nrow) = maxh
                 Next
             End If
 

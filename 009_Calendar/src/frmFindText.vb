@@ -20,7 +20,7 @@ Public Class frmFindText
 
     Private Sub FindTxt()
 
-        iStartPage = vp.get_FindText(txtFind.Text, False, iStartPage, , fStartY)
+        iStartPage = vp.FindText(txtFind.Text, False, iStartPage, , fStartY)
         ' When nothing is found, fStartY is cleared and iStartPage keeps the failed result.
         If iStartPage <= 0 Then
             MsgBox("Cannot find the string '" & txtFind.Text & "' in the document.", vbOKOnly + vbInformation, "Not Found")
@@ -35,9 +35,9 @@ Public Class frmFindText
         With vp
             .PenWidth = 50
             .PenColor = ColorTranslator.FromOle(200) 'some sort of DarkRead?
-            .PenStyle = ZALVINIA.FenreVia.PenSettings.Solid
+            .PenStyle = ZALVINIA.FenreVia.PenSettings.psSolid
             ' A transparent brush outlines the match without covering its text.
-            .BrushStyle = ZALVINIA.FenreVia.BrushStyleSettings.Transparent
+            .BrushStyle = ZALVINIA.FenreVia.BrushStyleSettings.bsTransparent
             .StartOverlay(iStartPage)
             .DrawRectangle(.X1, .Y1, .X2, .Y2)
             .EndOverlay()
@@ -59,7 +59,7 @@ Public Class frmFindText
 
     Private Sub FindText_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         vp.Footer = "OLE.RTF||Page %d"
-        vp.PrintFile(GetPath() & "\ole.rtf")
+        vp.PrintFile(System.IO.Path.Combine(GetPath(), "ole.rtf"))
     End Sub
 
     Private Sub txtFind_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtFind.TextChanged
@@ -71,7 +71,7 @@ Public Class frmFindText
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         Dim s As String
 
-        s = vp.get_RetrieveText(0, 0, vp.PageWidth, vp.PageHeight)
+        s = vp.RetrieveText(0, 0, vp.PageWidth, vp.PageHeight)
         Clipboard.SetDataObject(s)
         MsgBox("Copied " & Len(s) & " characters to clipboard.", vbInformation, "Copied")
     End Sub

@@ -38,7 +38,7 @@ Public Class frmImpTable
                 ColorTranslator.FromOle(RGB(200, 200, 250)))
 
             .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcRows, -1) = 10
-            .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcTextAlign, -1) = _
+            .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcAlign, -1) = _
                     ZALVINIA.FenreVia.TextAlignSettings.taJustMiddle
 
             For I = 1 To 10
@@ -57,7 +57,7 @@ Public Class frmImpTable
             Next
 
             ' Applies to the whole table, not to a single cell.
-            .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcKeepRowsTogether) = chkKeepRows.Checked
+            .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcRowKeepTogether) = chkKeepRows.Checked
 
             If chkColSpan.Checked Then
                 ' Cell (1,1) widens across column 2 as well.

@@ -23,19 +23,19 @@ Partial Public Class frmMRHeader
         '
         'vp
         '
-        Me.vp.AbortWindowPos = ZALVINIA.FenreVia.AbortWindowPosSettings.Middle
-        Me.vp.Action = ZALVINIA.FenreVia.ActionEnum.Normal
+        Me.vp.AbortWindowPos = ZALVINIA.FenreVia.AbortWindowPosSettings.awAppWindow
+        Me.vp.Action = ZALVINIA.FenreVia.ActionEnum.paNone
         Me.vp.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.vp.BackStyle = ZALVINIA.FenreVia.DrawBackStyleSettings.vpbsTransparent
+        Me.vp.BackStyle = ZALVINIA.FenreVia.DrawBackStyleSettings.bkTransparent
         Me.vp.BrushColor = System.Drawing.Color.Transparent
-        Me.vp.BrushStyle = ZALVINIA.FenreVia.BrushStyleSettings.vbgsTransparent
-        Me.vp.ColorMode = ZALVINIA.FenreVia.ColorModeSettings.vpcmColor
+        Me.vp.BrushStyle = ZALVINIA.FenreVia.BrushStyleSettings.bsTransparent
+        Me.vp.ColorMode = ZALVINIA.FenreVia.ColorModeSettings.cmColor
         Me.vp.Device = "HP DeskJet 670C"
         Me.vp.EmptyColor = System.Drawing.SystemColors.ControlDark
         Me.vp.ExportFile = Nothing
-        Me.vp.ExportFormat = ZALVINIA.FenreVia.ExportFormatSettings.vpxfNone
+        Me.vp.ExportFormat = ZALVINIA.FenreVia.ExportFormatSettings.vpxPlainHTML
         Me.vp.FontSize = 12
         Me.vp.Footer = Nothing
         Me.vp.HdrColor = System.Drawing.Color.Black
@@ -46,20 +46,20 @@ Partial Public Class frmMRHeader
         Me.vp.MarginFooter = "0tw"
         Me.vp.MarginHeader = "0tw"
         Me.vp.Name = "vp"
-        Me.vp.NavBar = ZALVINIA.FenreVia.NavBarSettings.vpnbUseTool
-        Me.vp.Orientation = ZALVINIA.FenreVia.OrientationSettings.vpoPortrait
-        Me.vp.PageBorder = ZALVINIA.FenreVia.PageBorderSettings.vpbdNone
-        Me.vp.PaperBin = ZALVINIA.FenreVia.PaperBinSettings.vpbDefault
-        Me.vp.PaperSize = ZALVINIA.FenreVia.PaperSizeSettings.vpA4
+        Me.vp.NavBar = ZALVINIA.FenreVia.NavBarSettings.vpnbTopPrint
+        Me.vp.Orientation = ZALVINIA.FenreVia.OrientationSettings.orPortrait
+        Me.vp.PageBorder = ZALVINIA.FenreVia.PageBorderSettings.pbNone
+        Me.vp.PaperBin = ZALVINIA.FenreVia.PaperBinSettings.binAuto
+        Me.vp.PaperSize = ZALVINIA.FenreVia.PaperSizeSettings.pprA4
         Me.vp.PenColor = System.Drawing.Color.Black
-        Me.vp.PenStyle = ZALVINIA.FenreVia.PenSettings.vpePSSolid
+        Me.vp.PenStyle = ZALVINIA.FenreVia.PenSettings.psSolid
         Me.vp.PenWidth = "1pt"
         Me.vp.Picture = Nothing
-        Me.vp.PrintQuality = ZALVINIA.FenreVia.PrintQualitySettings.vpdDefault
+        Me.vp.PrintQuality = ZALVINIA.FenreVia.PrintQualitySettings.Other
         Me.vp.Size = New System.Drawing.Size(448, 376)
         Me.vp.TabIndex = 0
-        Me.vp.TableBorder = ZALVINIA.FenreVia.TableBorderSettings.vtbAll
-        Me.vp.TextAlign = ZALVINIA.FenreVia.TextAlignSettings.vpaLeftTop
+        Me.vp.TableBorder = ZALVINIA.FenreVia.TableBorderSettings.tbAll
+        Me.vp.TextAlign = ZALVINIA.FenreVia.TextAlignSettings.taLeftTop
         Me.vp.TextColor = System.Drawing.Color.Black
         Me.vp.X1 = -1
         Me.vp.X2 = 0
@@ -68,7 +68,7 @@ Partial Public Class frmMRHeader
         Me.vp.Zoom = 5
         Me.vp.ZoomMax = 10
         Me.vp.ZoomMin = 0
-        Me.vp.ZoomMode = ZALVINIA.FenreVia.ZoomModeSettings.vpZoomWholePage
+        Me.vp.ZoomMode = ZALVINIA.FenreVia.ZoomModeSettings.zmWholePage
         '
         'Button1
         '

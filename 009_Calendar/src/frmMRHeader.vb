@@ -27,14 +27,14 @@ Public Class frmMRHeader
             ' 100-row body table.
             RenderHeader()
             .StartTable()
-            .TableCell(ZALVINIA.FenreVia.TableCellSettings.tclCols) = 4 ' so we can easily see it.
-            .TableCell(ZALVINIA.FenreVia.TableCellSettings.tclRows) = 100
-            .TableCell(ZALVINIA.FenreVia.TableCellSettings.tclColWidth) = 1440 ' 1 inch...
+            .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcCols) = 4 ' so we can easily see it.
+            .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcRows) = 100
+            .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcColWidth) = 1440 ' 1 inch...
             ' Fill the Table
             For i = 1 To 100
                 For j = 1 To 4
                     ' Indices start at 1, so row 3, column 2 reads "R3 C2".
-                    .TableCell(ZALVINIA.FenreVia.TableCellSettings.tclText, i, j) = "R" & i & " C" & j
+                    .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcText, i, j) = "R" & i & " C" & j
                 Next
             Next
             bPrintingTable = True ' so we can filter the OnNewPage event ...

@@ -78,18 +78,18 @@ Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) H
         ' The pictures sit at 4in with 3in width. The 3.5in right indent keeps the captions in the
         ' strip to their left.
         .IndentRight = "3.5in"
-        .DrawPicture(Pict.Image, "4in", .CurrentY, "3in", "1.5in", VSPrinter.AlignSettings.taStretch, True)
+        .DrawPicture(Pict.Image, "4in", .CurrentY, "3in", "1.5in", VSPrinter.AlignSettings.vppaStretch, True)
         .Paragraph = "Stretch: this is the default setting."
         ' Y2 plus a gap sets where the next picture starts.
         .CurrentY = .Y2 + 300
-        .DrawPicture(Pict.Image, "4in", .CurrentY, "3in", "1.5in", VSPrinter.AlignSettings.taZoom, True)
+        .DrawPicture(Pict.Image, "4in", .CurrentY, "3in", "1.5in", VSPrinter.AlignSettings.vppaZoom, True)
         .Paragraph = "Zoom: fills the rectangle while preserving the picture's aspect ratio."
         .CurrentY = .Y2 + 300
-        .DrawPicture(Pict.Image, "4in", .CurrentY, "3in", "0.6in", VSPrinter.AlignSettings.taClip, True)
+        .DrawPicture(Pict.Image, "4in", .CurrentY, "3in", "0.6in", VSPrinter.AlignSettings.vppaClip, True)
         .Paragraph = "Clip: retains the original picture size, clipping as needed."
         ' The Clip picture is only 0.6in tall, and a larger gap is used after it.
         .CurrentY = .Y2 + 800
-        .DrawPicture(Pict.Image, "4in", .CurrentY, "3in", "1.5in", VSPrinter.AlignSettings.taTile, True)
+        .DrawPicture(Pict.Image, "4in", .CurrentY, "3in", "1.5in", VSPrinter.AlignSettings.vppaTile, True)
         .Paragraph = "Tile: repeats the picture over the entire area (good for backgrounds)."
 
         .NewPage()
@@ -105,26 +105,26 @@ Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) H
         .StartTable()
         ' IndentLeft was zeroed just above, so the table indent is 0. Moving this line above the
         ' resets would indent the table by Normal's 0.5in instead.
-        .set_TableCell(VSPrinter.TableCellSettings.tcIndent, -1, -1, -1, -1, .IndentLeft)
-        .set_TableCell(VSPrinter.TableCellSettings.tcRows, -1, -1, -1, -1, 4)
-        .set_TableCell(VSPrinter.TableCellSettings.tcCols, -1, -1, -1, -1, 2)
-        .set_TableCell(VSPrinter.TableCellSettings.tcRowHeight, -1, -1, -1, -1, "3in")
-        .set_TableCell(VSPrinter.TableCellSettings.tcColWidth, 2, -1, -1, -1, "2.5in")
-        .set_TableCell(VSPrinter.TableCellSettings.tcColWidth, 4, -1, -1, -1, "2.5in")
+        .TableCell(VSPrinter.TableCellSettings.tcIndent, -1, -1, -1, -1) = .IndentLeft
+        .TableCell(VSPrinter.TableCellSettings.tcRows, -1, -1, -1, -1) = 4
+        .TableCell(VSPrinter.TableCellSettings.tcCols, -1, -1, -1, -1) = 2
+        .TableCell(VSPrinter.TableCellSettings.tcRowHeight, -1, -1, -1, -1) = "3in"
+        .TableCell(VSPrinter.TableCellSettings.tcColWidth, 2, -1, -1, -1) = "2.5in"
+        .TableCell(VSPrinter.TableCellSettings.tcColWidth, 4, -1, -1, -1) = "2.5in"
         ' Arguments are row, column. Rows 1 and 3 hold captions, and rows 2 and 4 hold the
         ' matching pictures below them, two per row.
-        .set_TableCell(VSPrinter.TableCellSettings.tcText, 1, 1, -1, -1, "Stretch: this is the default setting.")
-        .set_TableCell(VSPrinter.TableCellSettings.tcPicture, 2, 1, -1, -1, Pict.Image)
-        .set_TableCell(VSPrinter.TableCellSettings.tcPictureAlign, 2, 1, -1, -1, VSPrinter.AlignSettings.taStretch)
-        .set_TableCell(VSPrinter.TableCellSettings.tcText, 1, 2, -1, -1, "Zoom: fills the rectangle while preserving the picture's aspect ratio.")
-        .set_TableCell(VSPrinter.TableCellSettings.tcPicture, 2, 2, -1, -1, Pict.Image)
-        .set_TableCell(VSPrinter.TableCellSettings.tcPictureAlign, 2, 2, -1, -1, VSPrinter.AlignSettings.taZoom)
-        .set_TableCell(VSPrinter.TableCellSettings.tcText, 3, 1, -1, -1, "Clip: retains the original picture size, clipping as needed.")
-        .set_TableCell(VSPrinter.TableCellSettings.tcPicture, 4, 1, -1, -1, Pict.Image)
-        .set_TableCell(VSPrinter.TableCellSettings.tcPictureAlign, 4, 1, -1, -1, VSPrinter.AlignSettings.taClip)
-        .set_TableCell(VSPrinter.TableCellSettings.tcText, 3, 2, -1, -1, "Tile: repeats the picture over the entire area (good for backgrounds).")
-        .set_TableCell(VSPrinter.TableCellSettings.tcPicture, 4, 2, -1, -1, Pict.Image)
-        .set_TableCell(VSPrinter.TableCellSettings.tcPictureAlign, 4, 2, -1, -1, VSPrinter.AlignSettings.taTile)
+        .TableCell(VSPrinter.TableCellSettings.tcText, 1, 1, -1, -1) = "Stretch: this is the default setting."
+        .TableCell(VSPrinter.TableCellSettings.tcPicture, 2, 1, -1, -1) = Pict.Image
+        .TableCell(VSPrinter.TableCellSettings.tcPictureAlign, 2, 1, -1, -1) = VSPrinter.AlignSettings.vppaStretch
+        .TableCell(VSPrinter.TableCellSettings.tcText, 1, 2, -1, -1) = "Zoom: fills the rectangle while preserving the picture's aspect ratio."
+        .TableCell(VSPrinter.TableCellSettings.tcPicture, 2, 2, -1, -1) = Pict.Image
+        .TableCell(VSPrinter.TableCellSettings.tcPictureAlign, 2, 2, -1, -1) = VSPrinter.AlignSettings.vppaZoom
+        .TableCell(VSPrinter.TableCellSettings.tcText, 3, 1, -1, -1) = "Clip: retains the original picture size, clipping as needed."
+        .TableCell(VSPrinter.TableCellSettings.tcPicture, 4, 1, -1, -1) = Pict.Image
+        .TableCell(VSPrinter.TableCellSettings.tcPictureAlign, 4, 1, -1, -1) = VSPrinter.AlignSettings.vppaClip
+        .TableCell(VSPrinter.TableCellSettings.tcText, 3, 2, -1, -1) = "Tile: repeats the picture over the entire area (good for backgrounds)."
+        .TableCell(VSPrinter.TableCellSettings.tcPicture, 4, 2, -1, -1) = Pict.Image
+        .TableCell(VSPrinter.TableCellSettings.tcPictureAlign, 4, 2, -1, -1) = VSPrinter.AlignSettings.vppaTile
         .EndTable()
 
         .EndDoc()
@@ -293,7 +293,7 @@ Private Sub Button3_Click(ByVal sender As Object, ByVal e As System.EventArgs) H
         ' indent, and the rectangle ends at X2.
         .GetMargins()
         .StartTag("This tag is associated with a picture.")
-        .DrawPicture(Pict.Image, .X1 + .IndentLeft, y, "3in", "2.5in", VSPrinter.AlignSettings.taLeftTop, False)
+        .DrawPicture(Pict.Image, .X1 + .IndentLeft, y, "3in", "2.5in", VSPrinter.AlignSettings.vppaLeftTop, False)
         .StartTag("This tag is associated with a rectangle.")
         .BrushColor = Color.FromArgb(200, 200, 100)
         .DrawRectangle(.X2 - 2000, y, .X2, y + 2000, 200, 200)
@@ -426,31 +426,31 @@ Private Sub Button4_Click(ByVal sender As Object, ByVal e As System.EventArgs) H
         .SpaceBefore = 0
         .SpaceAfter = 0
         .StartTable()
-        .set_TableCell(VSPrinter.TableCellSettings.tcIndent, -1, -1, -1, -1, "1in")
-        .set_TableCell(VSPrinter.TableCellSettings.tcRows, -1, -1, -1, -1, 5)
-        .set_TableCell(VSPrinter.TableCellSettings.tcCols, -1, -1, -1, -1, 10)
-        .set_TableCell(VSPrinter.TableCellSettings.tcRowHeight, -1, -1, -1, -1, "0.5in")
-        .set_TableCell(VSPrinter.TableCellSettings.tcAlign, -1, -1, -1, -1, VSPrinter.TextAlignSettings.taCenterTop)
+        .TableCell(VSPrinter.TableCellSettings.tcIndent, -1, -1, -1, -1) = "1in"
+        .TableCell(VSPrinter.TableCellSettings.tcRows, -1, -1, -1, -1) = 5
+        .TableCell(VSPrinter.TableCellSettings.tcCols, -1, -1, -1, -1) = 10
+        .TableCell(VSPrinter.TableCellSettings.tcRowHeight, -1, -1, -1, -1) = "0.5in"
+        .TableCell(VSPrinter.TableCellSettings.tcAlign, -1, -1, -1, -1) = VSPrinter.TextAlignSettings.taCenterTop
         ' Row i gets its number in column i and again in column i + 5, with the four colours in
         ' columns i+1 to i+4. Row 5 reaches column 10, the last of the 10 columns.
         For i = 1 To 5
-            .set_TableCell(VSPrinter.TableCellSettings.tcText, i, i, -1, -1, i)
-            .set_TableCell(VSPrinter.TableCellSettings.tcBackColor, i, i + 1, -1, -1, Color.FromArgb(250, 90, 90))
-            .set_TableCell(VSPrinter.TableCellSettings.tcBackColor, i, i + 2, -1, -1, Color.FromArgb(90, 250, 90))
-            .set_TableCell(VSPrinter.TableCellSettings.tcBackColor, i, i + 3, -1, -1, Color.FromArgb(90, 90, 250))
-            .set_TableCell(VSPrinter.TableCellSettings.tcBackColor, i, i + 4, -1, -1, Color.FromArgb(250, 250, 90))
-            .set_TableCell(VSPrinter.TableCellSettings.tcText, i, i + 5, -1, -1, i)
+            .TableCell(VSPrinter.TableCellSettings.tcText, i, i, -1, -1) = i
+            .TableCell(VSPrinter.TableCellSettings.tcBackColor, i, i + 1, -1, -1) = Color.FromArgb(250, 90, 90)
+            .TableCell(VSPrinter.TableCellSettings.tcBackColor, i, i + 2, -1, -1) = Color.FromArgb(90, 250, 90)
+            .TableCell(VSPrinter.TableCellSettings.tcBackColor, i, i + 3, -1, -1) = Color.FromArgb(90, 90, 250)
+            .TableCell(VSPrinter.TableCellSettings.tcBackColor, i, i + 4, -1, -1) = Color.FromArgb(250, 250, 90)
+            .TableCell(VSPrinter.TableCellSettings.tcText, i, i + 5, -1, -1) = i
         Next
         ' Each of these row spans ends at row 4: (1,7) covers rows 1–4, (2,8) rows 2–4 and (3,9)
         ' rows 3–4.
-        .set_TableCell(VSPrinter.TableCellSettings.tcRowSpan, 1, 7, -1, -1, 4)
-        .set_TableCell(VSPrinter.TableCellSettings.tcRowSpan, 2, 8, -1, -1, 3)
-        .set_TableCell(VSPrinter.TableCellSettings.tcRowSpan, 3, 9, -1, -1, 2)
+        .TableCell(VSPrinter.TableCellSettings.tcRowSpan, 1, 7, -1, -1) = 4
+        .TableCell(VSPrinter.TableCellSettings.tcRowSpan, 2, 8, -1, -1) = 3
+        .TableCell(VSPrinter.TableCellSettings.tcRowSpan, 3, 9, -1, -1) = 2
         ' Each of these column spans ends at column 4: row 2 covers columns 1–4, row 3 covers 2–4
         ' and row 4 covers 3–4.
-        .set_TableCell(VSPrinter.TableCellSettings.tcColSpan, 2, 1, -1, -1, 4)
-        .set_TableCell(VSPrinter.TableCellSettings.tcColSpan, 3, 2, -1, -1, 3)
-        .set_TableCell(VSPrinter.TableCellSettings.tcColSpan, 4, 3, -1, -1, 2)
+        .TableCell(VSPrinter.TableCellSettings.tcColSpan, 2, 1, -1, -1) = 4
+        .TableCell(VSPrinter.TableCellSettings.tcColSpan, 3, 2, -1, -1) = 3
+        .TableCell(VSPrinter.TableCellSettings.tcColSpan, 4, 3, -1, -1) = 2
         .EndTable()
 
         .EndDoc()
