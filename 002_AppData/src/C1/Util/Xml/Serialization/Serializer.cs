@@ -12,8 +12,8 @@ namespace C1.Util.Xml.Serialization
 	/// <summary>
 	/// Writes an object to XML and reads it back, driven by the attributes its members carry.
 	/// The object is an element named after its type. A public member with a getter and a setter,
-	/// or a getter returning a collection, is written unless it is marked
-	/// DesignerSerializationVisibility.Hidden or XmlIgnore, or is null or equal to its DefaultValue: as an
+	/// or a getter returning a collection, is written unless it is marked XmlIgnore or
+	/// DesignerSerializationVisibility.Hidden, or is null or equal to its DefaultValue: as an
 	/// attribute when marked XmlAttribute, otherwise as a child element named after the member.
 	/// A collection element holds one element per item, named by the tag the collection gives as
 	/// IMemberTypeEncoder, else by the item's type name; items are read back as the tag, the
@@ -68,7 +68,6 @@ namespace C1.Util.Xml.Serialization
 		public object Deserialize(Stream stream, Type type)
 		{
 			XmlTextReader reader = new XmlTextReader(stream);
-			reader.WhitespaceHandling = WhitespaceHandling.None;
 			reader.MoveToContent();
 			XmlElement root = (XmlElement)new XmlDocument().ReadNode(reader);
 			if (root.LocalName != type.Name)
