@@ -241,12 +241,16 @@ Partial Public Class FenreVia
         ' The state moves to printing before the print call and is not reset here.
         m_ReadyState = ReadyStateSettings.vpstPrinting
 
-        If TypeOf fromPage Is String Then
-            ' print range conversion?
-            Return DocPreview.Print(choose, CInt(fromPage), toPage)
-        End If
+        Try
+            If TypeOf fromPage Is String Then
+                ' print range conversion?
+                Return DocPreview.Print(choose, CInt(fromPage), toPage)
+            End If
 
-        Return DocPreview.Print(choose, CInt(fromPage), toPage)
+            Return DocPreview.Print(choose, CInt(fromPage), toPage)
+        Finally
+            HideAbortWindow()
+        End Try
     End Function
 
     Public Function PrintFile(ByVal fileName As String, Optional ByVal choose As Boolean = False) As Boolean
@@ -323,10 +327,11 @@ Partial Public Class FenreVia
         ' remember state:
         m_TagStarted = True
 
-        ' add bookmark:
-        Doc.AddOutlineEntry(1, Text)
-        ' EndDoc shows the navigation bar only when at least one outline entry has been added. All
-        ' entries are added at level 1.
+        ' add bookmark; a text "N|title" puts the title at outline level N, any other text at level 1:
+        Dim level As Integer = 1
+        If Text Like "#|*" Then level = CInt(Text.Substring(0, 1)) : Text = Text.Substring(2)
+        Doc.AddOutlineEntry(level, Text)
+        ' EndDoc shows the navigation bar only when at least one outline entry has been added.
         _hasOutlineTag = True
     End Sub
 

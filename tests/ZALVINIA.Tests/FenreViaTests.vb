@@ -118,7 +118,15 @@ Public Class FenreViaTests
             vp.StartTag("Details of the plan")
             vp.Paragraph = "The plan"
             vp.EndTag()
+            vp.StartTag("2|Costs")
+            vp.Paragraph = "Under the plan"
+            vp.EndTag()
             vp.EndDoc()
+
+            Dim preview = DirectCast(vp.Controls(0), C1.Win.C1PrintPreview.C1PrintPreview)
+            Dim outline As TreeView = preview.NavigationBar.Controls.OfType(Of TreeView)().First()
+            Assert.Equal(2, outline.Nodes.Count)
+            Assert.Equal("Costs", outline.Nodes(1).Nodes(0).Text)
 
             Assert.Equal(2, vp.FindTag("Details"))
             Dim area As New RectangleF(CSng(vp.X1), CSng(vp.Y1), CSng(vp.X2 - vp.X1), CSng(vp.Y2 - vp.Y1))
