@@ -106,6 +106,15 @@ Public Class SampleTests
     End Sub
 
     <Fact>
+    Public Sub Grid2PictureIsTheDottedPenFromTheProjectResources()
+        ' Not shown: its Load reads NWIND.MDB through OleDb, which Mono lacks.
+        Using frm As New frmGrid2
+            Dim picture = Find(Of PictureBox)(frm, "PictureBox1").Image
+            Assert.Equal(New Size(32, 32), picture.Size)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OrdDetailComputesSubTotalAndTotalAsGrid3DefinesThem()
         Dim ds As New OrdDetail
         ds.Orders.Rows.Add(1, "ALFKI", Nothing, Nothing, Nothing, Nothing, Nothing, 5.5D)
