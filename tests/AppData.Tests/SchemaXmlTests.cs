@@ -224,6 +224,23 @@ namespace AppData.Tests
 		}
 
 		[Fact]
+		public void FieldClonedForAnotherTableCarriesItsSettings()
+		{
+			Schema schema = MakeSchema();
+			TableField company = schema.Tables["Customers"].Fields["CompanyName"];
+			Table orders = schema.Tables["Orders"];
+
+			TableField clone = company.CloneForTable(orders);
+
+			Assert.NotSame(company, clone);
+			Assert.Same(orders, clone.Table);
+			Assert.Same(clone, orders.Fields["CompanyName"]);
+			Assert.Equal(typeof(string), clone.Type);
+			Assert.Equal("Company name required", clone.Constraints[0].ErrorDescription);
+			Assert.NotSame(company.Constraints[0], clone.Constraints[0]);
+		}
+
+		[Fact]
 		public void ConnectionsRoundTripThroughAString()
 		{
 			Schema schema = MakeSchema();
