@@ -214,7 +214,8 @@ namespace C1.Win.C1TrueDBGrid
                     {
                         int count = 0;
                         while (r + count < sorted.Count && Equals(key, sorted[r + count][ordinal])) count++;
-                        DataGridViewRow header = Rows[Rows.Add(groupColumn + ": " + key + " (" + count + ")")];
+                        DataGridViewRow header = Rows[Rows.Add(key + " (" + count + ")")];
+                        header.Tag = header.Cells[0].Value;
                         header.DefaultCellStyle.BackColor = SystemColors.ControlLight;
                         header.DefaultCellStyle.Font = new Font(Font, FontStyle.Bold);
                     }
@@ -246,6 +247,18 @@ namespace C1.Win.C1TrueDBGrid
             Rectangle text = Rectangle.FromLTRB(e.CellBounds.Left + 2, e.CellBounds.Top + groupArea.Height, e.CellBounds.Right, e.CellBounds.Bottom);
             TextRenderer.DrawText(e.Graphics, Convert.ToString(e.FormattedValue), e.CellStyle.Font, text, e.CellStyle.ForeColor, TextFormatFlags.VerticalCenter);
             e.Handled = true;
+        }
+
+        protected override void OnRowPostPaint(DataGridViewRowPostPaintEventArgs e)
+        {
+            base.OnRowPostPaint(e);
+            DataGridViewRow row = Rows[e.RowIndex];
+            if (!(row.Tag is string) || Columns.Count == 0) return;
+            // a group's heading spans the row
+            Rectangle bounds = GetCellDisplayRectangle(0, e.RowIndex, false);
+            bounds = Rectangle.FromLTRB(bounds.Left, bounds.Top, e.RowBounds.Right - 1, bounds.Bottom - 1);
+            using (Brush back = new SolidBrush(row.DefaultCellStyle.BackColor)) e.Graphics.FillRectangle(back, bounds);
+            TextRenderer.DrawText(e.Graphics, groupColumn + ": " + row.Tag, row.DefaultCellStyle.Font, bounds, ForeColor, TextFormatFlags.VerticalCenter);
         }
 
         protected override void OnColumnHeaderMouseClick(DataGridViewCellMouseEventArgs e)

@@ -105,9 +105,9 @@ namespace C1.Win.C1TrueDBGrid
             List<List<DataGridViewColumn>> runs = new List<List<DataGridViewColumn>> { new List<DataGridViewColumn>() };
             foreach (DataGridViewColumn column in grid.Columns.Cast<DataGridViewColumn>().Where(c => c.Visible).OrderBy(c => c.DisplayIndex))
             {
-                if (PageBreak != PageBreaksEnum.FitIntoArea && used + Points(column.Width) > bodyW && runs[runs.Count - 1].Count > 0)
+                if (Clipped && used >= bodyW) break;
+                if (PageBreak == PageBreaksEnum.OnColumn && used + Points(column.Width) > bodyW && runs[runs.Count - 1].Count > 0)
                 {
-                    if (PageBreak != PageBreaksEnum.OnColumn) break;
                     runs.Add(new List<DataGridViewColumn>());
                     used = 0;
                 }
@@ -123,6 +123,9 @@ namespace C1.Win.C1TrueDBGrid
             return doc;
         }
 
+        /// <summary>Whether a column that crosses the page edge is cut there.</summary>
+        private bool Clipped { get { return PageBreak == PageBreaksEnum.ClipAtPage || PageBreak == PageBreaksEnum.OnSplit; } }
+
         private static float Points(int pixels) { return pixels * 72f / 96f; }
 
         private static void Band(DocumentElementWithRO band, string text, int height, Style style)
@@ -134,20 +137,42 @@ namespace C1.Win.C1TrueDBGrid
             band.Height = height > 0 ? height : 24;
         }
 
+        /// <summary>The longest start of the text that fits the cell: a printed cell shows only what fits.</summary>
+        private static string Fit(Graphics g, string text, Font font, float width, float height, bool wrap)
+        {
+            height = Math.Max(height, g.MeasureString("X", font).Height);
+            Func<int, bool> fits = n =>
+            {
+                SizeF size = g.MeasureString(text.Substring(0, n), font, wrap ? (int)Math.Max(1, width) : int.MaxValue);
+                return size.Width <= width && size.Height <= height;
+            };
+            if (fits(text.Length)) return text;
+            int low = 0, high = text.Length;
+            while (low < high)
+            {
+                int middle = (low + high + 1) / 2;
+                if (fits(middle)) low = middle; else high = middle - 1;
+            }
+            return text.Substring(0, low);
+        }
+
         private RenderTable Table(C1PrintDocument.C1PrintDocument doc, List<DataGridViewColumn> columns, float bodyW)
         {
             RenderTable table = new RenderTable(doc);
             table.Style.Font = grid.Font;
             table.Header.Reprint = RepeatColumnHeaders;
-            table.StyleTableCell.WordWrap = WrapText == WrapTextEnum.Wrap
+            bool wrap = WrapText == WrapTextEnum.Wrap
                 || WrapText == WrapTextEnum.GridSetting && grid.DefaultCellStyle.WrapMode == DataGridViewTriState.True;
+            table.StyleTableCell.WordWrap = wrap;
             float[] widths = columns.Select(c => Points(c.Width)).ToArray();
             float sum = widths.Sum();
+            table.Columns.AddSome(widths.Length);
             for (int c = 0; c < widths.Length; c++)
             {
-                if (sum > bodyW || FillAreaWidth == FillEmptyEnum.ExtendAll) widths[c] *= bodyW / sum;
-                else if (FillAreaWidth == FillEmptyEnum.ExtendLast && c == widths.Length - 1) widths[c] += bodyW - sum;
-                table.Header.Cell(0, c).RenderText.Text = columns[c].HeaderText;
+                bool last = c == widths.Length - 1;
+                if (sum > bodyW && Clipped) { if (last) widths[c] -= sum - bodyW; }
+                else if (sum > bodyW || FillAreaWidth == FillEmptyEnum.ExtendAll) widths[c] *= bodyW / sum;
+                else if (FillAreaWidth == FillEmptyEnum.ExtendLast && last) widths[c] += bodyW - sum;
                 table.Columns[c].Width = widths[c];
             }
             Color headerBack = grid.ColumnHeadersDefaultCellStyle.BackColor;
@@ -157,16 +182,20 @@ namespace C1.Win.C1TrueDBGrid
             using (Graphics g = Graphics.FromImage(bitmap))
             {
                 g.PageUnit = GraphicsUnit.Point;
+                for (int c = 0; c < columns.Count; c++)
+                    table.Header.Cell(0, c).RenderText.Text = Fit(g, columns[c].HeaderText, table.Header.StyleTableCell.Font, widths[c] - 4, float.MaxValue, wrap);
                 int r = 0;
                 foreach (DataGridViewRow row in grid.Rows)
                 {
                     if (row.IsNewRow) continue;
-                    float textH = 0;
+                    Font font = row.DefaultCellStyle.Font ?? grid.Font;
+                    float textH = 0, maxH = VarRowHeight == RowHeightEnum.FixedHeight ? Points(row.Height)
+                        : VarRowHeight == RowHeightEnum.RestrictedHeight && MaxRowHeight > 0 ? MaxRowHeight : float.MaxValue;
                     for (int c = 0; c < columns.Count; c++)
                     {
                         string text = Convert.ToString(row.Cells[columns[c].Index].FormattedValue);
-                        table.Body.Cell(r, c).RenderText.Text = text;
-                        textH = Math.Max(textH, g.MeasureString(text, row.InheritedStyle.Font ?? grid.Font, (int)widths[c]).Height + 4);
+                        textH = Math.Max(textH, g.MeasureString(text, font, wrap ? (int)widths[c] : int.MaxValue).Height + 4);
+                        table.Body.Cell(r, c).RenderText.Text = Fit(g, text, font, widths[c] - 4, maxH - 4, wrap);
                     }
                     TableRow printed = table.Body.Rows[r++];
                     if (VarRowHeight == RowHeightEnum.FixedHeight) printed.Height = Points(row.Height);
