@@ -354,13 +354,14 @@ Partial Public Class FenreVia
     End Function
 
     ''' <summary>
-    ''' The range is inclusive. A row1 of -1 starts at row 0, the header. A row2 of -1 runs to the
-    ''' last body row. So the property's defaults of -1 and -1 cover the header and every body row.
+    ''' The range is inclusive. A row1 of -1 starts at row 0, the header, or at row 1 when the table
+    ''' has none. A row2 of -1 runs to the last body row. So the property's defaults of -1 and -1
+    ''' cover the header and every body row.
     ''' </summary>
     Private Sub TableRowsSetting(ByVal setting As TableCellSettings, ByVal row1 As Integer, ByVal row2 As Integer, ByVal Value As Object)
         Dim rr1, rr2, rr As Integer
         If row1 = -1 Then
-            rr1 = 0
+            rr1 = If(CurrentTableRO.Header.Rows.Count > 0, 0, 1)
         Else
             rr1 = row1
         End If

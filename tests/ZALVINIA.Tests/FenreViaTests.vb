@@ -76,10 +76,17 @@ Public Class FenreViaTests
             Assert.Equal(3, vp.TableCell(TableCellSettings.tcCols))
             cells.Clear()
             vp.EndTable()
-            vp.EndDoc()
-
             Assert.Equal(12, cells.Count)
             Assert.Contains("3,2=eight", cells)
+
+            vp.StartTable()
+            vp.TableCell(TableCellSettings.tcRows) = 2
+            vp.TableCell(TableCellSettings.tcCols) = 2
+            vp.TableCell(TableCellSettings.tcRowHeight) = "1in"
+            Assert.Equal(1440.0, CDbl(vp.TableCell(TableCellSettings.tcRowHeight, 2)), 1)
+            vp.EndTable()
+            vp.EndDoc()
+
             Dim text As String = PageText(vp, 1)
             Assert.Contains("alpha", text)
             Assert.Contains("eight", text)
