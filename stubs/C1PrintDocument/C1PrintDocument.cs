@@ -539,9 +539,7 @@ namespace C1.C1PrintDocument
             using (Graphics g = Graphics.FromImage(bmp))
             {
                 g.Clear(Color.White);
-                g.PageUnit = GraphicsUnit.Pixel;
-                g.ScaleTransform(dpi / 72, dpi / 72);
-                page.Draw(g, index + 1, Pages.Count);
+                page.Draw(g, dpi / 72, index + 1, Pages.Count);
             }
             return bmp;
         }
@@ -567,11 +565,8 @@ namespace C1.C1PrintDocument
                 int next = from - 1;
                 pd.PrintPage += (s, e) =>
                 {
-                    Graphics g = e.Graphics;
-                    g.PageUnit = GraphicsUnit.Point;
-                    if (!(pd.PrintController is PreviewPrintController))
-                        g.TranslateTransform(-e.PageSettings.HardMarginX * 0.72f, -e.PageSettings.HardMarginY * 0.72f);
-                    Pages[next].Draw(g, next + 1, Pages.Count);
+                    if (pd.PrintController is PreviewPrintController) Pages[next].Draw(e.Graphics, e.Graphics.DpiX / 72, next + 1, Pages.Count);
+                    else Pages[next].Draw(e.Graphics, 0, next + 1, Pages.Count);
                     next++;
                     e.HasMorePages = next < to;
                 };

@@ -15,13 +15,15 @@ namespace C1.C1PrintDocument
         public SizeF Size;
         public readonly List<PageItem> Items = new List<PageItem>();
 
-        /// <summary>Draws the page; g must measure in points.</summary>
-        public void Draw(Graphics g, int pageNo, int pageCount)
+        /// <summary>Draws the page on g in pixels, k pixels to a point (libgdiplus places text in
+        /// bitmaps otherwise than shapes under page units or transforms); with k = 0 in points (printing).</summary>
+        public void Draw(Graphics g, float k, int pageNo, int pageCount)
         {
+            g.PageUnit = k == 0 ? GraphicsUnit.Point : GraphicsUnit.Pixel;
             g.SmoothingMode = SmoothingMode.AntiAlias;
             g.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias;
             foreach (PageItem item in Items.OrderBy(i => LayerOrder(i.Layer)).ToList())
-                item.Draw(g, pageNo, pageCount);
+                item.Draw(g, k, pageNo, pageCount);
         }
 
         static int LayerOrder(DocumentPageLayerEnum layer)
@@ -43,7 +45,9 @@ namespace C1.C1PrintDocument
     {
         public DocumentPageLayerEnum Layer = DocumentPageLayerEnum.MainLayer;
         public RectangleF Bounds;
-        public abstract void Draw(Graphics g, int pageNo, int pageCount);
+        public abstract void Draw(Graphics g, float k, int pageNo, int pageCount);
+
+        internal static RectangleF Scale(RectangleF r, float k) { return k == 0 ? r : new RectangleF(r.X * k, r.Y * k, r.Width * k, r.Height * k); }
         /// <summary>The item as HTML, or null when it has none.</summary>
         public virtual string Html(int pageNo, int pageCount) { return null; }
 
@@ -63,13 +67,28 @@ namespace C1.C1PrintDocument
         public AlignVertEnum AlignVert;
         public bool WordWrap = true;
 
-        public override void Draw(Graphics g, int pageNo, int pageCount)
+        public override void Draw(Graphics g, float k, int pageNo, int pageCount)
         {
+            RectangleF r = Scale(Bounds, k);
             if (Back.A > 0)
-                using (Brush b = new SolidBrush(Back)) g.FillRectangle(b, Bounds);
+                using (Brush b = new SolidBrush(Back)) g.FillRectangle(b, r);
             using (Brush b = new SolidBrush(Color))
+            using (Font font = k == 0 ? PrintFont(Font) : PixelFont(Font, k))
             using (StringFormat f = Format(AlignHorz, AlignVert, WordWrap, false))
-                g.DrawString(Fill(Text, pageNo, pageCount), Font, b, Bounds, f);
+                g.DrawString(Fill(Text, pageNo, pageCount), font, b, r, f);
+        }
+
+        /// <summary>The font for a printer page measured in points: libgdiplus draws fonts there at
+        /// 96/72 of their size.</summary>
+        internal static Font PrintFont(Font font)
+        {
+            return new Font(font.FontFamily, font.SizeInPoints * 72f / 96f, font.Style, GraphicsUnit.Point);
+        }
+
+        /// <summary>The font with its size in pixels, k pixels to a point.</summary>
+        internal static Font PixelFont(Font font, float k)
+        {
+            return new Font(font.FontFamily, Math.Max(0.1f, font.SizeInPoints * k), font.Style, GraphicsUnit.Pixel);
         }
 
         public override string Html(int pageNo, int pageCount)
@@ -105,25 +124,27 @@ namespace C1.C1PrintDocument
         public Color LineColor, FillColor;
         public float LineWidth;
 
-        public override void Draw(Graphics g, int pageNo, int pageCount)
+        public override void Draw(Graphics g, float k, int pageNo, int pageCount)
         {
+            RectangleF r = Scale(Bounds, k);
+            PointF[] points = Points == null || k == 0 ? Points : Array.ConvertAll(Points, q => new PointF(q.X * k, q.Y * k));
             if (FillColor.A > 0 && Kind != ShapeKind.Line && Kind != ShapeKind.Polyline)
                 using (Brush b = new SolidBrush(FillColor))
                 {
-                    if (Kind == ShapeKind.Rectangle) g.FillRectangle(b, Bounds);
-                    else if (Kind == ShapeKind.Ellipse) g.FillEllipse(b, Bounds);
-                    else g.FillPolygon(b, Points);
+                    if (Kind == ShapeKind.Rectangle) g.FillRectangle(b, r);
+                    else if (Kind == ShapeKind.Ellipse) g.FillEllipse(b, r);
+                    else g.FillPolygon(b, points);
                 }
             if (LineWidth <= 0 || LineColor.A == 0) return;
-            using (Pen p = new Pen(LineColor, LineWidth))
+            using (Pen p = new Pen(LineColor, k == 0 ? LineWidth : Math.Max(1, LineWidth * k)))
             {
                 switch (Kind)
                 {
-                    case ShapeKind.Line: g.DrawLine(p, Points[0], Points[1]); break;
-                    case ShapeKind.Rectangle: g.DrawRectangle(p, Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height); break;
-                    case ShapeKind.Ellipse: g.DrawEllipse(p, Bounds); break;
-                    case ShapeKind.Polygon: g.DrawPolygon(p, Points); break;
-                    default: g.DrawLines(p, Points); break;
+                    case ShapeKind.Line: g.DrawLine(p, points[0], points[1]); break;
+                    case ShapeKind.Rectangle: g.DrawRectangle(p, r.X, r.Y, r.Width, r.Height); break;
+                    case ShapeKind.Ellipse: g.DrawEllipse(p, r); break;
+                    case ShapeKind.Polygon: g.DrawPolygon(p, points); break;
+                    default: g.DrawLines(p, points); break;
                 }
             }
         }
@@ -145,16 +166,17 @@ namespace C1.C1PrintDocument
         public Image Image;
         public bool Tile;
 
-        public override void Draw(Graphics g, int pageNo, int pageCount)
+        public override void Draw(Graphics g, float k, int pageNo, int pageCount)
         {
             if (Image == null) return;
+            RectangleF r = Scale(Bounds, k);
             if (Tile)
                 using (TextureBrush b = new TextureBrush(Image))
                 {
-                    b.TranslateTransform(Bounds.X, Bounds.Y);
-                    g.FillRectangle(b, Bounds);
+                    b.TranslateTransform(r.X, r.Y);
+                    g.FillRectangle(b, r);
                 }
-            else g.DrawImage(Image, Bounds);
+            else g.DrawImage(Image, r);
         }
     }
 
@@ -165,9 +187,9 @@ namespace C1.C1PrintDocument
         public readonly List<PageItem> Parts = new List<PageItem>();
         public readonly List<List<string>> Rows = new List<List<string>>();
 
-        public override void Draw(Graphics g, int pageNo, int pageCount)
+        public override void Draw(Graphics g, float k, int pageNo, int pageCount)
         {
-            foreach (PageItem p in Parts) p.Draw(g, pageNo, pageCount);
+            foreach (PageItem p in Parts) p.Draw(g, k, pageNo, pageCount);
         }
 
         public override string Html(int pageNo, int pageCount)

@@ -103,11 +103,6 @@ namespace C1.C1PrintDocument
             float[] fixedW = _table.Columns.Items.Select(col => col.FixedWidth(basis)).ToArray();
             List<int> auto = Enumerable.Range(0, n).Where(c => fixedW[c] <= 0).ToList();
             float rest = basis - fixedW.Sum();
-            if (tableW > 0 || !_table.AutoWidth)
-            {
-                for (int c = 0; c < n; c++) _colW[c] = fixedW[c] > 0 ? fixedW[c] : Math.Max(4, rest / Math.Max(1, auto.Count));
-                return;
-            }
             for (int c = 0; c < n; c++)
             {
                 if (fixedW[c] > 0) { _colW[c] = fixedW[c]; continue; }
@@ -119,9 +114,23 @@ namespace C1.C1PrintDocument
                 }
                 _colW[c] = w;
             }
+            // automatic columns share what the set widths leave: narrow ones keep their width and
+            // the wider ones share the rest when it is short; all of it goes, in proportion to their
+            // contents, when the table's width is set
             float autoSum = auto.Sum(c => _colW[c]);
-            if (autoSum > rest && autoSum > 0)
-                foreach (int c in auto) _colW[c] = Math.Max(4, _colW[c] * Math.Max(rest, 4 * auto.Count) / autoSum);
+            rest = Math.Max(rest, 4 * auto.Count);
+            if (autoSum > rest)
+            {
+                int left = auto.Count;
+                foreach (int c in auto.OrderBy(c => _colW[c]).ToList())
+                {
+                    float share = rest / left--;
+                    if (_colW[c] > share) _colW[c] = share;
+                    rest -= _colW[c];
+                }
+            }
+            else if (autoSum > 0 && (tableW > 0 || !_table.AutoWidth))
+                foreach (int c in auto) _colW[c] = _colW[c] * rest / autoSum;
         }
 
         void RowHeights()

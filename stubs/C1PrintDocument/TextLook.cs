@@ -20,7 +20,7 @@ namespace C1.C1PrintDocument
         static Graphics MakeMeasurer()
         {
             Graphics g = Graphics.FromImage(new Bitmap(1, 1));
-            g.PageUnit = GraphicsUnit.Point;
+            g.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias;
             return g;
         }
 
@@ -46,14 +46,15 @@ namespace C1.C1PrintDocument
             return s.Length == 0 ? " " : s;
         }
 
-        /// <summary>The text's size in points, wrapped at width (not wrapped when width is NaN).</summary>
+        /// <summary>The text's size in points (measured with the font sized in pixels, one to a point), wrapped at width (not wrapped when width is NaN).</summary>
         public SizeF Measure(string text, float width)
         {
             lock (Measurer)
                 using (StringFormat f = TextItem.Format(AlignHorz, AlignVert, Wrap, false))
+                using (Font font = TextItem.PixelFont(Font, 1))
                 {
-                    SizeF s = float.IsNaN(width) || !Wrap ? Measurer.MeasureString(Sample(text), Font, new PointF(0, 0), f)
-                        : Measurer.MeasureString(Sample(text), Font, new SizeF(width, 100000f), f);
+                    SizeF s = float.IsNaN(width) || !Wrap ? Measurer.MeasureString(Sample(text), font, new PointF(0, 0), f)
+                        : Measurer.MeasureString(Sample(text), font, new SizeF(width, 100000f), f);
                     return new SizeF((float)Math.Ceiling(s.Width) + 2, (float)Math.Ceiling(Math.Max(s.Height, Font.SizeInPoints * 1.1f)));
                 }
         }
@@ -65,7 +66,8 @@ namespace C1.C1PrintDocument
             int chars, lines;
             lock (Measurer)
                 using (StringFormat f = TextItem.Format(AlignHorz, AlignVertEnum.Top, Wrap, true))
-                    Measurer.MeasureString(text, Font, new SizeF(width, height), f, out chars, out lines);
+                using (Font font = TextItem.PixelFont(Font, 1))
+                    Measurer.MeasureString(text, font, new SizeF(width, height), f, out chars, out lines);
             return chars;
         }
 
