@@ -66,8 +66,8 @@ namespace C1.C1PrintDocument
         /// <summary>The current page, counting from 1.</summary>
         public int CurrentPage { get { return Pages.Count; } }
         public int PageCount { get { return Pages.Count; } }
-        /// <summary>The current column, counting from 1.</summary>
-        public int CurrentColumn { get { return _col + 1; } }
+        /// <summary>The current column, counting from 0.</summary>
+        public int CurrentColumn { get { return _col; } }
         public SizeF PrintableAreaSize { get { return new SizeF((float)FromPoints(PrintW), (float)FromPoints(PrintH)); } }
         public SizeF BodyAreaSize { get { return new SizeF((float)FromPoints(PrintW), (float)FromPoints(BodyH)); } }
 
