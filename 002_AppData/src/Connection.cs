@@ -15,12 +15,40 @@ namespace App.Data
 		private string connectionString = "";
 		private ConnectionType connectionType = ConnectionType.None;
 		private bool isHoldTransaction;
+		private SqlDialectInfo sqlDialectInfo;
+		private CustomProviderInfo customProviderInfo;
 
-		public Connection() {}
+		public Connection()
+		{
+			sqlDialectInfo = new SqlDialectInfo(this);
+			customProviderInfo = new CustomProviderInfo(this);
+		}
 
-		public Connection(Schema schema)
+		public Connection(Schema schema) : this()
 		{
 			this.schema = schema;
+		}
+
+		/// <summary>The SQL dialect of the database: name quoting, syntax, the identity select.</summary>
+		public SqlDialectInfo SqlDialectInfo
+		{
+			get { return sqlDialectInfo; }
+			set { sqlDialectInfo = value; }
+		}
+
+		/// <summary>The .NET data provider a connection of type Custom goes through.</summary>
+		public CustomProviderInfo CustomProviderInfo
+		{
+			get { return customProviderInfo; }
+			set { customProviderInfo = value; }
+		}
+
+		/// <summary>After loading: the connection joins its schema, and its dialect and provider join it.</summary>
+		internal void AfterDeserialize(Schema schema)
+		{
+			this.schema = schema;
+			sqlDialectInfo.AfterDeserialize(this);
+			customProviderInfo.Connection = this;
 		}
 
 		public string Name

@@ -24,6 +24,8 @@ namespace AppData.Tests
 			connection.Name = "Main";
 			connection.ConnectionString = "Data Source=nw.db";
 			connection.ConnectionType = ConnectionType.Custom;
+			connection.SqlDialectInfo.NameQuote = SqlQuoteEnum.DoubleQuote;
+			connection.CustomProviderInfo.AssemblyName = "Mono.Data.Sqlite";
 			schema.Connections.Add(connection);
 
 			DbTable customers = new DbTable(schema);
@@ -102,20 +104,9 @@ namespace AppData.Tests
 			return Encoding.UTF8.GetString(stream.ToArray());
 		}
 
-		/// <summary>
-		/// Reads a schema and lets its objects restore their references, owners first: tables,
-		/// then relations (which find tables and fields), then data sets (which find both).
-		/// </summary>
 		static Schema Load(string xml)
 		{
-			Schema schema = (Schema)new Serializer().Deserialize(new MemoryStream(Encoding.UTF8.GetBytes(xml)), typeof(Schema));
-			foreach (Table table in schema.Tables)
-				table.AfterDeserialize(schema);
-			foreach (Relation relation in schema.Relations)
-				relation.AfterDeserialize(schema);
-			foreach (DataSetDef dataSet in schema.DataSetDefs)
-				dataSet.AfterDeserialize(schema);
-			return schema;
+			return Schema.Load(new MemoryStream(Encoding.UTF8.GetBytes(xml)));
 		}
 
 		[Fact]
@@ -127,7 +118,12 @@ namespace AppData.Tests
 			// Every saved value comes back: saving the loaded schema gives the same XML.
 			Assert.Equal(xml, Save(schema));
 
+			Assert.False(schema.Modified);
+			Assert.DoesNotContain("Modified", xml);
 			Assert.Equal("Data Source=nw.db", schema.Connections["Main"].ConnectionString);
+			Assert.Equal(SqlQuoteEnum.DoubleQuote, schema.Connections["Main"].SqlDialectInfo.NameQuote);
+			Assert.Same(schema.Connections["Main"], schema.Connections["Main"].SqlDialectInfo.Connection);
+			Assert.Equal("Mono.Data.Sqlite", schema.Connections["Main"].CustomProviderInfo.AssemblyName);
 			DbTable customers = (DbTable)schema.Tables["Customers"];
 			DbTable orders = (DbTable)schema.Tables["Orders"];
 			Assert.Same(schema.Connections["Main"], orders.Connection);
@@ -161,6 +157,23 @@ namespace AppData.Tests
 			Assert.Same(orders, viewRelation.Child.Table);
 			Assert.Equal(DataAccessModeEnum.VirtualAutomatic, viewRelation.Child.DataAccessMode);
 			Assert.Equal(120, viewRelation.Child.DesignInfo.Left);
+		}
+
+		[Fact]
+		public void NamesTakenInTheSchemaAreMadeUnique()
+		{
+			Schema schema = MakeSchema();
+			Assert.True(schema.Modified);
+			DbTable second = new DbTable(schema);
+			second.Name = Schema.GetUniqueName(schema.Tables, "Customers_", "Customers", second);
+			Assert.Equal("Customers_1", second.Name);
+			Assert.Equal("Orders", Schema.GetUniqueName(schema.Tables, "Orders_", "Orders", schema.Tables["Orders"]));
+
+			// A view named as another view of its data set gets a free name.
+			DataSetDef dataSet = schema.DataSetDefs["CustOrders"];
+			TableView view = new TableView(dataSet, second);
+			view.Name = "customers";
+			Assert.Equal("customers1", view.Name);
 		}
 
 		[Fact]

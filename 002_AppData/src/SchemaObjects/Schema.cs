@@ -1,7 +1,10 @@
 using System;
 using System.Collections;
 using System.Globalization;
+using System.IO;
 using System.Reflection;
+using System.Xml.Serialization;
+using C1.Util.Xml.Serialization;
 
 namespace App.Data.SchemaObjects
 {
@@ -49,10 +52,44 @@ namespace App.Data.SchemaObjects
 		}
 
 		/// <summary>Whether the schema has been changed since it was loaded or saved.</summary>
+		[XmlIgnore]
 		public bool Modified
 		{
 			get { return modified; }
 			set { modified = value; }
+		}
+
+		/// <summary>Reads a schema saved by Save and restores the references between its objects.</summary>
+		public static Schema Load(Stream stream)
+		{
+			Schema schema = (Schema)new Serializer().Deserialize(stream, typeof(Schema));
+			schema.AfterDeserialize();
+			return schema;
+		}
+
+		/// <summary>Writes the schema to the stream as XML; the schema counts as unmodified after.</summary>
+		public void Save(Stream stream)
+		{
+			new Serializer().Serialize(stream, this, null);
+			modified = false;
+		}
+
+		/// <summary>
+		/// Lets the objects read from XML restore their references, owners first: connections,
+		/// then tables, then relations (which find tables and fields), then data set definitions
+		/// (which find both).
+		/// </summary>
+		internal void AfterDeserialize()
+		{
+			foreach (Connection connection in connections)
+				connection.AfterDeserialize(this);
+			foreach (Table table in tables)
+				table.AfterDeserialize(this);
+			foreach (Relation relation in relations)
+				relation.AfterDeserialize(this);
+			foreach (DataSetDef dataSetDef in dataSetDefs)
+				dataSetDef.AfterDeserialize(this);
+			modified = false;
 		}
 
 		/// <summary>Whether the schema belongs to an express connection.</summary>
