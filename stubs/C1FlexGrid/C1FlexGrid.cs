@@ -340,11 +340,11 @@ namespace C1.Win.C1FlexGrid
                         object value = this[r, c];
                         bool right = normal.TextAlign == TextAlignEnum.General && r >= Rows.Fixed && value != null && !(value is string)
                             && Type.GetTypeCode(value.GetType()) >= TypeCode.SByte && Type.GetTypeCode(value.GetType()) <= TypeCode.Decimal;
-                        var format = TextFormatFlags.VerticalCenter | TextFormatFlags.EndEllipsis
-                            | (right ? TextFormatFlags.Right : TextFormatFlags.Left)
-                            | (normal.WordWrap ? TextFormatFlags.WordBreak : TextFormatFlags.SingleLine);
                         text.Inflate(-2, 0);
-                        TextRenderer.DrawText(g, GetText(r, c), CellFont(r, c), text, fore, format);
+                        using (var format = new StringFormat { Alignment = right ? StringAlignment.Far : StringAlignment.Near, LineAlignment = StringAlignment.Center,
+                            Trimming = StringTrimming.EllipsisCharacter, FormatFlags = StringFormatFlags.NoClip | (normal.WordWrap ? 0 : StringFormatFlags.NoWrap) })
+                        using (var brush = new SolidBrush(fore))
+                            g.DrawString(GetText(r, c), CellFont(r, c), brush, text, format);
                     }
                 }
             }
@@ -515,6 +515,9 @@ namespace C1.Win.C1FlexGrid
         void PrintPage(object sender, PrintPageEventArgs e)
         {
             Graphics g = e.Graphics;
+            // Page bounds come in hundredths of an inch; drawing in points keeps text and lines together when Mono prints.
+            g.PageUnit = GraphicsUnit.Point;
+            g.ScaleTransform(0.72f, 0.72f);
             Rectangle bounds = e.MarginBounds;
             Font headerFont = PrintParameters.HeaderFont ?? Font, footerFont = PrintParameters.FooterFont ?? Font;
             int headerHeight = string.IsNullOrEmpty(printHeader) ? 0 : (int)headerFont.GetHeight(g) + 10;
@@ -549,7 +552,7 @@ namespace C1.Win.C1FlexGrid
             string[] parts = text.Split('\t');
             var aligns = new[] { StringAlignment.Near, StringAlignment.Center, StringAlignment.Far };
             for (int i = 0; i < parts.Length && i < 3; i++)
-                using (var format = new StringFormat { Alignment = aligns[i], LineAlignment = StringAlignment.Center })
+                using (var format = new StringFormat { Alignment = aligns[i], LineAlignment = StringAlignment.Center, FormatFlags = StringFormatFlags.NoClip })
                     g.DrawString(string.Format(parts[i], printPage, printPageCount), font, Brushes.Black, rect, format);
         }
     }
