@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Helpers shared by the sample forms: the program's folder and the day grid of a month.
 ''' </summary>
-Module modCalendar
+Public Module modCalendar
 
     ''' <summary>
     ''' The folder the program runs from; the samples read and write their files there.
