@@ -75,7 +75,12 @@ namespace C1.C1PrintDocument
             using (Brush b = new SolidBrush(Color))
             using (Font font = k == 0 ? PrintFont(Font) : PixelFont(Font, k))
             using (StringFormat f = Format(AlignHorz, AlignVert, WordWrap, false))
+            {
+                // libgdiplus draws no line that the box cannot hold whole: a box a rounding too short keeps its line
+                float line = font.GetHeight(g);
+                if (r.Height < line) r.Height = line + 1;
                 g.DrawString(Fill(Text, pageNo, pageCount), font, b, r, f);
+            }
         }
 
         /// <summary>The font for a printer page measured in points: libgdiplus draws fonts there at
