@@ -24,9 +24,11 @@ namespace App.Data.Designer
 			return null;
 		}
 
-		/// <summary>The field of the table bound to the database field, or null.</summary>
+		/// <summary>The field of the table bound to the database field, or null (also for no table).</summary>
 		internal static DbTableField GetDBTableField(Table table, string dbFieldName)
 		{
+			if (table == null)
+				return null;
 			foreach (TableField field in table.Fields)
 			{
 				DbTableField dbField = field as DbTableField;
@@ -36,10 +38,24 @@ namespace App.Data.Designer
 			return null;
 		}
 
-		/// <summary>Points the fields that refer to this field by name at its current name.</summary>
+		/// <summary>
+		/// Points the table view fields that name this table field (views of its table, in the
+		/// schema's data set definitions, whose field of that name has no table field) at it.
+		/// </summary>
 		internal static void ReassignRefFieldNames(Field field)
 		{
-			throw new NotImplementedException();
+			TableField tableField = field as TableField;
+			if (tableField == null || tableField.Table == null || tableField.Table.Schema == null)
+				return;
+			foreach (DataSetDef dataSetDef in tableField.Table.Schema.DataSetDefs)
+				foreach (TableView tableView in dataSetDef.TableViews)
+				{
+					if (tableView.Table != tableField.Table)
+						continue;
+					foreach (TableViewField viewField in tableView.Fields)
+						if (viewField.TableField == null && string.Compare(viewField.Name, field.Name, true, CultureInfo.InvariantCulture) == 0)
+							viewField.TableField = tableField;
+				}
 		}
 	}
 }
