@@ -79,6 +79,8 @@ namespace C1.C1PrintDocument
                 // libgdiplus draws no line that the box cannot hold whole: a box a rounding too short keeps its line
                 float line = font.GetHeight(g);
                 if (r.Height < line) r.Height = line + 1;
+                // glyphs drawn small take more room than measured: top-aligned text may run on below its box
+                if (AlignVert == AlignVertEnum.Top) r.Height *= 1.5f;
                 g.DrawString(Fill(Text, pageNo, pageCount), font, b, r, f);
             }
         }
