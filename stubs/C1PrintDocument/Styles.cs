@@ -41,11 +41,12 @@ namespace C1.C1PrintDocument
     public class Offsets
     {
         readonly C1DocStyle _owner;
-        internal Offsets(C1DocStyle owner) { _owner = owner; }
-        public Unit TopUnit { get; set; } = new Unit(0, UnitTypeEnum.Points);
-        public Unit BottomUnit { get; set; } = new Unit(0, UnitTypeEnum.Points);
-        public Unit LeftUnit { get; set; } = new Unit(0, UnitTypeEnum.Points);
-        public Unit RightUnit { get; set; } = new Unit(0, UnitTypeEnum.Points);
+        /// <summary>A bare number given as a unit string is in the document's default unit.</summary>
+        internal Offsets(C1DocStyle owner) { _owner = owner; All = 0; }
+        public Unit TopUnit { get; set; }
+        public Unit BottomUnit { get; set; }
+        public Unit LeftUnit { get; set; }
+        public Unit RightUnit { get; set; }
         public double Top { get { return Get(TopUnit); } set { TopUnit = Make(value); } }
         public double Bottom { get { return Get(BottomUnit); } set { BottomUnit = Make(value); } }
         public double Left { get { return Get(LeftUnit); } set { LeftUnit = Make(value); } }
@@ -58,7 +59,8 @@ namespace C1.C1PrintDocument
         internal float BottomPt { get { return (float)BottomUnit.ToPoints(0); } }
         internal float LeftPt { get { return (float)LeftUnit.ToPoints(0); } }
         internal float RightPt { get { return (float)RightUnit.ToPoints(0); } }
-        internal void CopyFrom(Offsets o) { TopUnit = o.TopUnit; BottomUnit = o.BottomUnit; LeftUnit = o.LeftUnit; RightUnit = o.RightUnit; }
+        internal void CopyFrom(Offsets o) { TopUnit = Copy(o.TopUnit); BottomUnit = Copy(o.BottomUnit); LeftUnit = Copy(o.LeftUnit); RightUnit = Copy(o.RightUnit); }
+        static Unit Copy(Unit u) { return new Unit(u.Value, u.Type); }
     }
 
     public class Borders

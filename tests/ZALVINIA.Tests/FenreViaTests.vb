@@ -168,6 +168,8 @@ Public Class FenreViaTests
     Public Sub StylesAreStoredAppliedAndKeptApart()
         Using vp As New FenreVia
             vp.FontSize = 20
+            vp.IndentLeft = 100
+            Assert.Equal(100.0, CDbl(vp.IndentLeft), 1)
             vp.Styles.Add("Big", FenreViaStyles.StyleFlagsSettings.vpsAll)
             vp.FontSize = 8
             vp.FontBold = True
@@ -177,10 +179,12 @@ Public Class FenreViaTests
             Assert.Equal(20.0F, vp.FontSize)
             Assert.False(vp.FontBold)
             vp.FontSize = 30
+            vp.IndentLeft = 300
             vp.Styles.Apply(1)
             Assert.Equal(8.0F, vp.FontSize)
             vp.Styles.Apply("Big")
             Assert.Equal(20.0F, vp.FontSize)
+            Assert.Equal(100.0, CDbl(vp.IndentLeft), 1)
 
             Assert.Equal("Small", vp.Styles(1))
             vp.Styles.Remove("Big")
