@@ -22,11 +22,24 @@ namespace App.Data
 		private bool caseSensitive;
 		private bool constraintsEnabled = true;
 		private bool appInfoEnabled;
+		private string dataSetDefName = "";
+		private SchemaLoader loader;
+
+		/// <summary>Raised with the errors met while rows are edited through bound controls.</summary>
+		public event System.Threading.ThreadExceptionEventHandler Error;
 
 		/// <summary>The list change notices the data set's rowsets raise (the NotificationMode of its sessions).</summary>
 		internal ListChangedFlags djc = ListChangedFlags.AdoNet;
 
 		public C1DataSet() {}
+
+		/// <summary>A data set made from the data set definition of the schema named dataSetDefName.</summary>
+		public C1DataSet(Schema schema, string dataSetDefName)
+		{
+			this.dataSetDefName = dataSetDefName;
+			SetSchema(schema);
+			RefreshStructure();
+		}
 
 		protected C1DataSet(string key, IComponent owner)
 		{
@@ -76,6 +89,19 @@ namespace App.Data
 			get { return dataSetDef; }
 		}
 
+		/// <summary>The name of the data set definition the data set is made from.</summary>
+		public string DataSetDefName
+		{
+			get { return dataSetDefName; }
+			set { dataSetDefName = value; }
+		}
+
+		/// <summary>The schema the data set is made from.</summary>
+		public Schema Schema
+		{
+			get { return schema; }
+		}
+
 		internal DiagramSession DiagramSession
 		{
 			get { return diagramSession; }
@@ -89,19 +115,68 @@ namespace App.Data
 		/// <summary>Makes the data set's tables anew from its schema and data set definition.</summary>
 		protected virtual void RefreshStructure()
 		{
-			throw new NotImplementedException();
+			dataSetDef = schema.DataSetDefs[dataSetDefName];
+			if (dataSetDef == null)
+				throw new ArgumentException(ErrorMessages.UnknownDataSetDef + dataSetDefName);
+			diagramSession = new DiagramSession(this, dataSetDef);
+			loader = new SchemaLoader(diagramSession);
+			loader.Load();
+			diagramSession.RowsetSession.SetRowsetsMode(true);
+		}
+
+		/// <summary>Fills the tables and views of the data set from the database.</summary>
+		public void Fill()
+		{
+			Fill(new FilterConditions());
+		}
+
+		/// <summary>
+		/// Fills the tables and views of the data set from the database, the rows of a view limited
+		/// by its filter conditions. Relations are checked once every view is filled.
+		/// </summary>
+		public void Fill(FilterConditions filter)
+		{
+			RowsetSession rowsetSession = diagramSession.RowsetSession;
+			bool enforceConstraints = rowsetSession.EnforceConstraints;
+			rowsetSession.EnforceConstraints = false;
+			try
+			{
+				rowsetSession.ClearAll();
+				loader.FetchData(filter, null, null, null, false);
+			}
+			finally
+			{
+				rowsetSession.EnforceConstraints = enforceConstraints;
+			}
+		}
+
+		/// <summary>The data table of the table view of that name; null if the data set has none.</summary>
+		public C1DataTable GetTableView(string name)
+		{
+			TableView tableView = dataSetDef.TableViews[name];
+			Rowset rowset = tableView == null ? null : diagramSession.GetDataGenerator(tableView);
+			return rowset == null ? null : rowset.DataTable;
+		}
+
+		/// <summary>The data table of the schema table of that name; null if the data set has none.</summary>
+		public C1DataTable GetTable(string name)
+		{
+			Table table = schema.Tables[name];
+			Rowset rowset = table == null ? null : diagramSession.GetDataTable(table);
+			return rowset == null ? null : rowset.DataTable;
 		}
 
 		/// <summary>Whether the rows of the table view are kept in memory rather than fetched.</summary>
 		internal bool IsMemoryResident(TableView tableView)
 		{
-			throw new NotImplementedException();
+			return tableView.MemoryResident;
 		}
 
-		/// <summary>Reports an error or status of the data set to its listeners.</summary>
+		/// <summary>Reports an error met while rows are edited to the Error listeners.</summary>
 		internal void NotifyEvent(DataSetEventStatusEnum status, Exception e)
 		{
-			throw new NotImplementedException();
+			if (Error != null && status == DataSetEventStatusEnum.ErrorsOccured)
+				Error(this, new System.Threading.ThreadExceptionEventArgs(e));
 		}
 	}
 }

@@ -37,7 +37,7 @@ namespace App.Data
 		/// <summary>The index in ChildRowset of the row behind the owner's row, or -1.</summary>
 		internal virtual int GetChildIndex(int rowIndex)
 		{
-			throw new NotImplementedException();
+			return -1;
 		}
 
 		/// <summary>The item of ChildRowset behind the owner's row, or null.</summary>
@@ -57,24 +57,31 @@ namespace App.Data
 			throw new NotImplementedException();
 		}
 
+		/// <summary>Whether a row of the owner refers to the item of ChildRowset.</summary>
 		internal virtual bool HasReferenceTo(DataItem item)
 		{
-			throw new NotImplementedException();
+			return false;
 		}
 
+		/// <summary>Whether a row of ChildRowset has changes not yet accepted.</summary>
 		internal virtual bool HasChanges()
 		{
-			throw new NotImplementedException();
+			foreach (DataItem item in childRowset.Items)
+			{
+				if (item.HasChanges)
+					return true;
+			}
+			return false;
 		}
 
+		/// <summary>Tells the link the owner's current row; the links made here keep no position.</summary>
 		internal virtual void SetPosition(int position)
 		{
-			throw new NotImplementedException();
 		}
 
+		/// <summary>Forgets what the link keeps of the owner's rows; the links made here read them anew each time.</summary>
 		internal virtual void Reset()
 		{
-			throw new NotImplementedException();
 		}
 
 		internal virtual void AttachRow(StorageRow row)
@@ -129,11 +136,34 @@ namespace App.Data
 		{
 			dvr = ownerRowset;
 			Index = index;
+			ownerRowset.ChildLinks.Add(this);
 		}
 
 		internal override int GetChildIndex(int rowIndex)
 		{
-			throw new NotImplementedException();
+			if (rowIndex < 0 || rowIndex >= dvr.Items.Count)
+				return -1;
+			return ReadIndex(((DataItem)dvr.Items[rowIndex]).StorageRow, Index);
+		}
+
+		/// <summary>The row position kept in the column of the storage row (its original value once deleted), or -1.</summary>
+		internal static int ReadIndex(StorageRow row, int column)
+		{
+			object value = row.RowState == System.Data.DataRowState.Deleted
+				? row[column, System.Data.DataRowVersion.Original] : row[column];
+			return value == DBNull.Value ? -1 : Convert.ToInt32(value);
+		}
+
+		internal override bool HasReferenceTo(DataItem item)
+		{
+			if (item.Rowset != childRowset)
+				return false;
+			for (int i = 0; i < dvr.Items.Count; i++)
+			{
+				if (GetChildIndex(i) == item.RowIndex)
+					return true;
+			}
+			return false;
 		}
 	}
 
@@ -168,10 +198,23 @@ namespace App.Data
 			return GetChildIndex(viewIndex);
 		}
 
+		/// <summary>Every row of the view stands on a row of the table.</summary>
+		internal override bool Required
+		{
+			get { return true; }
+		}
+
 		/// <summary>The index in the view of the given simple rowset row, or -1.</summary>
 		internal int FromSimpleIndex(int simpleIndex)
 		{
-			throw new NotImplementedException();
+			if (simpleIndex == -1)
+				return -1;
+			for (int i = 0; i < dvr.Items.Count; i++)
+			{
+				if (GetChildIndex(i) == simpleIndex)
+					return i;
+			}
+			return -1;
 		}
 	}
 

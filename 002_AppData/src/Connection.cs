@@ -1,5 +1,7 @@
 using System;
 using System.Collections;
+using System.Data;
+using System.Reflection;
 using System.Globalization;
 using App.Data.SchemaObjects;
 
@@ -15,6 +17,8 @@ namespace App.Data
 		private string connectionString = "";
 		private ConnectionType connectionType = ConnectionType.None;
 		private bool isHoldTransaction;
+		private IDbConnection dbConnection;
+		private IDbTransaction transaction;
 		private SqlDialectInfo sqlDialectInfo;
 		private CustomProviderInfo customProviderInfo;
 
@@ -93,29 +97,136 @@ namespace App.Data
 			get { return isHoldTransaction; }
 		}
 
+		/// <summary>The provider's connection while the connection is open; null before the first Open.</summary>
+		internal IDbConnection DbConnection
+		{
+			get { return dbConnection; }
+		}
+
+		/// <summary>The transaction begun on the connection, or null.</summary>
+		internal IDbTransaction Transaction
+		{
+			get { return transaction; }
+		}
+
+		/// <summary>Opens the connection through the provider its ConnectionType names.</summary>
 		internal void Open()
 		{
-			throw new NotImplementedException();
+			if (dbConnection == null)
+				dbConnection = CreateDbConnection();
+			if (dbConnection.State != ConnectionState.Open)
+				dbConnection.Open();
 		}
 
 		internal void Close()
 		{
-			throw new NotImplementedException();
+			if (dbConnection != null)
+				dbConnection.Close();
+			transaction = null;
+			isHoldTransaction = false;
 		}
 
 		internal void BeginTransaction()
 		{
-			throw new NotImplementedException();
+			transaction = dbConnection.BeginTransaction();
+			isHoldTransaction = true;
 		}
 
 		internal void CommitTransaction()
 		{
-			throw new NotImplementedException();
+			IDbTransaction done = transaction;
+			transaction = null;
+			isHoldTransaction = false;
+			done.Commit();
 		}
 
 		internal void RollbackTransaction()
 		{
-			throw new NotImplementedException();
+			IDbTransaction done = transaction;
+			transaction = null;
+			isHoldTransaction = false;
+			done.Rollback();
+		}
+
+		/// <summary>
+		/// Makes the provider's connection: OleDb and SqlClient from System.Data; Custom from the
+		/// assembly and type CustomProviderInfo names.
+		/// </summary>
+		private IDbConnection CreateDbConnection()
+		{
+			IDbConnection connection;
+			switch (connectionType)
+			{
+				case ConnectionType.OleDb:
+					connection = new System.Data.OleDb.OleDbConnection();
+					break;
+				case ConnectionType.SqlClient:
+					connection = new System.Data.SqlClient.SqlConnection();
+					break;
+				case ConnectionType.Custom:
+					Assembly assembly = Assembly.Load(customProviderInfo.AssemblyName);
+					connection = (IDbConnection)Activator.CreateInstance(assembly.GetType(customProviderInfo.ConnectionTypeName, true));
+					break;
+				default:
+					throw new InvalidOperationException(Consts.SC_ERR_NO_CONN_TYPE);
+			}
+			connection.ConnectionString = connectionString;
+			return connection;
+		}
+
+		/// <summary>A command on the open connection, inside its transaction if one is held.</summary>
+		internal IDbCommand CreateCommand(string commandText)
+		{
+			IDbCommand command = dbConnection.CreateCommand();
+			command.CommandText = commandText;
+			command.Transaction = transaction;
+			return command;
+		}
+
+		/// <summary>
+		/// The marker of parameter number (counted from 1) in SQL text: "?" for OleDb, "@p"
+		/// and the number for SqlClient, SqlParameterNameFormat for a custom provider.
+		/// </summary>
+		internal string GetParameterMarker(int number, string name)
+		{
+			switch (connectionType)
+			{
+				case ConnectionType.SqlClient:
+					return "@p" + number.ToString(CultureInfo.InvariantCulture);
+				case ConnectionType.Custom:
+					return string.Format(CultureInfo.InvariantCulture, customProviderInfo.SqlParameterNameFormat, number, name);
+				default:
+					return "?";
+			}
+		}
+
+		/// <summary>Adds the value to the command as parameter number (counted from 1).</summary>
+		internal void AddParameter(IDbCommand command, int number, string name, object value)
+		{
+			IDbDataParameter parameter = command.CreateParameter();
+			if (connectionType == ConnectionType.SqlClient)
+				parameter.ParameterName = GetParameterMarker(number, name);
+			else if (connectionType == ConnectionType.Custom)
+				parameter.ParameterName = string.Format(CultureInfo.InvariantCulture, customProviderInfo.ParameterNameFormat, number, name);
+			parameter.Value = value == null ? DBNull.Value : value;
+			command.Parameters.Add(parameter);
+		}
+
+		/// <summary>
+		/// The name quoted as the SQL dialect says: always where AlwaysEscapeNames is set,
+		/// otherwise only a name that is not a plain identifier.
+		/// </summary>
+		internal string QuoteName(string name)
+		{
+			bool plain = name.Length != 0 && !char.IsDigit(name[0]);
+			foreach (char c in name)
+			{
+				if (!char.IsLetterOrDigit(c) && c != '_')
+					plain = false;
+			}
+			if (plain && !sqlDialectInfo.AlwaysEscapeNames)
+				return name;
+			return sqlDialectInfo.LeftNameQuotationMark + name + sqlDialectInfo.RightNameQuotationMark;
 		}
 
 		public override string ToString()

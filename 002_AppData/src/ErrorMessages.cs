@@ -33,6 +33,7 @@ namespace App.Data
 		// Table views and data set definitions
 		internal static readonly string OnlyNormalTableView = T.Translate("Only a table view in Normal data access mode can be used here.");
 		internal static readonly string ViewErrFromView = T.Translate("A view cannot be based on another view: ");
+		internal static readonly string UnknownDataSetDef = T.Translate("The schema has no data set definition named ");
 		internal static readonly string NonSelectableCommand = T.Translate("The select command of a table cannot be made.");
 		internal static readonly string UnconnectableTableView = T.Translate("A table view of the composite table cannot be connected to the others: ");
 		internal static readonly string RelationBeforeGenerate = T.Translate("A relation is used before the tables it relates are made.");

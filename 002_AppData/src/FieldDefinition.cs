@@ -1,5 +1,6 @@
 using System;
 using System.Collections;
+using System.Data;
 using App.Data.SchemaObjects;
 
 namespace App.Data
@@ -64,14 +65,20 @@ namespace App.Data
 			get { return schemaField.ReadOnly; }
 		}
 
+		/// <summary>Whether the field may be left null or empty.</summary>
 		internal virtual bool AllowDBNull
 		{
-			get { throw new NotImplementedException(); }
+			get { return schemaField.EffectiveAllowDbNull; }
 		}
 
+		/// <summary>Whether a row may be committed with the field null: also where the server makes the value.</summary>
 		internal virtual bool AllowNull
 		{
-			get { throw new NotImplementedException(); }
+			get
+			{
+				return AllowDBNull || schemaField.AutoIncrement == AutoIncrementEnum.Server
+					|| schemaField.AutoIncrement == AutoIncrementEnum.ClientAndServer;
+			}
 		}
 
 		internal virtual void Attach(Rowset rowset, int no)
@@ -86,24 +93,25 @@ namespace App.Data
 
 		internal virtual void SetPosition(int position) {}
 
-		internal virtual object InternalGet(DataItem item, bool callListeners, DataRowVersionEnum version, bool onlyAttachedItems, bool convert)
+		/// <summary>The value of the field in the item, in the version asked for.</summary>
+		internal abstract object InternalGet(DataItem item, bool callListeners, DataRowVersionEnum version, bool onlyAttachedItems, bool convert);
+
+		/// <summary>Stores the value in the item, with no notices.</summary>
+		internal abstract void SetValue(DataItem item, object value);
+
+		/// <summary>The current value of the field in the row at the index.</summary>
+		internal object GetValue(int rowIndex)
 		{
-			throw new NotImplementedException();
+			return InternalGet((DataItem)rowset.Items[rowIndex], false, DataRowVersionEnum.Current, true, true);
 		}
 
-		internal virtual object GetValue(int rowIndex)
+		/// <summary>The error text set on the field of the item; "" for none.</summary>
+		internal string GetError(DataItem item)
 		{
-			throw new NotImplementedException();
-		}
-
-		internal virtual void SetValue(DataItem item, object value)
-		{
-			throw new NotImplementedException();
-		}
-
-		internal virtual string GetError(DataItem item)
-		{
-			throw new NotImplementedException();
+			ArrayList errors = item.FieldErrors;
+			if (errors == null || no >= errors.Count || errors[no] == null)
+				return "";
+			return (string)errors[no];
 		}
 	}
 
@@ -140,6 +148,24 @@ namespace App.Data
 		internal ArrayList BoundViews
 		{
 			get { return boundViews; }
+		}
+
+		/// <summary>
+		/// Reads the storage column; a version the row does not hold gives the current one, or the
+		/// original one of a deleted row.
+		/// </summary>
+		internal override object InternalGet(DataItem item, bool callListeners, DataRowVersionEnum version, bool onlyAttachedItems, bool convert)
+		{
+			StorageRow row = item.StorageRow;
+			DataRowVersion rowVersion = StateMapper.ToDataRowVersion(version);
+			if (!row.HasVersion(rowVersion))
+				rowVersion = row.RowState == DataRowState.Deleted ? DataRowVersion.Original : DataRowVersion.Default;
+			return row[m_ordinal, rowVersion];
+		}
+
+		internal override void SetValue(DataItem item, object value)
+		{
+			item.StorageRow[m_ordinal] = value == null ? DBNull.Value : value;
 		}
 	}
 
@@ -178,6 +204,27 @@ namespace App.Data
 		internal int chb(int rowIndex)
 		{
 			return link.GetChildIndex(rowIndex);
+		}
+
+		internal override bool AllowDBNull
+		{
+			get { return SourceColumn.AllowDBNull; }
+		}
+
+		/// <summary>The value of the source column in the row behind the item; null where there is no such row.</summary>
+		internal override object InternalGet(DataItem item, bool callListeners, DataRowVersionEnum version, bool onlyAttachedItems, bool convert)
+		{
+			DataItem source = link.FindSlaveItem(item.RowIndex);
+			if (source == null)
+				return DBNull.Value;
+			return SourceColumn.InternalGet(source, callListeners, version, onlyAttachedItems, convert);
+		}
+
+		internal override void SetValue(DataItem item, object value)
+		{
+			DataItem source = link.FindSlaveItem(item.RowIndex);
+			if (source != null)
+				SourceColumn.SetValue(source, value);
 		}
 	}
 }

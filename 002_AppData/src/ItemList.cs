@@ -79,9 +79,13 @@ namespace App.Data
 				listChanged(this, args);
 		}
 
+		/// <summary>One property per column of the rowset, read and written through the data items.</summary>
 		public PropertyDescriptorCollection GetItemProperties(PropertyDescriptor[] listAccessors)
 		{
-			throw new NotImplementedException();
+			PropertyDescriptor[] properties = new PropertyDescriptor[rowset.Columns.Count];
+			for (int i = 0; i < properties.Length; i++)
+				properties[i] = new ColumnPropertyDescriptor(rowset.Columns[i]);
+			return new PropertyDescriptorCollection(properties);
 		}
 
 		public string GetListName(PropertyDescriptor[] listAccessors)
@@ -99,10 +103,10 @@ namespace App.Data
 		public object SyncRoot { get { return list.SyncRoot; } }
 		public IEnumerator GetEnumerator() { return list.GetEnumerator(); }
 
-		public object AddNew() { throw new NotImplementedException(); }
-		public bool AllowEdit { get { return true; } }
-		public bool AllowNew { get { return true; } }
-		public bool AllowRemove { get { return true; } }
+		public object AddNew() { return rowset.AddNewItem(); }
+		public bool AllowEdit { get { return !rowset.ReadOnly; } }
+		public bool AllowNew { get { return rowset.AllowAddNew; } }
+		public bool AllowRemove { get { return rowset.AllowDelete; } }
 		public bool SupportsChangeNotification { get { return true; } }
 		public bool SupportsSearching { get { return false; } }
 		public bool SupportsSorting { get { return false; } }
@@ -114,5 +118,53 @@ namespace App.Data
 		public void ApplySort(PropertyDescriptor property, ListSortDirection direction) { throw new NotSupportedException(); }
 		public void RemoveSort() { throw new NotSupportedException(); }
 		public int Find(PropertyDescriptor property, object key) { throw new NotSupportedException(); }
+	}
+
+	/// <summary>A column of a rowset as a property of its data items, for bound controls.</summary>
+	internal class ColumnPropertyDescriptor : PropertyDescriptor
+	{
+		private FieldDefinition column;
+
+		internal ColumnPropertyDescriptor(FieldDefinition column) : base(column.Name, null)
+		{
+			this.column = column;
+		}
+
+		public override Type ComponentType
+		{
+			get { return typeof(DataItem); }
+		}
+
+		public override Type PropertyType
+		{
+			get { return column.DataType; }
+		}
+
+		public override bool IsReadOnly
+		{
+			get { return column.ReadOnly || column.duy.ReadOnly; }
+		}
+
+		public override object GetValue(object component)
+		{
+			return ((DataItem)component)[column.No];
+		}
+
+		public override void SetValue(object component, object value)
+		{
+			((DataItem)component)[column.No] = value;
+		}
+
+		public override bool CanResetValue(object component)
+		{
+			return false;
+		}
+
+		public override void ResetValue(object component) {}
+
+		public override bool ShouldSerializeValue(object component)
+		{
+			return false;
+		}
 	}
 }

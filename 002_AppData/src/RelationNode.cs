@@ -127,5 +127,11 @@ namespace App.Data
 			: base(ownerRowset, referencedRowset, entity, -1, null)
 		{
 		}
+
+		/// <summary>The row of the composite rowset at the same position.</summary>
+		internal override int GetChildIndex(int rowIndex)
+		{
+			return rowIndex < childRowset.Items.Count ? rowIndex : -1;
+		}
 	}
 }

@@ -47,13 +47,13 @@ namespace App.Data.InternalImpl
 			get { return ownerDiagram; }
 		}
 
-		/// <summary>The data set that stores the rows of the table views.</summary>
+		/// <summary>The data set that stores the rows of the tables, with the data relations between them.</summary>
 		internal DataSet ExposedDataSet
 		{
 			get { return exposedDataSet; }
 		}
 
-		/// <summary>The data set that stores the rows of the tables.</summary>
+		/// <summary>The data set that stores the rows of the table views.</summary>
 		internal DataSet InternalDataSet
 		{
 			get { return internalDataSet; }
@@ -145,16 +145,16 @@ namespace App.Data.InternalImpl
 	/// </summary>
 	internal class QueryHandler
 	{
+		/// <summary>Before the fetch; no component listens to the fetch yet, so the notice goes nowhere.</summary>
 		internal void HandleDiagramExecuting(DiagramSession session, string diagramName, TableView tableView, FilterConditions filter,
 			DataSetEventStatusEnum status, Exception errors, string sql, ref IDataReader reader)
 		{
-			throw new NotImplementedException();
 		}
 
+		/// <summary>After the fetch, failed or not; no component listens to the fetch yet, so the notice goes nowhere.</summary>
 		internal void HandleDiagramExecuted(DiagramSession session, string diagramName, TableView tableView, FilterConditions filter,
 			DataSetEventStatusEnum status, Exception errors, string sql, IDataReader reader)
 		{
-			throw new NotImplementedException();
 		}
 	}
 }
