@@ -1,5 +1,9 @@
 using System;
 using System.ComponentModel;
+using System.Drawing;
+using System.IO;
+using System.Resources;
+using System.Text;
 using App.Data.InternalImpl;
 using App.Data.SchemaObjects;
 
@@ -8,10 +12,12 @@ namespace App.Data
 	/// <summary>
 	/// The component that holds a schema and hears of the changes made to the data sets made from it.
 	/// </summary>
-	public class C1SchemaDef : Component
+	public class C1SchemaDef : Component, ISupportInitialize
 	{
 		private string key;
 		private IComponent owner;
+		private Schema schema;
+		private Bitmap dummyImage;
 
 		public C1SchemaDef() {}
 
@@ -25,6 +31,47 @@ namespace App.Data
 		{
 			get { return owner; }
 		}
+
+		/// <summary>The schema the component holds.</summary>
+		public Schema Schema
+		{
+			get { return schema; }
+			set { schema = value; }
+		}
+
+		/// <summary>The schema as the XML Schema.Save writes; setting it loads the schema from that XML.</summary>
+		public string SerializedSchemaXML
+		{
+			get
+			{
+				if (schema == null)
+					return "";
+				MemoryStream stream = new MemoryStream();
+				schema.Save(stream);
+				return Encoding.UTF8.GetString(stream.ToArray());
+			}
+			set
+			{
+				schema = Schema.Load(new MemoryStream(Encoding.UTF8.GetBytes(value)));
+			}
+		}
+
+		/// <summary>The picture the component shows in a designer; the schema does not depend on it.</summary>
+		public Bitmap DummyImage
+		{
+			get { return dummyImage; }
+			set { dummyImage = value; }
+		}
+
+		/// <summary>The schema XML kept in the owner's resources under the component's name and ".SerializedSchemaXML".</summary>
+		public string GetSchemaFromResources(ResourceManager resources, string name, object owner)
+		{
+			return resources.GetString(name + ".SerializedSchemaXML");
+		}
+
+		public void BeginInit() {}
+
+		public void EndInit() {}
 
 		/// <summary>Called before the changes of a data set are written to the database; a status other than Continue stops the update.</summary>
 		protected virtual DataSetEventStatusEnum OnBeforeUpdate(string diagramName, DiagramSession diagramSession)

@@ -1,7 +1,7 @@
-Imports C1.Data
+Imports App.Data
 
 Public Class RemoteService
-    Inherits C1.Data.RemoteDataService
+    Inherits App.Data.RemoteDataService
 End Class
 
 Public Class DataClass
@@ -34,18 +34,18 @@ Public Class DataClass
     'Required by the Component Designer
     Private components As System.ComponentModel.IContainer
 
-    Friend WithEvents table_Customers As C1.Data.C1TableLogic
-    Friend WithEvents table_Order_Details As C1.Data.C1TableLogic
-    Friend WithEvents dataset_ProductsOrders As C1.Data.C1DataSetLogic
+    Friend WithEvents table_Customers As App.Data.C1TableLogic
+    Friend WithEvents table_Order_Details As App.Data.C1TableLogic
+    Friend WithEvents dataset_ProductsOrders As App.Data.C1DataSetLogic
     'Note: The following procedure is required by the Component Designer
     'It can be modified using the Component Designer.
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(DataClass))
-        Me.SchemaDef1 = New C1.Data.C1SchemaDef
-        Me.table_Customers = New C1.Data.C1TableLogic
-        Me.table_Order_Details = New C1.Data.C1TableLogic
-        Me.dataset_ProductsOrders = New C1.Data.C1DataSetLogic
+        Me.SchemaDef1 = New App.Data.C1SchemaDef
+        Me.table_Customers = New App.Data.C1TableLogic
+        Me.table_Order_Details = New App.Data.C1TableLogic
+        Me.dataset_ProductsOrders = New App.Data.C1DataSetLogic
         CType(Me.SchemaDef1, System.ComponentModel.ISupportInitialize).BeginInit()
         '
         'SchemaDef1
@@ -73,13 +73,13 @@ Public Class DataClass
         CType(Me.SchemaDef1, System.ComponentModel.ISupportInitialize).EndInit()
 
     End Sub
-    Public WithEvents SchemaDef1 As C1.Data.C1SchemaDef
+    Public WithEvents SchemaDef1 As App.Data.C1SchemaDef
 
 #End Region
 
     'table_Customers
     Private Sub table_Customers_BeforeFieldChange(ByVal sender As Object, _
-        ByVal e As C1.Data.FieldChangeEventArgs) _
+        ByVal e As App.Data.FieldChangeEventArgs) _
         Handles table_Customers.BeforeFieldChange
         ' Make CustomerID uppercase:
         If e.Field.Name = "CustomerID" Then
@@ -89,7 +89,7 @@ Public Class DataClass
 
     'table_Order_Details
     Private Sub table_Order_Details_BeforeFieldChange(ByVal sender As Object, _
-        ByVal e As C1.Data.FieldChangeEventArgs) _
+        ByVal e As App.Data.FieldChangeEventArgs) _
         Handles table_Order_Details.BeforeFieldChange
         If e.Field.Name = "Quantity" Then
             ' Quantity must be a positive number.
@@ -107,7 +107,7 @@ Public Class DataClass
     End Sub
 
     Private Sub table_Order_Details_AfterFieldChange(ByVal sender As Object, _
-    ByVal e As C1.Data.FieldChangeEventArgs) _
+    ByVal e As App.Data.FieldChangeEventArgs) _
     Handles table_Order_Details.AfterFieldChange
 
         ' Adjust quantity in stock when quantity ordered changes:
@@ -138,7 +138,7 @@ Public Class DataClass
 
     'dataset_ProductsOrders
     Private Sub dataset_ProductsOrders_AfterEndAddNew(ByVal sender As Object, _
-    ByVal e As C1.Data.RowChangeEventArgs) _
+    ByVal e As App.Data.RowChangeEventArgs) _
     Handles dataset_ProductsOrders.AfterEndAddNew
         ' Set default shipping information in new master orders
         ' to customer's main contact information:
