@@ -156,7 +156,6 @@ namespace C1.Win.C1TrueDBGrid
             Rows.Clear();
             Columns.Clear();
             bool grouping = dataView == DataViewEnum.GroupBy;
-            bool multiLine = dataView == DataViewEnum.MultipleLines;
             groupArea.Visible = grouping;
             groupArea.Text = groupColumn == null
                 ? "Drag a column header here to group by that column."
@@ -165,9 +164,7 @@ namespace C1.Win.C1TrueDBGrid
             groupArea.Width = ClientSize.Width;
             ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing;
             ColumnHeadersHeight = headersHeight + (grouping ? groupArea.Height : 0);
-            AutoSizeColumnsMode = multiLine ? DataGridViewAutoSizeColumnsMode.Fill : DataGridViewAutoSizeColumnsMode.None;
-            DefaultCellStyle.WrapMode = multiLine ? DataGridViewTriState.True : DataGridViewTriState.False;
-            AutoSizeRowsMode = multiLine ? DataGridViewAutoSizeRowsMode.AllCells : DataGridViewAutoSizeRowsMode.None;
+            DefaultCellStyle.WrapMode = dataView == DataViewEnum.MultipleLines ? DataGridViewTriState.True : DataGridViewTriState.False;
             DataView records = Records();
             if (records == null) return;
             DataColumnCollection fields = records.Table.Columns;
@@ -224,6 +221,23 @@ namespace C1.Win.C1TrueDBGrid
                 return;
             }
             for (int r = 0; r < records.Count; r++) Rows.Add(records[r].Row.ItemArray);
+            FitColumns();
+        }
+
+        /// <summary>In the MultipleLines view the columns share the grid's width and the rows grow to their wrapped text.</summary>
+        private void FitColumns()
+        {
+            if (dataView != DataViewEnum.MultipleLines || Columns.Count == 0) return;
+            int room = ClientSize.Width - (RowHeadersVisible ? RowHeadersWidth : 0) - SystemInformation.VerticalScrollBarWidth - 2;
+            foreach (DataGridViewColumn column in Columns) column.Width = Math.Max(column.MinimumWidth, room / Columns.Count);
+            foreach (DataGridViewRow row in Rows)
+            {
+                int height = RowTemplate.Height;
+                foreach (DataGridViewCell cell in row.Cells)
+                    height = Math.Max(height, TextRenderer.MeasureText(Convert.ToString(cell.FormattedValue), Font,
+                        new Size(cell.OwningColumn.Width - 4, 0), TextFormatFlags.WordBreak).Height + 6);
+                row.Height = height;
+            }
         }
 
         private void AddColumn(string name)
@@ -236,16 +250,23 @@ namespace C1.Win.C1TrueDBGrid
         {
             base.OnResize(e);
             groupArea.Width = ClientSize.Width;
+            FitColumns();
         }
 
         protected override void OnCellPainting(DataGridViewCellPaintingEventArgs e)
         {
             base.OnCellPainting(e);
-            if (e.RowIndex != -1 || e.ColumnIndex < 0 || !groupArea.Visible) return;
-            // the header text goes below the grouping area
-            e.PaintBackground(e.ClipBounds, false);
-            Rectangle text = Rectangle.FromLTRB(e.CellBounds.Left + 2, e.CellBounds.Top + groupArea.Height, e.CellBounds.Right, e.CellBounds.Bottom);
-            TextRenderer.DrawText(e.Graphics, Convert.ToString(e.FormattedValue), e.CellStyle.Font, text, e.CellStyle.ForeColor, TextFormatFlags.VerticalCenter);
+            bool header = e.RowIndex == -1 && e.ColumnIndex >= 0 && groupArea.Visible;
+            bool wrapped = e.RowIndex >= 0 && e.ColumnIndex >= 0 && dataView == DataViewEnum.MultipleLines;
+            if (!header && !wrapped) return;
+            // a header's text goes below the grouping area; a cell of the MultipleLines view breaks its text into lines
+            e.Paint(e.ClipBounds, DataGridViewPaintParts.All & ~DataGridViewPaintParts.ContentForeground);
+            Rectangle text = header
+                ? Rectangle.FromLTRB(e.CellBounds.Left + 2, e.CellBounds.Top + groupArea.Height, e.CellBounds.Right, e.CellBounds.Bottom)
+                : Rectangle.Inflate(e.CellBounds, -2, -2);
+            bool selected = (e.State & DataGridViewElementStates.Selected) != 0;
+            TextRenderer.DrawText(e.Graphics, Convert.ToString(e.FormattedValue), e.CellStyle.Font, text,
+                selected ? e.CellStyle.SelectionForeColor : e.CellStyle.ForeColor, header ? TextFormatFlags.VerticalCenter : TextFormatFlags.WordBreak);
             e.Handled = true;
         }
 
