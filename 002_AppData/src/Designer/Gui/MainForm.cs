@@ -21,6 +21,7 @@ namespace App.Data.Designer.Gui
 		private MainFormActions actions;
 		private ToolStrip toolStrip = new ToolStrip();
 		private DataSetDefDesignerCtrl dataSetDefDesigner = new DataSetDefDesignerCtrl();
+		private PropertyGrid objectProperties = new PropertyGrid();
 
 		static MainForm()
 		{
@@ -34,8 +35,9 @@ namespace App.Data.Designer.Gui
 		/// <summary>
 		/// Shows the schema: the toolbox tree of its connections, tables with their fields,
 		/// relations and data set definitions on the left, the selected (at first the first) data
-		/// set definition in a DataSetDefDesignerCtrl, and the commands that import absent
-		/// database objects and verify the schema.
+		/// set definition in a DataSetDefDesignerCtrl, the properties of the other object selected
+		/// in the tree on the right, and the commands that import absent database objects and
+		/// verify the schema.
 		/// </summary>
 		public MainForm(Schema schema)
 		{
@@ -43,7 +45,7 @@ namespace App.Data.Designer.Gui
 			actions = new MainFormActions(this);
 			current = this;
 			Text = Consts.DesignerTitle;
-			ClientSize = new Size(900, 600);
+			ClientSize = new Size(1000, 640);
 
 			toolStrip.Items.Add(new ToolStripButton(C1.Util.Localization.T.Translate("Import absent objects..."), null, delegate { ImportAbsentObjects(); }));
 			toolStrip.Items[0].ToolTipText = Consts.ImportObjectsTooltip;
@@ -55,7 +57,15 @@ namespace App.Data.Designer.Gui
 			toolbox.AfterSelect -= Toolbox_AfterSelect;
 			toolbox.AfterSelect += Toolbox_AfterSelect;
 			dataSetDefDesigner.Dock = DockStyle.Fill;
-			Controls.AddRange(new Control[] { dataSetDefDesigner, toolbox, toolStrip });
+			objectProperties.Dock = DockStyle.Right;
+			objectProperties.Width = 280;
+			objectProperties.PropertyValueChanged += delegate(object sender, PropertyValueChangedEventArgs e)
+			{
+				actions.SetModified(true);
+				if (e.ChangedItem.PropertyDescriptor.Name == "Name")
+					toolbox.SelectedNode.Text = Consts.GetObjectName(objectProperties.SelectedObject);
+			};
+			Controls.AddRange(new Control[] { dataSetDefDesigner, objectProperties, toolbox, toolStrip });
 
 			RefreshToolbox();
 			if (schema.DataSetDefs.Count > 0)
@@ -161,8 +171,12 @@ namespace App.Data.Designer.Gui
 
 		private static void Toolbox_AfterSelect(object sender, TreeViewEventArgs e)
 		{
-			if (current != null && e.Node.Tag is DataSetDef)
+			if (current == null)
+				return;
+			if (e.Node.Tag is DataSetDef)
 				current.dataSetDefDesigner.SchemaObject = e.Node.Tag;
+			else
+				current.objectProperties.SelectedObject = e.Node.Tag;
 		}
 
 		/// <summary>
