@@ -203,4 +203,54 @@ Public Class GridSampleTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub MenuOpensEachSampleAsChild()
+        Using main As New MainFrm
+            main.Show()
+            main.Menu.MenuItems(0).MenuItems(0).PerformClick()
+            main.Menu.MenuItems(0).MenuItems(1).PerformClick()
+            main.Menu.MenuItems(1).PerformClick()
+            Dim kinds = main.MdiChildren.Select(Function(f) f.GetType()).ToArray()
+            Assert.Equal({GetType(frmViews), GetType(frmOutlook), GetType(frmSplits)}, kinds)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OutlookDocumentPreviewHoldsTextAndRows()
+        Using main As New MainFrm
+            main.Show()
+            Dim frm = Open(main, Function() New frmOutlook)
+            Find(Of C1TrueDBGrid)(frm, "C1TrueDBGrid1").DataSource = Orders(30)
+            Dim texts = PageTexts(Preview(Find(Of Button)(frm, "Button2"), New List(Of Bitmap)))
+            Assert.Contains("This is C1TrueDBGrid", texts(0))
+            AssertRowsOnPages(texts, 30)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SplitsPreviewFollowsTheChosenPageBreak()
+        Using main As New MainFrm
+            main.Show()
+            Dim frm = Open(main, Function() New frmSplits)
+            Dim grid = Find(Of C1TrueDBGrid)(frm, "C1TrueDBGrid1")
+            Dim wide = Orders(5)
+            For i As Integer = 1 To 8
+                wide.Columns.Add("Extra" & i, GetType(String), "'x'")
+            Next
+            grid.DataSource = wide
+            ' "Between columns": the columns that do not fit the page width go on to the next page.
+            Find(Of ComboBox)(frm, "cmbBreak").SelectedIndex = 2
+            Dim texts = PageTexts(Preview(Find(Of Button)(frm, "Button1"), New List(Of Bitmap)))
+            Assert.Equal(2, texts.Length)
+            Assert.Contains(">OrderID<", texts(0))
+            Assert.DoesNotContain(">Extra8<", texts(0))
+            Assert.Contains(">Extra8<", texts(1))
+            ' "Clip at page edge": they are left out.
+            Find(Of ComboBox)(frm, "cmbBreak").SelectedIndex = 0
+            texts = PageTexts(Preview(Find(Of Button)(frm, "Button1"), New List(Of Bitmap)))
+            Assert.Equal(1, texts.Length)
+            Assert.DoesNotContain(">Extra8<", texts(0))
+        End Using
+    End Sub
+
 End Class
