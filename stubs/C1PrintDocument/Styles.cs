@@ -16,7 +16,9 @@ namespace C1.C1PrintDocument
         public LineDef() : this(Color.Black, 1) { }
         public LineDef(Color color, double widthPt) { Color = color; WidthPt = widthPt; }
         public Color Color { get; set; }
-        public double WidthPt { get; set; }
+        double _widthPt;
+        /// <summary>A width above 0 shows a line that was empty.</summary>
+        public double WidthPt { get { return _widthPt; } set { _widthPt = value; if (value > 0) Empty = false; } }
         public bool Empty { get; set; }
         internal bool Visible { get { return !Empty && WidthPt > 0 && Color.A > 0; } }
         internal LineDef Copy() { return (LineDef)MemberwiseClone(); }

@@ -245,10 +245,10 @@ namespace C1.C1PrintDocument
                     _placed.Add(new TableCellRenderedEventArgs(row.Band, row.Band.Rows.Items.IndexOf(row.Element), c, text, _doc.ToDefault(rect)));
                     if (cell != null) AddBorders(lines, rect, cell.StyleIfMade, cell.StyleTableCellIfMade, row.Element.StyleTableCellIfMade, _table.Columns[c].StyleTableCellIfMade);
                     // grid lines after this cell and below it
-                    if (c + sc < _colW.Length && Visible(_table.StyleIfMade, _table.StyleTableCellIfMade, _table.Columns[c + sc - 1].StyleTableCellIfMade, v: true))
-                        lines.Add(ShapeItem.Line(rect.Right, rect.Top, rect.Right, rect.Bottom, _table.Style.BorderTableVert));
-                    if (lastK + 1 < rows.Count && Visible(_table.StyleIfMade, _table.StyleTableCellIfMade, _rows[rows[lastK]].Element.StyleTableCellIfMade, v: false))
-                        lines.Add(ShapeItem.Line(rect.Left, rect.Bottom, rect.Right, rect.Bottom, _table.Style.BorderTableHorz));
+                    if (c + sc < _colW.Length && Visible(_table.StyleTableCell, _table.Columns[c + sc - 1].StyleTableCellIfMade, v: true))
+                        lines.Add(ShapeItem.Line(rect.Right, rect.Top, rect.Right, rect.Bottom, _table.StyleTableCell.BorderTableVert));
+                    if (lastK + 1 < rows.Count && Visible(_table.StyleTableCell, _rows[rows[lastK]].Element.StyleTableCellIfMade, v: false))
+                        lines.Add(ShapeItem.Line(rect.Left, rect.Bottom, rect.Right, rect.Bottom, _table.StyleTableCell.BorderTableHorz));
                 }
                 item.Rows.Add(texts);
                 RectangleF rowRect = RectangleF.FromLTRB(x0, y0 + ys[k], x0 + xs[_colW.Length], y0 + ys[k + 1]);
@@ -266,9 +266,11 @@ namespace C1.C1PrintDocument
             return item;
         }
 
-        static bool Visible(C1DocStyle a, C1DocStyle b, C1DocStyle c, bool v)
+        /// <summary>Whether the grid line between cells shows: the table's cell style draws it unless
+        /// the column's (vertical) or row's (horizontal) cell style turns it off.</summary>
+        static bool Visible(C1DocStyle table, C1DocStyle part, bool v)
         {
-            foreach (C1DocStyle s in new[] { a, b, c })
+            foreach (C1DocStyle s in new[] { table, part })
                 if (s != null && !(v ? s.BorderTableVert : s.BorderTableHorz).Visible) return false;
             return true;
         }

@@ -78,7 +78,7 @@ namespace C1.Win.C1PrintPreview
         {
             PreviewPane = new PreviewPane(this) { Dock = DockStyle.Fill };
             NavigationBar = new NavigationBar { Visible = false };
-            ToolBar = new ToolBar { Dock = DockStyle.Top, Appearance = ToolBarAppearance.Flat, TextAlign = ToolBarTextAlign.Right, ShowToolTips = true };
+            ToolBar = new ToolBar { Dock = DockStyle.Top, Appearance = ToolBarAppearance.Flat, TextAlign = ToolBarTextAlign.Right, ShowToolTips = true, Font = Control.DefaultFont };
             ToolBar.Buttons.AddRange(new ToolBarButton[]
             {
                 new PreviewToolBarButton("Outline", () => NavigationBar.Visible = !NavigationBar.Visible),
