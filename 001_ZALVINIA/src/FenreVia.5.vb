@@ -52,9 +52,9 @@ Partial Public Class FenreVia
 
                     Case TableCellSettings.tcRowBorder
                         row = FetchTableRow(CurrentTableRO, row1)
-                        line = row.StyleTableCell.BorderTableHorz
-                        ' This reads 1 when the row's horizontal border is present and 0 when it
-                        ' is empty.
+                        line = row.StyleTableCell.Borders.Top
+                        ' This reads 1 when the row's top border is present and 0 when it is
+                        ' empty.
                         If line.Empty Then
                             result = 0
                         Else
@@ -79,25 +79,19 @@ Partial Public Class FenreVia
 
                     Case TableCellSettings.tcRowBorderAbove
                         row = FetchTableRow(CurrentTableRO, row1)
-                        line = row.StyleTableCell.BorderTableHorz
+                        line = row.StyleTableCell.Borders.Top
                         ' Widths are kept in points but exchanged in twips, at 20 twips per point.
                         ' For example, 0.75 pt reads as 15.
                         result = line.WidthPt * 20
 
                     Case TableCellSettings.tcRowBorderBelow
-                        ' The bottom border of row n is stored as the horizontal border of row
-                        ' n+1. Past the last body row, it is the body's own bottom border.
-                        If row1 >= .Body.Rows.Count Then
-                            line = .Body.Style.Borders.Bottom
-                        Else
-                            row = FetchTableRow(CurrentTableRO, row1 + 1)
-                            line = row.StyleTableCell.BorderTableHorz
-                        End If
+                        row = FetchTableRow(CurrentTableRO, row1)
+                        line = row.StyleTableCell.Borders.Bottom
                         result = line.WidthPt * 20
 
                     Case TableCellSettings.tcRowBorderColor
                         row = FetchTableRow(CurrentTableRO, row1)
-                        line = row.StyleTableCell.BorderTableHorz
+                        line = row.StyleTableCell.Borders.Top
                         result = line.Color
 
                     Case TableCellSettings.tcRowNewPage

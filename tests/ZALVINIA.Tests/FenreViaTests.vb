@@ -66,12 +66,16 @@ Public Class FenreViaTests
             vp.TableCell(TableCellSettings.tcFontBold, 2, 1) = True
             vp.TableCell(TableCellSettings.tcBackColor, 1, 3) = Color.Red
             vp.TableCell(TableCellSettings.tcColWidth, , 2) = 2000
+            vp.TableCell(TableCellSettings.tcRowBorderAbove, 2) = 80
+            vp.TableCell(TableCellSettings.tcRowBorderColor, 2) = Color.Blue
             Assert.Equal("5", vp.TableCell(TableCellSettings.tcText, 2, 2))
             Assert.Equal("eight", vp.TableCell(TableCellSettings.tcText, 3, 2))
             Assert.Equal(True, vp.TableCell(TableCellSettings.tcFontBold, 2, 1))
             Assert.Equal(False, vp.TableCell(TableCellSettings.tcFontBold, 1, 1))
             Assert.Equal(Color.Red, vp.TableCell(TableCellSettings.tcBackColor, 1, 3))
             Assert.Equal(2000.0, CDbl(vp.TableCell(TableCellSettings.tcColWidth, , 2)), 3)
+            Assert.Equal(80.0, CDbl(vp.TableCell(TableCellSettings.tcRowBorderAbove, 2)), 1)
+            Assert.Equal(Color.Blue, vp.TableCell(TableCellSettings.tcRowBorderColor, 2))
             Assert.Equal(3, vp.TableCell(TableCellSettings.tcRows))
             Assert.Equal(3, vp.TableCell(TableCellSettings.tcCols))
             cells.Clear()
