@@ -210,7 +210,7 @@ namespace C1.C1PrintDocument
         public void AddOutlineEntry(int level, string text)
         {
             PointF o = BodyOrigin;
-            Outline.Add(new OutlineEntry(level, text, Pages.Count == 0 ? 0 : Pages.Count - 1, new RectangleF(o.X, o.Y + _y, ColumnW, 12)));
+            Outline.Add(new OutlineEntry(level, text, Pages.Count == 0 ? 0 : Pages.Count - 1, ToDefault(new RectangleF(o.X, o.Y + _y, ColumnW, 12))));
         }
 
         // ---- block rendering ----

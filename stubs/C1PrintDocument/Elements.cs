@@ -259,7 +259,7 @@ namespace C1.C1PrintDocument.Util
         public int Level { get; private set; }
         /// <summary>The page index, counting from 0.</summary>
         public int Page { get; private set; }
-        /// <summary>The entry's area on its page, in points.</summary>
+        /// <summary>The entry's area in the document's default unit, from the top left of the page's printable area.</summary>
         public RectangleF PageArea { get; private set; }
     }
 }

@@ -140,6 +140,8 @@ Public Class FenreViaTests
             Assert.Equal("Costs", outline.Nodes(1).Nodes(0).Text)
 
             Assert.Equal(2, vp.FindTag("Details"))
+            Assert.Equal(0.0, vp.X1, 1)
+            Assert.Equal(0.0, vp.Y1, 1)
             Dim area As New RectangleF(CSng(vp.X1), CSng(vp.Y1), CSng(vp.X2 - vp.X1), CSng(vp.Y2 - vp.Y1))
             Assert.Equal("Details of the plan", vp.RetrieveTag(area.Left, area.Top, area.Right, area.Bottom, 2))
             Assert.Equal(1, vp.FindTag("Intro"))
