@@ -33,12 +33,15 @@ namespace App.Data
 
 		public C1DataSet() {}
 
-		/// <summary>A data set made from the data set definition of the schema named dataSetDefName.</summary>
+		/// <summary>
+		/// A data set made from the data set definition of the schema named dataSetDefName. Its
+		/// tables are made when first asked for, so that Locale, CaseSensitive and
+		/// ConstraintsEnabled set before then apply to them.
+		/// </summary>
 		public C1DataSet(Schema schema, string dataSetDefName)
 		{
 			this.dataSetDefName = dataSetDefName;
 			SetSchema(schema);
-			RefreshStructure();
 		}
 
 		protected C1DataSet(string key, IComponent owner)
@@ -107,6 +110,12 @@ namespace App.Data
 			get { return diagramSession; }
 		}
 
+		private void EnsureStructure()
+		{
+			if (loader == null)
+				RefreshStructure();
+		}
+
 		protected void SetSchema(Schema schema)
 		{
 			this.schema = schema;
@@ -136,6 +145,7 @@ namespace App.Data
 		/// </summary>
 		public void Fill(FilterConditions filter)
 		{
+			EnsureStructure();
 			RowsetSession rowsetSession = diagramSession.RowsetSession;
 			bool enforceConstraints = rowsetSession.EnforceConstraints;
 			rowsetSession.EnforceConstraints = false;
@@ -153,6 +163,7 @@ namespace App.Data
 		/// <summary>The data table of the table view of that name; null if the data set has none.</summary>
 		public C1DataTable GetTableView(string name)
 		{
+			EnsureStructure();
 			TableView tableView = dataSetDef.TableViews[name];
 			Rowset rowset = tableView == null ? null : diagramSession.GetDataGenerator(tableView);
 			return rowset == null ? null : rowset.DataTable;
@@ -161,6 +172,7 @@ namespace App.Data
 		/// <summary>The data table of the schema table of that name; null if the data set has none.</summary>
 		public C1DataTable GetTable(string name)
 		{
+			EnsureStructure();
 			Table table = schema.Tables[name];
 			Rowset rowset = table == null ? null : diagramSession.GetDataTable(table);
 			return rowset == null ? null : rowset.DataTable;

@@ -1,4 +1,8 @@
 using System;
+using System.Collections;
+using System.ComponentModel;
+using System.Data;
+using System.Text;
 using App.Data.InternalImpl;
 using App.Data.SchemaObjects;
 
@@ -37,9 +41,125 @@ namespace App.Data
 			this.viewLink = viewLink;
 		}
 
+		/// <summary>
+		/// Runs the SELECT of the view's table and adds its rows: each to the table rowset (a row
+		/// already there, found by key, is used again) and to the view, which refers to it.
+		/// Views that are ignored at fill, and tables with no database table, fetch nothing.
+		/// </summary>
 		internal override void Hookup(FilterConditions filter, ref VirtualFetchInfo virtualFetchInfo)
 		{
-			throw new NotImplementedException();
+			DbTable table = tableView.Table as DbTable;
+			if (tableView.FillIgnore || table == null || connection == null || table.DataMode == DataModeEnum.Unbound)
+				return;
+			SimpleTable2 tableRowset = viewLink.SimpleEntity;
+			ArrayList parameters = new ArrayList();
+			IDbCommand command = connection.CreateCommand(BuildSelect(table, filter, parameters));
+			for (int i = 0; i < parameters.Count; i++)
+				connection.AddParameter(command, i + 1, "", parameters[i]);
+
+			FieldDefinition[] keys = tableRowset.ColumnArray;
+			using (IDataReader reader = command.ExecuteReader())
+			{
+				while (reader.Read())
+				{
+					object[] values = new object[tableRowset.Storage.Columns.Count];
+					for (int i = 0; i < values.Length; i++)
+						values[i] = DBNull.Value;
+					for (int i = 0; i < tableRowset.Columns.Count; i++)
+					{
+						ColumnField column = (ColumnField)tableRowset.Columns[i];
+						if (column.SchemaField is DbTableField)
+							values[column.StorageColumn] = reader.GetValue(reader.GetOrdinal(((DbTableField)column.SchemaField).DbFieldName));
+					}
+					int tableIndex = -1;
+					if (keys != null)
+					{
+						object[] key = new object[keys.Length];
+						for (int k = 0; k < keys.Length; k++)
+							key[k] = values[((ColumnField)keys[k]).StorageColumn];
+						tableIndex = tableRowset.FindRowIndex(key);
+					}
+					if (tableIndex == -1)
+						tableIndex = tableRowset.AddRow(values).RowIndex;
+
+					object[] viewValues = new object[rowset.Storage.Columns.Count];
+					for (int i = 0; i < viewValues.Length; i++)
+						viewValues[i] = DBNull.Value;
+					viewValues[viewLink.Index] = tableIndex;
+					rowset.AddRow(viewValues);
+				}
+			}
+			tableRowset.RaiseListChanged(ListChangedType.Reset, -1, ChangeSource.None, null, null, null, null);
+			rowset.RaiseListChanged(ListChangedType.Reset, -1, ChangeSource.None, null, null, null, null);
+		}
+
+		/// <summary>
+		/// SELECT of the table's database fields from its database table (or from its own SELECT
+		/// in SqlBased mode), names quoted as the connection's dialect says, WHERE the filter
+		/// conditions of this view hold (their values added to parameters), ORDER BY the view's
+		/// FillSort.
+		/// </summary>
+		internal string BuildSelect(DbTable table, FilterConditions filter, ArrayList parameters)
+		{
+			StringBuilder sql = new StringBuilder("SELECT ");
+			bool first = true;
+			foreach (TableField field in table.Fields)
+			{
+				DbTableField dbField = field as DbTableField;
+				if (dbField == null)
+					continue;
+				if (!first)
+					sql.Append(", ");
+				sql.Append(connection.QuoteName(dbField.DbFieldName));
+				first = false;
+			}
+			sql.Append(" FROM ");
+			if (table.DataMode == DataModeEnum.SqlBased)
+				sql.Append("(").Append(table.SelectCommandText).Append(") ").Append(connection.QuoteName(table.Name));
+			else
+				sql.Append(connection.QuoteName(table.DbTableName));
+
+			string where = "";
+			if (filter != null)
+			{
+				foreach (FilterCondition condition in filter)
+				{
+					if (condition.TableView != tableView || condition.IsCustom)
+						continue;
+					if (condition.HasCriteria && condition.CriteriaApplyDirectly && condition.Criteria.Trim().Length != 0)
+						where += (where.Length == 0 ? "" : " AND ") + "(" + condition.Criteria + ")";
+					for (int i = 0; i < condition.FieldNames.Count; i++)
+					{
+						string name = (string)condition.FieldNames[i];
+						where += (where.Length == 0 ? "" : " AND ") + connection.QuoteName(DbFieldName(name)) + " = "
+							+ connection.GetParameterMarker(parameters.Count + 1, name);
+						parameters.Add(condition.Values[i]);
+					}
+				}
+			}
+			if (where.Length != 0)
+				sql.Append(" WHERE ").Append(where);
+
+			string orderBy = "";
+			foreach (string part in tableView.FillSort.Split(','))
+			{
+				string[] words = part.Trim().Split(new char[] { ' ' }, 2);
+				if (words[0].Length == 0)
+					continue;
+				orderBy += (orderBy.Length == 0 ? "" : ", ") + connection.QuoteName(DbFieldName(words[0]))
+					+ (words.Length > 1 ? " " + words[1].Trim() : "");
+			}
+			if (orderBy.Length != 0)
+				sql.Append(" ORDER BY ").Append(orderBy);
+			return sql.ToString();
+		}
+
+		/// <summary>The database field behind the view field of that name; the name itself if there is none.</summary>
+		private string DbFieldName(string viewFieldName)
+		{
+			TableViewField field = tableView.Fields[viewFieldName];
+			DbTableField dbField = field == null ? null : field.TableField as DbTableField;
+			return dbField == null ? viewFieldName : dbField.DbFieldName;
 		}
 	}
 }

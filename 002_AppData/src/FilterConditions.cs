@@ -29,8 +29,40 @@ namespace App.Data
 		private string criteria = "";
 		private bool isCustom;
 		private bool criteriaApplyDirectly;
+		private ArrayList fieldNames = new ArrayList();
+		private ArrayList values = new ArrayList();
 
 		public FilterCondition() {}
+
+		/// <summary>
+		/// A condition that the field of the table view (named as in the view) equals the value;
+		/// it goes into the SELECT with the value as a parameter.
+		/// </summary>
+		public FilterCondition(TableView tableView, string fieldName, object value)
+		{
+			this.tableView = tableView;
+			criteriaApplyDirectly = true;
+			Add(fieldName, value);
+		}
+
+		/// <summary>Adds that the field of the table view equals the value.</summary>
+		public void Add(string fieldName, object value)
+		{
+			fieldNames.Add(fieldName);
+			values.Add(value);
+		}
+
+		/// <summary>The fields whose values the condition gives, in the order added.</summary>
+		public IList FieldNames
+		{
+			get { return fieldNames; }
+		}
+
+		/// <summary>The values of the fields in FieldNames.</summary>
+		public IList Values
+		{
+			get { return values; }
+		}
 
 		public FilterCondition(TableView tableView, string criteria)
 		{
@@ -54,7 +86,7 @@ namespace App.Data
 
 		public bool HasCriteria
 		{
-			get { return criteria.Trim().Length != 0; }
+			get { return criteria.Trim().Length != 0 || fieldNames.Count != 0; }
 		}
 
 		/// <summary>Whether the condition is handled by the application rather than by the SELECT.</summary>

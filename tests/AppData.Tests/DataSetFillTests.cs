@@ -1,0 +1,216 @@
+using System;
+using System.IO;
+using System.Windows.Forms;
+using App.Data;
+using App.Data.SchemaObjects;
+using Mono.Data.Sqlite;
+using Xunit;
+
+namespace AppData.Tests
+{
+	/// <summary>
+	/// A data set over the Northwind subset (data/nwind.sql) loaded into a temporary SQLite file,
+	/// reached through a connection of type Custom naming Mono.Data.Sqlite.
+	/// </summary>
+	public class DataSetFillTests : IDisposable
+	{
+		readonly string database = Path.Combine(Path.GetTempPath(), "appdata-" + Guid.NewGuid().ToString("N") + ".db");
+		readonly Schema schema;
+
+		public DataSetFillTests()
+		{
+			string script = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "data", "nwind.sql");
+			using (SqliteConnection connection = new SqliteConnection("Data Source=" + database))
+			{
+				connection.Open();
+				SqliteCommand command = connection.CreateCommand();
+				command.CommandText = File.ReadAllText(script);
+				command.ExecuteNonQuery();
+			}
+			schema = MakeSchema("Data Source=" + database);
+		}
+
+		public void Dispose()
+		{
+			File.Delete(database);
+		}
+
+		/// <summary>
+		/// Customers, Orders and Order Details with their relations, and the data set CustOrders
+		/// with a view of each (Customers sorted by company name) and the view relations.
+		/// </summary>
+		static Schema MakeSchema(string connectionString)
+		{
+			Schema schema = new Schema();
+			Connection connection = new Connection(schema);
+			connection.Name = "Northwind";
+			connection.ConnectionType = ConnectionType.Custom;
+			connection.ConnectionString = connectionString;
+			connection.CustomProviderInfo.AssemblyName = typeof(SqliteConnection).Assembly.FullName;
+			connection.CustomProviderInfo.ConnectionTypeName = typeof(SqliteConnection).FullName;
+			schema.Connections.Add(connection);
+
+			DbTable customers = AddTable(schema, "Customers", "CustomerID String", "CompanyName String", "City String", "Region String");
+			DbTable orders = AddTable(schema, "Orders", "OrderID Int32", "CustomerID String", "OrderDate DateTime", "Freight Single");
+			DbTable details = AddTable(schema, "Order Details", "OrderID Int32", "ProductID Int32", "Quantity Int16");
+			details.Fields["ProductID"].PrimaryKey = true;
+			SimpleRelation customerOrders = AddRelation(customers, orders, "CustomerID");
+			SimpleRelation orderDetails = AddRelation(orders, details, "OrderID");
+
+			DataSetDef dataSet = new DataSetDef(schema);
+			dataSet.Name = "CustOrders";
+			TableView customersView = AddView(dataSet, customers);
+			customersView.FillSort = "CompanyName";
+			TableView ordersView = AddView(dataSet, orders);
+			TableView detailsView = AddView(dataSet, details);
+			ViewRelation relation = new ViewRelation(dataSet, customerOrders);
+			relation.Name = "CustomerOrders";
+			relation.Parent = customersView;
+			relation.Child = ordersView;
+			relation = new ViewRelation(dataSet, orderDetails);
+			relation.Parent = ordersView;
+			relation.Child = detailsView;
+			return schema;
+		}
+
+		/// <summary>A table of the connection over the database table of that name; fields "Name Type", the first the key.</summary>
+		static DbTable AddTable(Schema schema, string name, params string[] fields)
+		{
+			DbTable table = new DbTable(schema);
+			table.Name = name;
+			table.DbTableName = name;
+			table.Connection = schema.Connections[0];
+			foreach (string text in fields)
+			{
+				string[] parts = text.Split(' ');
+				DbTableField field = new DbTableField(table);
+				field.Name = parts[0];
+				field.DbFieldName = parts[0];
+				field.DataType = parts[1];
+				field.PrimaryKey = table.Fields.Count == 1;
+			}
+			return table;
+		}
+
+		static SimpleRelation AddRelation(DbTable parent, DbTable child, string field)
+		{
+			SimpleRelation relation = new SimpleRelation(parent, child);
+			relation.Name = parent.Name + "_" + child.Name;
+			JoinCondition join = new JoinCondition(relation.Joins);
+			join.ParentField = parent.Fields[field];
+			join.ChildField = child.Fields[field];
+			return relation;
+		}
+
+		static TableView AddView(DataSetDef dataSet, Table table)
+		{
+			TableView view = new TableView(dataSet, table);
+			view.Name = table.Name.Replace(" ", "");
+			foreach (TableField field in table.Fields)
+			{
+				TableViewField viewField = new TableViewField(view);
+				viewField.Name = field.Name;
+				viewField.TableField = field;
+			}
+			return view;
+		}
+
+		C1DataSet Fill()
+		{
+			C1DataSet dataSet = new C1DataSet(schema, "CustOrders");
+			dataSet.Fill();
+			return dataSet;
+		}
+
+		[Fact]
+		public void DataSetFillsItsViewsAndTables()
+		{
+			C1DataSet dataSet = Fill();
+
+			C1DataTable customers = dataSet.GetTableView("Customers");
+			Assert.Equal(5, customers.Rows.Count);
+			Assert.Equal(3, dataSet.GetTableView("Orders").Rows.Count);
+			Assert.Equal(5, dataSet.GetTableView("OrderDetails").Rows.Count);
+			Assert.Equal(5, dataSet.GetTable("Customers").Rows.Count);
+
+			// Sorted by company name; values by name, index, field and version.
+			C1DataRow first = customers.Rows[0];
+			Assert.Equal("Alfreds Futterkiste", first["CompanyName"]);
+			Assert.Equal("ALFKI", first[0]);
+			Assert.Equal("Berlin", first[customers.Fields["City"], DataRowVersionEnum.Original]);
+			Assert.True(first.IsNull("Region"));
+			Assert.Equal("Bon app'", customers.Rows[1]["CompanyName"]);
+			Assert.Equal(DataRowStateEnum.Unchanged, first.RowState);
+
+			C1DataRow order = dataSet.GetTableView("Orders").Rows.Find(10250);
+			Assert.Equal(new DateTime(1996, 7, 8), order["OrderDate"]);
+			Assert.Equal(65.83f, order["Freight"]);
+			Assert.Equal("CustomerID", customers.PrimaryKey[0].Name);
+		}
+
+		[Fact]
+		public void ChildRowsOfAMasterAndParentOfAChild()
+		{
+			C1DataSet dataSet = Fill();
+			C1DataRow alfki = dataSet.GetTableView("Customers").Rows.Find("ALFKI");
+
+			C1DataRow[] orders = alfki.GetChildRows("CustomerOrders");
+			Assert.Single(orders);
+			Assert.Equal(10249, orders[0]["OrderID"]);
+			C1DataRow[] details = orders[0].GetChildRows();
+			Assert.Equal(new object[] { 5, 6 }, Array.ConvertAll(details, d => d["ProductID"]));
+			Assert.Same(orders[0], details[1].GetParentRow());
+			Assert.Same(alfki, orders[0].GetParentRow("CustomerOrders"));
+
+			// Find by a composite key; a key not there gives null.
+			C1DataRow detail = dataSet.GetTableView("OrderDetails").Rows.Find(new object[] { 10248, 2 });
+			Assert.Equal((short)10, detail["Quantity"]);
+			Assert.Null(dataSet.GetTableView("OrderDetails").Rows.Find(new object[] { 10248, 3 }));
+		}
+
+		[Fact]
+		public void FilterConditionLimitsTheRows()
+		{
+			C1DataSet dataSet = new C1DataSet(schema, "CustOrders");
+			FilterConditions filter = new FilterConditions();
+			filter.Add(new FilterCondition(schema.DataSetDefs["CustOrders"].TableViews["OrderDetails"], "OrderID", 10249));
+			dataSet.Fill(filter);
+
+			C1DataTable details = dataSet.GetTableView("OrderDetails");
+			Assert.Equal(2, details.Rows.Count);
+			Assert.Equal(6, details.Rows[1]["ProductID"]);
+			Assert.Equal(3, dataSet.GetTableView("Orders").Rows.Count);
+			// A value that would end the SQL text is only a parameter.
+			filter[0].Values[0] = "0 OR 1=1";
+			dataSet.Fill(filter);
+			Assert.Empty(details.Rows);
+		}
+
+		[Fact]
+		public void BoundGridShowsTheRowsAndFields()
+		{
+			C1DataSet dataSet = Fill();
+			using (Form form = new Form())
+			{
+				DataGridView grid = new DataGridView();
+				form.Controls.Add(grid);
+				grid.DataSource = dataSet.GetTableView("Customers");
+				form.Show();
+
+				Assert.Equal(4, grid.Columns.Count);
+				Assert.Equal("CompanyName", grid.Columns[1].DataPropertyName);
+				Assert.Equal("Alfreds Futterkiste", grid.Rows[0].Cells[1].Value);
+				Assert.Equal("Seven Seas Imports", grid.Rows[4].Cells[1].Value);
+			}
+		}
+
+		[Fact]
+		public void ConnectionThatPointsNowhereFails()
+		{
+			schema.Connections[0].ConnectionString = "Data Source=" + Path.Combine(database, "missing", "x.db");
+			C1DataSet dataSet = new C1DataSet(schema, "CustOrders");
+			Assert.Throws<SqliteException>(() => dataSet.Fill());
+			Assert.Equal(0, dataSet.GetTableView("Customers").Rows.Count);
+		}
+	}
+}
