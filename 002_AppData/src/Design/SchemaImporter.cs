@@ -119,11 +119,10 @@ namespace App.Data.Design
 
 			internalDataSet = new DataSet();
 			keys = new Hashtable();
-			IDbConnection dbConnection = CreateDbConnection(connection);
 			try
 			{
-				dbConnection.Open();
-				DbConnection schemaConnection = dbConnection as DbConnection;
+				connection.Open();
+				DbConnection schemaConnection = connection.DbConnection as DbConnection;
 				if (schemaConnection == null)
 					throw new Exception(Consts.CustomImportNotSupported);
 
@@ -131,7 +130,7 @@ namespace App.Data.Design
 				{
 					string name = (string)row["TABLE_NAME"];
 					if (IsKindIncluded(Convert.ToString(row["TABLE_TYPE"], CultureInfo.InvariantCulture), name))
-						internalDataSet.Tables.Add(ReadTable(dbConnection, connection, name));
+						internalDataSet.Tables.Add(ReadTable(connection, name));
 				}
 				if (internalDataSet.Tables.Count == 0)
 					throw new Exception(Consts.NoDbTablesError);
@@ -140,7 +139,7 @@ namespace App.Data.Design
 			}
 			finally
 			{
-				dbConnection.Close();
+				connection.Close();
 			}
 		}
 
@@ -161,10 +160,9 @@ namespace App.Data.Design
 		}
 
 		/// <summary>The table's columns and primary key, read from the schema of a query on the table.</summary>
-		private static DataTable ReadTable(IDbConnection dbConnection, Connection connection, string name)
+		private static DataTable ReadTable(Connection connection, string name)
 		{
-			IDbCommand command = dbConnection.CreateCommand();
-			command.CommandText = "SELECT * FROM " + QuoteName(connection, name);
+			IDbCommand command = connection.CreateCommand("SELECT * FROM " + QuoteName(connection, name));
 			DataTable columns;
 			using (IDataReader reader = command.ExecuteReader(CommandBehavior.SchemaOnly | CommandBehavior.KeyInfo))
 				columns = reader.GetSchemaTable();
@@ -238,32 +236,6 @@ namespace App.Data.Design
 			return "[" + name + "]";
 		}
 
-		/// <summary>A closed provider connection of the connection's type, with its connection string.</summary>
-		internal static IDbConnection CreateDbConnection(Connection connection)
-		{
-			IDbConnection dbConnection;
-			switch (connection.ConnectionType)
-			{
-				case ConnectionType.OleDb:
-					dbConnection = new System.Data.OleDb.OleDbConnection();
-					break;
-				case ConnectionType.SqlClient:
-					dbConnection = new System.Data.SqlClient.SqlConnection();
-					break;
-				case ConnectionType.Custom:
-					CustomProviderInfo provider = connection.CustomProviderInfo;
-					Type type = Type.GetType(provider.ConnectionTypeName + ", " + provider.AssemblyName);
-					if (type == null)
-						type = System.Reflection.Assembly.LoadWithPartialName(provider.AssemblyName).GetType(provider.ConnectionTypeName, true);
-					dbConnection = (IDbConnection)Activator.CreateInstance(type);
-					break;
-				default:
-					throw new Exception(Consts.SC_ERR_NO_CONN_TYPE);
-			}
-			dbConnection.ConnectionString = connection.ConnectionString;
-			return dbConnection;
-		}
-
 		/// <summary>
 		/// The columns the select command of an SQL-based table returns (a schema table: one row
 		/// per column, ColumnName, DataType...), or null when the table has no connection or
@@ -275,19 +247,17 @@ namespace App.Data.Design
 				connection = table.Connection;
 			if (connection == null || table.SelectCommandText == null || table.SelectCommandText.Length == 0)
 				return null;
-			IDbConnection dbConnection = CreateDbConnection(connection);
 			try
 			{
-				dbConnection.Open();
-				IDbCommand command = dbConnection.CreateCommand();
-				command.CommandText = table.SelectCommandText;
+				connection.Open();
+				IDbCommand command = connection.CreateCommand(table.SelectCommandText);
 				command.CommandType = commandType == CommandTypeEnum.StoredProcedure ? CommandType.StoredProcedure : CommandType.Text;
 				using (IDataReader reader = command.ExecuteReader(CommandBehavior.SchemaOnly | CommandBehavior.KeyInfo))
 					return reader.GetSchemaTable();
 			}
 			finally
 			{
-				dbConnection.Close();
+				connection.Close();
 			}
 		}
 
