@@ -28,6 +28,7 @@ namespace C1.C1PrintDocument.Export
             for (int i = 0; i < count; i++)
             {
                 if (PagePerFile && i > 0) html = Start();
+                if (PagePerFile || i == 0) Links(html, baseName, count, LinksLocations.Top);
                 html.AppendFormat("<div class=\"page\" id=\"page{0}\">\n", i + 1);
                 foreach (PageItem item in Document.Pages[i].Items.OrderBy(x => x.Bounds.Top).ThenBy(x => x.Bounds.Left))
                 {
@@ -35,17 +36,23 @@ namespace C1.C1PrintDocument.Export
                     if (part != null) html.Append(part).Append('\n');
                 }
                 html.Append("</div>\n");
-                if (GeneratePageLinks && PagePerFile)
-                {
-                    StringBuilder links = new StringBuilder("<p>");
-                    for (int k = 0; k < count; k++) links.AppendFormat("<a href=\"{0}\">{1}</a> ", Path.GetFileName(FileName(baseName, k)), k + 1);
-                    html.Append(links.Append("</p>\n"));
-                }
-                if (PagePerFile || i == count - 1) File.WriteAllText(PagePerFile ? FileName(baseName, i) : OutputFileName, html.Append("</body></html>\n").ToString());
+                if (!PagePerFile && i < count - 1) continue;
+                Links(html, baseName, count, LinksLocations.Bottom);
+                File.WriteAllText(PagePerFile ? FileName(baseName, i) : OutputFileName, html.Append("</body></html>\n").ToString());
             }
             if (count == 0) File.WriteAllText(OutputFileName, html.Append("</body></html>\n").ToString());
             if (PreviewInBrowser)
                 try { Process.Start(Path.GetFullPath(OutputFileName)); } catch (System.Exception) { }
+        }
+
+        /// <summary>Links to every page (their files, or their places in the one file) where LinksLocation asks for them.</summary>
+        void Links(StringBuilder html, string baseName, int count, LinksLocations where)
+        {
+            if (!GeneratePageLinks || (LinksLocation != where && LinksLocation != LinksLocations.Both)) return;
+            html.Append("<p>");
+            for (int k = 0; k < count; k++)
+                html.AppendFormat("<a href=\"{0}\">{1}</a> ", PagePerFile ? Path.GetFileName(FileName(baseName, k)) : "#page" + (k + 1), k + 1);
+            html.Append("</p>\n");
         }
 
         string FileName(string baseName, int page)
