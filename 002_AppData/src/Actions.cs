@@ -1,4 +1,6 @@
 using System;
+using System.ComponentModel;
+using System.Data;
 
 namespace App.Data
 {
@@ -6,27 +8,82 @@ namespace App.Data
 	internal class BeginEditAction : DataItemHandle
 	{
 		internal BeginEditAction(DataItem item, ActionPhase phase) : base(item, phase) {}
+
+		internal override void Propagate(Rowset rowset, DataItem target, int field, ActionPhase phase, bool first, bool second)
+		{
+			if (target == null)
+				return;
+			if (phase == ActionPhase.Prepare)
+				target.OnPreBeginEdit();
+			else if (phase == ActionPhase.Perform)
+			{
+				target.PrepareAddNew();
+				target.OnPostBeginEdit();
+			}
+		}
 	}
 
-	/// <summary>Ends the edit of an item and commits it.</summary>
+	/// <summary>Ends the edit of an item and commits it, once its record level constraints hold.</summary>
 	internal class EndEditAction : DataItemHandle
 	{
 		internal EndEditAction(DataItem item, ActionPhase phase) : base(item, phase) {}
+
+		internal override void Propagate(Rowset rowset, DataItem target, int field, ActionPhase phase, bool first, bool second)
+		{
+			if (target == null)
+				return;
+			if (phase == ActionPhase.Prepare)
+				target.OnPreEndEdit(target.IsModified);
+			else if (phase == ActionPhase.Check)
+				ConstraintChecker.CheckRecord(rowset, target);
+			else if (phase == ActionPhase.Perform)
+			{
+				bool modified = target.IsModified;
+				target.AcceptEdits(item.Rowset, item, null);
+				target.OnPostEndEdit(modified);
+			}
+		}
 	}
 
 	/// <summary>Cancels the edit of an item and restores its values.</summary>
 	internal class CancelEditAction : DataItemHandle
 	{
 		internal CancelEditAction(DataItem item, ActionPhase phase) : base(item, phase) {}
+
+		internal override void Propagate(Rowset rowset, DataItem target, int field, ActionPhase phase, bool first, bool second)
+		{
+			if (target == null)
+				return;
+			if (phase == ActionPhase.Prepare)
+				target.OnPreCancelEdit();
+			else if (phase == ActionPhase.Perform)
+			{
+				target.CancelPendingEdit(item.Rowset, item, null);
+				target.OnPostCancelEdit();
+			}
+		}
 	}
 
-	/// <summary>Asks whether an item may be modified before a change.</summary>
+	/// <summary>Marks an item modified before its first change.</summary>
 	internal class RequestModificationAction : DataItemHandle
 	{
 		internal RequestModificationAction(DataItem item, ActionPhase phase) : base(item, phase) {}
+
+		internal override void Propagate(Rowset rowset, DataItem target, int field, ActionPhase phase, bool first, bool second)
+		{
+			if (target == null)
+				return;
+			if (phase == ActionPhase.Prepare)
+				target.OnPreFirstChange();
+			else if (phase == ActionPhase.Perform)
+			{
+				target.MarkChildrenEditing();
+				target.OnPostFirstChange();
+			}
+		}
 	}
 
-	/// <summary>Checks an item, or every item of a rowset, against its constraints.</summary>
+	/// <summary>Calculates the calculated fields of an item again, or of every item of a rowset.</summary>
 	internal class ValidateAction : DataItemHandle
 	{
 		private Rowset rowset;
@@ -37,15 +94,47 @@ namespace App.Data
 		{
 			this.rowset = rowset;
 		}
+
+		internal override Rowset Origin
+		{
+			get { return item == null ? rowset : item.Rowset; }
+		}
+
+		internal override void Propagate(Rowset target, DataItem targetItem, int field, ActionPhase phase, bool first, bool second)
+		{
+			if (phase != ActionPhase.Perform)
+				return;
+			FieldCalculator calculator = FieldCalculator.For(target);
+			if (targetItem != null)
+			{
+				calculator.Recalculate(targetItem, -1);
+				target.RaiseListChanged(ListChangedType.ItemChanged, targetItem.RowIndex, ChangeSource.Row, Origin, item, null, null);
+				return;
+			}
+			foreach (DataItem each in target.Items)
+				calculator.Recalculate(each, -1);
+			target.RaiseListChanged(ListChangedType.Reset, -1, ChangeSource.None, null, null, null, null);
+		}
 	}
 
-	/// <summary>Adds a new item.</summary>
+	/// <summary>Tells a new item that it has been added, and gives it its calculated values.</summary>
 	internal class AddNewAction : DataItemHandle
 	{
 		internal AddNewAction(DataItem item, ActionPhase phase) : base(item, phase) {}
+
+		internal override void Propagate(Rowset rowset, DataItem target, int field, ActionPhase phase, bool first, bool second)
+		{
+			if (target == null || phase != ActionPhase.Perform)
+				return;
+			FieldCalculator.For(rowset).Recalculate(target, -1);
+			target.OnPostAddNew(null);
+		}
 	}
 
-	/// <summary>Sets the value of one field of an item.</summary>
+	/// <summary>
+	/// Sets the value of one field of an item: the first change starts the edit, the field level
+	/// constraints are checked, then the value is stored and the calculated fields follow it.
+	/// </summary>
 	internal class SetValueAction : FieldChangeEvent
 	{
 		private object value;
@@ -54,9 +143,43 @@ namespace App.Data
 		{
 			this.value = value;
 		}
+
+		internal override void Propagate(Rowset rowset, DataItem target, int field, ActionPhase phase, bool first, bool second)
+		{
+			if (target == null || field == -1)
+				return;
+			FieldDefinition column = rowset.Columns[field];
+			if (phase == ActionPhase.Prepare)
+			{
+				if (target == item)
+					((IC1EditableObject)target).RequestModification();
+				target.OnPreFieldChanged(field, ref value);
+			}
+			else if (phase == ActionPhase.Check)
+				ConstraintChecker.CheckField(rowset, target, field, value);
+			else if (phase == ActionPhase.Perform)
+			{
+				object oldValue = target.GetFieldValue(field, false, DataRowVersionEnum.Default, true);
+				// A linked column shows the value of the rowset the change reaches through its link.
+				if (!(column is ChildRelationInfo))
+				{
+					RecordUndo(target, field, oldValue);
+					column.SetValue(target, value);
+				}
+				target.TrackChangedColumn(field);
+				FieldCalculator.For(rowset).Recalculate(target, field);
+				target.OnPostFieldChanged(field, value, oldValue);
+				RaiseChanged(rowset, target, column);
+				target.TryCommitNew();
+			}
+		}
 	}
 
-	/// <summary>Tells the rows that depend on an item of its change; commit says whether the item is being committed.</summary>
+	/// <summary>
+	/// Ends the adding of a new item: the item enters its table. With commit the item commits
+	/// on its own once its values are complete, and its edit stays open; without, the add ends
+	/// with the edit (EndEdit), which is accepted too.
+	/// </summary>
 	internal class ChildNotification : DataItemHandle
 	{
 		private bool commit;
@@ -65,9 +188,30 @@ namespace App.Data
 		{
 			this.commit = commit;
 		}
+
+		internal override void Propagate(Rowset rowset, DataItem target, int field, ActionPhase phase, bool first, bool second)
+		{
+			if (target == null)
+				return;
+			if (phase == ActionPhase.Prepare)
+				target.OnPreEndAddNew();
+			else if (phase == ActionPhase.Check && !commit)
+				ConstraintChecker.CheckRecord(rowset, target);
+			else if (phase == ActionPhase.Perform)
+			{
+				if (target == item && item.IsAddingNew)
+				{
+					rowset.CommitRow(target.RowIndex);
+					if (!commit)
+						target.AcceptEdits(rowset, item, null);
+				}
+				target.OnPostEndAddNew();
+				RaiseChanged(rowset, target, null);
+			}
+		}
 	}
 
-	/// <summary>Finds, through the rowset's parent links, the item a new row is added under.</summary>
+	/// <summary>Adds a new item to the rowset, after telling its sources and logic that a row is about to be added.</summary>
 	internal class ParentNotification : Notification
 	{
 		private Rowset rowset;
@@ -78,12 +222,26 @@ namespace App.Data
 			this.rowset = rowset;
 		}
 
-		internal void Run(bool immediate, ActionFlags flags)
+		internal override Rowset Origin
 		{
-			throw new NotImplementedException();
+			get { return rowset; }
 		}
 
-		/// <summary>The item found by Run, or null.</summary>
+		internal void Run(bool immediate, ActionFlags flags)
+		{
+			ExecuteWith(immediate, flags);
+		}
+
+		internal override void Propagate(Rowset target, DataItem targetItem, int field, ActionPhase phase, bool first, bool second)
+		{
+			if (target != rowset || item != null || phase != ActionPhase.Perform)
+				return;
+			rowset.RefreshView();
+			item = rowset.AddNewItem();
+			item.NotifyAddNew();
+		}
+
+		/// <summary>The item added by Run, or null.</summary>
 		internal DataItem Item
 		{
 			get { return item; }

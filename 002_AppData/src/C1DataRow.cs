@@ -209,7 +209,7 @@ namespace App.Data
 		[R("C1DataRow.Delete", "Deletes the row.")]
 		public void Delete()
 		{
-			m_dataItem.NotifyAddNew();
+			m_dataItem.Delete();
 		}
 
 		/// <summary>

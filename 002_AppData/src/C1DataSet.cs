@@ -127,6 +127,13 @@ namespace App.Data
 			dataSetDef = schema.DataSetDefs[dataSetDefName];
 			if (dataSetDef == null)
 				throw new ArgumentException(ErrorMessages.UnknownDataSetDef + dataSetDefName);
+			// Accepted and rejected changes are reported to the schema component; a data set made
+			// from a schema alone gets one holding that schema.
+			if (schemaDefComp == null)
+			{
+				schemaDefComp = new C1SchemaDef();
+				schemaDefComp.Schema = schema;
+			}
 			diagramSession = new DiagramSession(this, dataSetDef);
 			loader = new SchemaLoader(diagramSession);
 			loader.Load();

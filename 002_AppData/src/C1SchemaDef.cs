@@ -116,16 +116,27 @@ namespace App.Data
 			return status;
 		}
 
-		/// <summary>Called after the changes of a table, or of one row when row is not null, were accepted.</summary>
+		/// <summary>
+		/// Called after the changes of a table, or of one row when row is not null, were accepted:
+		/// the accepted values are the rows' own now, and nothing else keeps them.
+		/// </summary>
 		internal void DataSet_AfterTablesAccept(DiagramSession session, DataSetDef dataSetDef, C1DataTable table, C1DataRow row)
 		{
-			throw new NotImplementedException();
 		}
 
-		/// <summary>Called after the changes of a table, or of one row when row is not null, were rejected.</summary>
+		/// <summary>
+		/// Called after the changes of a table, or of one row when row is not null, were rejected:
+		/// each row rolled back is told so (its AfterChanges callback).
+		/// </summary>
 		internal void DataSet_AfterTablesReject(DiagramSession session, DataSetDef dataSetDef, C1DataTable table, C1DataRow row)
 		{
-			throw new NotImplementedException();
+			if (row != null)
+			{
+				row.ItemHandle.OnAfterChanges();
+				return;
+			}
+			foreach (C1DataRow each in table.Rows)
+				each.ItemHandle.OnAfterChanges();
 		}
 	}
 }

@@ -515,9 +515,10 @@ namespace App.Data
 			c.Execute();
 		}
 
+		/// <summary>The value as it stands, in the open edit where there is one.</summary>
 		internal object GetCurrentValue(int no)
 		{
-			return GetFieldValue(no, false, DataRowVersionEnum.Current, true);
+			return GetFieldValue(no, false, DataRowVersionEnum.Default, true);
 		}
 
 		/// <summary>

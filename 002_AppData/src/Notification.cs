@@ -1,14 +1,23 @@
 using System;
+using System.Collections;
+using System.ComponentModel;
+using App.Data.InternalImpl;
 
 namespace App.Data
 {
 	/// <summary>
-	/// A change told to the rowsets: run once on the rowset where it starts (Execute), then
-	/// passed on to every rowset and item it reaches (Propagate) in the phases Prepare, Check
-	/// and Perform.
+	/// A change told to the rowsets: run once on the rowset where it starts (Execute), which
+	/// passes it on (ReportChanges) to every rowset and item it reaches (Propagate) in the phases
+	/// Prepare, Check and Perform. The outermost change of a thread holds a RowEventSink: list
+	/// change notices wait in it until the change ends, and the values the change replaced are
+	/// kept in its undo log, so a change that fails is undone whole and a batch keeps them.
 	/// </summary>
 	internal abstract class Notification
 	{
+		/// <summary>Changes executed as deferred while another runs on the thread; run when the outermost ends.</summary>
+		[ThreadStatic]
+		private static ArrayList deferred;
+
 		protected ActionPhase phase;
 
 		protected Notification(ActionPhase phase)
@@ -16,20 +25,104 @@ namespace App.Data
 			this.phase = phase;
 		}
 
+		/// <summary>The rowset where the change starts.</summary>
+		internal abstract Rowset Origin { get; }
+
 		internal void Execute()
 		{
 			ExecuteWith(true, ActionFlags.None);
 		}
 
+		/// <summary>
+		/// Runs the change. A deferred change that is not immediate waits while another change
+		/// runs on the thread.
+		/// </summary>
 		internal virtual void ExecuteWith(bool immediate, ActionFlags flags)
 		{
-			throw new NotImplementedException();
+			Rowset origin = Origin;
+			RowsetSession session = origin.Session;
+			RowEventSink sink = session.GetCurrentThreadContext();
+			if (sink != null && !immediate && (flags & ActionFlags.Deferred) != 0)
+			{
+				if (deferred == null)
+					deferred = new ArrayList();
+				deferred.Add(this);
+				return;
+			}
+
+			bool outermost = sink == null;
+			if (outermost)
+			{
+				sink = new RowEventSink();
+				session.RegisterThreadContext(sink);
+			}
+			session.Lock();
+			session.PushState(flags);
+			bool done = false;
+			try
+			{
+				origin.ReportChanges(this);
+				while (outermost && deferred != null && deferred.Count != 0)
+				{
+					Notification next = (Notification)deferred[0];
+					deferred.RemoveAt(0);
+					next.ExecuteWith(true, ActionFlags.Deferred);
+				}
+				done = true;
+			}
+			finally
+			{
+				session.PopState();
+				if (outermost)
+				{
+					if (!done && deferred != null)
+						deferred.Clear();
+					session.UnregisterThreadContext(sink);
+					Finish(session, sink, done);
+				}
+				session.Unlock();
+			}
+		}
+
+		/// <summary>
+		/// Ends the outermost change: undoes it if it failed, hands its undo entries to a running
+		/// batch, and raises the list change notices that waited.
+		/// </summary>
+		private static void Finish(RowsetSession session, RowEventSink sink, bool done)
+		{
+			if (sink.dqe != null && sink.dqe.dra != 0)
+			{
+				if (!done)
+					new UndoAction(session, sink.dqe, ActionPhase.All).TG();
+				else if (session.IsBatching)
+					session.RecordUndo(sink.dqe);
+			}
+			while (sink.Queue.Count != 0)
+			{
+				ChangeRequest request = (ChangeRequest)sink.Queue.Dequeue();
+				int index = request.bpv == null ? -1 : request.bpu.Items.IndexOf(request.bpv);
+				// A notice about an item that has left the list since tells the list to reload.
+				ListChangedType type = request.bpv != null && index == -1 ? ListChangedType.Reset : request.bpx;
+				request.bpu.RaiseListChangedCore(type, index, request.bpw, request.bpy, request.bpz, request.bqa, request.bqb, false);
+			}
+			foreach (Rowset rowset in session.Rowsets)
+				rowset.EndPendingEdit();
+		}
+
+		/// <summary>Keeps the value a field of the item had before the running change replaced it.</summary>
+		internal static void RecordUndo(DataItem item, int field, object oldValue)
+		{
+			RowEventSink sink = item.Rowset.Session.GetCurrentThreadContext();
+			if (sink == null)
+				return;
+			if (sink.dqe == null)
+				sink.dqe = new UndoLog();
+			sink.dqe.Add(item, field, oldValue);
 		}
 
 		/// <summary>Tells the rowset and its item (null for the whole rowset) of the change to field (-1 for the whole row).</summary>
 		internal virtual void Propagate(Rowset rowset, DataItem item, int field, ActionPhase phase, bool first, bool second)
 		{
-			throw new NotImplementedException();
 		}
 
 		/// <summary>The number of fields the change names; 0 when it concerns whole rows.</summary>
@@ -41,13 +134,13 @@ namespace App.Data
 		/// <summary>The field at the index among the fields the change names.</summary>
 		internal virtual FieldDefinition TO(int index)
 		{
-			throw new NotImplementedException();
+			throw new ArgumentOutOfRangeException("index");
 		}
 
 		/// <summary>Whether the change is passed on through the link.</summary>
 		internal virtual bool TP(ChildRelation link)
 		{
-			throw new NotImplementedException();
+			return true;
 		}
 	}
 
@@ -67,6 +160,17 @@ namespace App.Data
 		{
 			get { return item; }
 		}
+
+		internal override Rowset Origin
+		{
+			get { return item.Rowset; }
+		}
+
+		/// <summary>Tells the bound lists of the rowset that the item has changed.</summary>
+		protected void RaiseChanged(Rowset rowset, DataItem changed, FieldDefinition field)
+		{
+			rowset.RaiseListChanged(ListChangedType.ItemChanged, changed.RowIndex, ChangeSource.Row, item.Rowset, item, field, null);
+		}
 	}
 
 	/// <summary>
@@ -85,6 +189,18 @@ namespace App.Data
 		internal int Index
 		{
 			get { return index; }
+		}
+
+		internal override int FieldCount
+		{
+			get { return 1; }
+		}
+
+		internal override FieldDefinition TO(int k)
+		{
+			if (k != 0)
+				throw new ArgumentOutOfRangeException("k");
+			return item.Rowset.Columns[index];
 		}
 	}
 }

@@ -1,20 +1,45 @@
 using System;
 using System.Collections;
+using System.ComponentModel;
+using System.Data;
 using App.Data.InternalImpl;
 
 namespace App.Data
 {
 	/// <summary>
-	/// The undo entries of the changes made in a batch of a rowset session.
+	/// The undo entries of the changes made in a batch of a rowset session: for each value a
+	/// change replaced, the item, the field and the value it had.
 	/// </summary>
 	internal class UndoLog
 	{
 		private ArrayList entries = new ArrayList();
 
+		internal class Entry
+		{
+			internal DataItem Item;
+			internal int Field;
+			internal object Value;
+		}
+
 		/// <summary>The number of entries.</summary>
 		internal int dra
 		{
 			get { return entries.Count; }
+		}
+
+		internal ArrayList Entries
+		{
+			get { return entries; }
+		}
+
+		/// <summary>Records the value the field of the item had before a change.</summary>
+		internal void Add(DataItem item, int field, object value)
+		{
+			Entry entry = new Entry();
+			entry.Item = item;
+			entry.Field = field;
+			entry.Value = value;
+			entries.Add(entry);
 		}
 
 		/// <summary>Appends the entries of another log.</summary>
@@ -31,25 +56,78 @@ namespace App.Data
 	}
 
 	/// <summary>
-	/// Applies the entries of an undo log to the rowsets of a session in one phase.
+	/// Applies the entries of an undo log, taken when the action is made, to the rowsets of a
+	/// session. In the Commit phase (the end of a batch) the edits of the items the batch changed
+	/// are ended, and if one of them fails the whole batch is undone; in any other phase the
+	/// entries are undone at once.
 	/// </summary>
 	internal class UndoAction
 	{
 		private RowsetSession session;
-		private UndoLog log;
+		private ArrayList entries;
 		private ActionPhase phase;
 
 		internal UndoAction(RowsetSession session, UndoLog log, ActionPhase phase)
 		{
 			this.session = session;
-			this.log = log;
+			this.entries = new ArrayList(log.Entries);
 			this.phase = phase;
 		}
 
 		/// <summary>Runs the action.</summary>
 		internal void TG()
 		{
-			throw new NotImplementedException();
+			if (phase != ActionPhase.Commit)
+			{
+				Undo();
+				return;
+			}
+			try
+			{
+				foreach (DataItem item in Items())
+				{
+					if (item.StorageRow.HasVersion(DataRowVersion.Proposed))
+					{
+						if (item.IsAddingNew)
+							new ChildNotification(item, ActionPhase.Commit, false).Execute();
+						else
+							new EndEditAction(item, ActionPhase.Commit).Execute();
+					}
+				}
+			}
+			catch (Exception e)
+			{
+				Undo();
+				C1DataSet dataSet = session.DataSet;
+				if (dataSet != null)
+					dataSet.NotifyEvent(DataSetEventStatusEnum.ErrorsOccured, e);
+			}
+		}
+
+		/// <summary>The items the entries name that are still in their rowsets, each once.</summary>
+		private ArrayList Items()
+		{
+			ArrayList items = new ArrayList();
+			foreach (UndoLog.Entry entry in entries)
+			{
+				if (items.IndexOf(entry.Item) == -1 && entry.Item.Rowset.Items.IndexOf(entry.Item) != -1)
+					items.Add(entry.Item);
+			}
+			return items;
+		}
+
+		/// <summary>Gives every field back its value, latest change first.</summary>
+		private void Undo()
+		{
+			ArrayList items = Items();
+			for (int i = entries.Count - 1; i >= 0; i--)
+			{
+				UndoLog.Entry entry = (UndoLog.Entry)entries[i];
+				if (items.IndexOf(entry.Item) != -1 && entry.Item.EditState != DataRowStateEnum.Deleted)
+					entry.Item.Rowset.Columns[entry.Field].SetValue(entry.Item, entry.Value);
+			}
+			foreach (DataItem item in items)
+				item.Rowset.RaiseListChanged(ListChangedType.ItemChanged, item.RowIndex, ChangeSource.Row, item.Rowset, item, null, null);
 		}
 	}
 }

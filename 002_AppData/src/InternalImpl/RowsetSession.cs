@@ -47,7 +47,7 @@ namespace App.Data.InternalImpl {
             Lock();
             try {
                 foreach (Rowset rowset in rowsets)
-                    rowset.AcceptEdits(false);
+                    rowset.RejectEdits(false);
             } finally {
                 Unlock();
             }

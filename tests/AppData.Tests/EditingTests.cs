@@ -1,0 +1,367 @@
+using System;
+using System.IO;
+using App.Data;
+using App.Data.InternalImpl;
+using App.Data.SchemaObjects;
+using Mono.Data.Sqlite;
+using Xunit;
+
+namespace AppData.Tests
+{
+	/// <summary>
+	/// Editing the rows of a data set filled from the Northwind subset (data/nwind.sql) in a
+	/// temporary SQLite file: the table Products (with a calculated StockValue) and Orders.
+	/// </summary>
+	public class EditingTests : IDisposable
+	{
+		readonly string database = Path.Combine(Path.GetTempPath(), "appdata-edit-" + Guid.NewGuid().ToString("N") + ".db");
+		readonly Schema schema = new Schema();
+		readonly DbTable products;
+
+		public EditingTests()
+		{
+			string script = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "data", "nwind.sql");
+			using (SqliteConnection connection = new SqliteConnection("Data Source=" + database))
+			{
+				connection.Open();
+				SqliteCommand command = connection.CreateCommand();
+				command.CommandText = File.ReadAllText(script);
+				command.ExecuteNonQuery();
+			}
+			Connection northwind = new Connection(schema);
+			northwind.Name = "Northwind";
+			northwind.ConnectionType = ConnectionType.Custom;
+			northwind.ConnectionString = "Data Source=" + database;
+			northwind.CustomProviderInfo.AssemblyName = typeof(SqliteConnection).Assembly.FullName;
+			northwind.CustomProviderInfo.ConnectionTypeName = typeof(SqliteConnection).FullName;
+			schema.Connections.Add(northwind);
+			products = AddTable("Products", "ProductID Int32", "ProductName String", "UnitPrice Single", "UnitsInStock Int16", "Discontinued Boolean");
+			AddTable("Orders", "OrderID Int32", "CustomerID String", "Freight Single");
+			DataSetDef dataSet = new DataSetDef(schema);
+			dataSet.Name = "Shop";
+			foreach (Table table in schema.Tables)
+			{
+				TableView view = new TableView(dataSet, table);
+				view.Name = table.Name;
+				foreach (TableField field in table.Fields)
+				{
+					TableViewField viewField = new TableViewField(view);
+					viewField.Name = field.Name;
+					viewField.TableField = field;
+				}
+			}
+			TableViewField stockValue = new TableViewField(dataSet.TableViews["Products"]);
+			stockValue.Name = "StockValue";
+			stockValue.DataType = "Double";
+			stockValue.CalculationExpression = "UnitPrice * UnitsInStock";
+		}
+
+		public void Dispose()
+		{
+			File.Delete(database);
+		}
+
+		/// <summary>A table over the database table of that name; fields "Name Type", the first the key.</summary>
+		DbTable AddTable(string name, params string[] fields)
+		{
+			DbTable table = new DbTable(schema);
+			table.Name = name;
+			table.DbTableName = name;
+			table.Connection = schema.Connections[0];
+			foreach (string text in fields)
+			{
+				string[] parts = text.Split(' ');
+				DbTableField field = new DbTableField(table);
+				field.Name = parts[0];
+				field.DbFieldName = parts[0];
+				field.DataType = parts[1];
+				field.PrimaryKey = table.Fields.Count == 1;
+			}
+			return table;
+		}
+
+		C1DataSet Fill()
+		{
+			C1DataSet dataSet = new C1DataSet(schema, "Shop");
+			dataSet.Fill();
+			return dataSet;
+		}
+
+		static void AddConstraint(ConstraintCollection constraints, string expression, string error)
+		{
+			ConstraintInfo constraint = new ConstraintInfo();
+			constraint.Expression = expression;
+			constraint.ErrorDescription = error;
+			constraints.Add(constraint);
+		}
+
+		[Fact]
+		public void EndEditKeepsTheValueAndCancelEditRestoresIt()
+		{
+			C1DataTable table = Fill().GetTable("Products");
+			C1DataRow row = table.Rows[0];
+
+			row.BeginEdit();
+			row["ProductName"] = "Tea";
+			row.EndEdit();
+			Assert.Equal("Tea", row["ProductName"]);
+			Assert.Equal(DataRowStateEnum.Modified, row.RowState);
+
+			row.BeginEdit();
+			row["ProductName"] = "Coffee";
+			row[2] = 7f;
+			row.CancelEdit();
+			Assert.Equal("Tea", row["ProductName"]);
+			Assert.Equal(18f, row["UnitPrice"]);
+
+			// Setting a field back to the value it had before the edit keeps that value.
+			row.BeginEdit();
+			row["ProductName"] = "Coffee";
+			row["ProductName"] = "Tea";
+			row.EndEdit();
+			Assert.Equal("Tea", row["ProductName"]);
+		}
+
+		[Fact]
+		public void AddNewGivesTheFieldsDefaultsAndEndEditAddsTheRow()
+		{
+			products.Fields["UnitsInStock"].DefaultValue = "12";
+			products.Fields["Discontinued"].DefaultValue = false;
+			C1DataTable table = Fill().GetTable("Products");
+
+			C1DataRow row = table.AddNew();
+			Assert.Equal((short)12, row["UnitsInStock"]);
+			Assert.Equal(false, row["Discontinued"]);
+			Assert.Equal(DataRowStateEnum.Detached, row.RowState);
+			Assert.Equal(7, table.Rows.Count);
+			row["ProductID"] = 100;
+			row["ProductName"] = "Rooibos";
+			row.EndEdit();
+			Assert.Equal(DataRowStateEnum.Added, row.RowState);
+			Assert.Same(row, table.Rows.Find(100));
+
+			// A new row whose add is cancelled leaves the table.
+			C1DataRow cancelled = table.AddNew();
+			cancelled.CancelEdit();
+			Assert.Equal(7, table.Rows.Count);
+			Assert.Equal(-1, table.Rows.IndexOf(cancelled));
+		}
+
+		[Fact]
+		public void NewRowWithoutARequiredValueIsNotAdded()
+		{
+			C1DataSet dataSet = Fill();
+			Exception error = null;
+			dataSet.Error += delegate(object sender, System.Threading.ThreadExceptionEventArgs e) { error = e.Exception; };
+			C1DataTable table = dataSet.GetTable("Products");
+
+			C1DataRow row = table.AddNew();
+			row["ProductName"] = "Rooibos";
+			row.EndEdit();
+
+			Assert.IsType<InvalidDataOperationException>(error);
+			Assert.Contains("ProductID", error.Message);
+			Assert.Equal(DataRowStateEnum.Detached, row.RowState);
+			Assert.Null(table.Rows.Find(100));
+		}
+
+		[Fact]
+		public void DeleteRemovesTheRowAndKeepsTheOthersIndexes()
+		{
+			C1DataTable table = Fill().GetTable("Products");
+			C1DataRow deleted = table.Rows[1];
+
+			deleted.Delete();
+
+			Assert.Equal(5, table.Rows.Count);
+			Assert.Equal(DataRowStateEnum.Deleted, deleted.RowState);
+			Assert.Null(table.Rows.Find(2));
+			for (int i = 0; i < table.Rows.Count; i++)
+			{
+				Assert.Equal(i, table.Rows[i].Ordinal);
+				Assert.Same(table.Rows[i], table.Rows.Find(table.Rows[i]["ProductID"]));
+			}
+			Assert.Equal(3, table.Rows[1]["ProductID"]);
+		}
+
+		[Fact]
+		public void DeleteIsRefusedWhereTheTableDisallowsIt()
+		{
+			products.AllowDelete = false;
+			C1DataTable table = Fill().GetTable("Products");
+
+			DisabledOperationException error = Assert.Throws<DisabledOperationException>(() => table.Rows[0].Delete());
+			Assert.Equal(OperationEnum.Delete, error.Operation);
+			Assert.Equal(6, table.Rows.Count);
+		}
+
+		[Fact]
+		public void BrokenRecordConstraintLeavesTheRowsErrorText()
+		{
+			AddConstraint(products.ConstraintsRecordLevel, "UnitPrice >= 0", "Price must not be negative");
+			C1DataSet dataSet = Fill();
+			Exception error = null;
+			dataSet.Error += delegate(object sender, System.Threading.ThreadExceptionEventArgs e) { error = e.Exception; };
+			C1DataTable table = dataSet.GetTable("Products");
+			C1DataRow row = table.Rows[0];
+
+			row["UnitPrice"] = -1f;
+			row.EndEdit();
+			Assert.Equal("Price must not be negative", row.RowError);
+			Assert.Equal("Price must not be negative", error.Message);
+			Assert.Equal(new C1DataRow[] { row }, table.GetErrors());
+			Assert.Equal(DataRowStateEnum.Unchanged, row.RowState);
+
+			// Once the constraint holds, the edit ends and the error goes.
+			row["UnitPrice"] = 2f;
+			row.EndEdit();
+			Assert.Equal("", row.RowError);
+			Assert.Equal(2f, row["UnitPrice"]);
+			Assert.Empty(table.GetErrors());
+		}
+
+		[Fact]
+		public void BrokenFieldConstraintRefusesTheValue()
+		{
+			AddConstraint(products.ConstraintsFieldLevel, "UnitsInStock >= 0", "Stock must not be negative");
+			AddConstraint(products.Fields["ProductName"].Constraints, "Len(ProductName) > 2", "Name too short");
+			C1DataRow row = Fill().GetTable("Products").Rows[0];
+
+			InvalidDataOperationException error = Assert.Throws<InvalidDataOperationException>(() => row["UnitsInStock"] = (short)-5);
+			Assert.Equal("Stock must not be negative", error.Message);
+			Assert.Equal("Stock must not be negative", row.GetFieldError("UnitsInStock"));
+			Assert.Throws<InvalidDataOperationException>(() => row["ProductName"] = "X");
+			Assert.Equal("Name too short", row.GetFieldError("ProductName"));
+			row.EndEdit();
+			Assert.Equal((short)39, row["UnitsInStock"]);
+			Assert.Equal("Chai", row["ProductName"]);
+
+			// A value that keeps the constraints clears the field's error.
+			row["UnitsInStock"] = (short)5;
+			Assert.Equal("", row.GetFieldError("UnitsInStock"));
+		}
+
+		[Fact]
+		public void CalculatedFieldFollowsTheFieldsItReads()
+		{
+			C1DataSet dataSet = Fill();
+			C1DataTable view = dataSet.GetTableView("Products");
+			view.Refresh();
+			Assert.Equal(18.0 * 39, view.Rows[0]["StockValue"]);
+			Assert.Equal(19.0 * 17, view.Rows[1]["StockValue"]);
+
+			C1DataRow row = view.Rows[0];
+			row["UnitsInStock"] = (short)10;
+			row.EndEdit();
+			Assert.Equal(180.0, row["StockValue"]);
+			Assert.Equal((short)10, dataSet.GetTable("Products").Rows[0]["UnitsInStock"]);
+
+			// Where its condition does not hold, the calculation leaves the field alone.
+			schema.DataSetDefs["Shop"].TableViews["Products"].Fields["StockValue"].CalculationCondition = "Discontinued = false";
+			dataSet = Fill();
+			view = dataSet.GetTableView("Products");
+			view.Refresh();
+			Assert.Equal(DBNull.Value, view.Rows[3]["StockValue"]);
+			Assert.Equal(25.0 * 120, view.Rows[4]["StockValue"]);
+		}
+
+		[Fact]
+		public void ComputeSumsAFieldOverTheTable()
+		{
+			C1DataTable orders = Fill().GetTable("Orders");
+
+			Assert.Equal(32.38 + 11.61 + 65.83, (double)orders.Compute("Sum(Freight)", typeof(double), null), 3);
+			Assert.Equal(11.61, (double)orders.Compute("Sum(Freight)", typeof(double), "CustomerID = 'ALFKI'"), 3);
+			Assert.Equal(3, orders.Compute("Count(OrderID)", typeof(int), ""));
+
+			orders.Rows[0].Delete();
+			Assert.Equal(11.61 + 65.83, (double)orders.Compute("Sum(Freight)", typeof(double), null), 3);
+		}
+
+		[Fact]
+		public void ComputeWithAnUnknownFieldThrows()
+		{
+			C1DataTable orders = Fill().GetTable("Orders");
+
+			Assert.ThrowsAny<Exception>(() => orders.Compute("Sum(Weight)", typeof(double), null));
+		}
+
+		[Fact]
+		public void RejectChangesRestoresTheFetchedValues()
+		{
+			C1DataSet dataSet = Fill();
+			C1DataTable table = dataSet.GetTable("Products");
+			table.Rows[0]["ProductName"] = "Tea";
+			table.Rows[0].EndEdit();
+			table.Rows[1]["UnitPrice"] = 1f;
+
+			table.RejectChanges();
+
+			Assert.Equal("Chai", table.Rows[0]["ProductName"]);
+			Assert.Equal(19f, table.Rows[1]["UnitPrice"]);
+			Assert.Equal(DataRowStateEnum.Unchanged, table.Rows[0].RowState);
+
+			// One row rolls back alone; the session rolls back every table.
+			table.Rows[2]["ProductName"] = "Syrup";
+			table.Rows[2].RejectChanges();
+			Assert.Equal("Aniseed Syrup", table.Rows[2]["ProductName"]);
+			table.Rows[3]["ProductName"] = "Gumbo";
+			table.Rows[3].EndEdit();
+			dataSet.DiagramSession.RowsetSession.RejectChanges();
+			Assert.Equal("Chef Anton's Gumbo Mix", table.Rows[3]["ProductName"]);
+		}
+
+		[Fact]
+		public void AcceptChangesMakesTheValuesTheRowsOwn()
+		{
+			C1DataTable table = Fill().GetTable("Products");
+			table.Rows[0]["ProductName"] = "Tea";
+
+			table.AcceptChanges();
+			table.RejectChanges();
+
+			Assert.Equal("Tea", table.Rows[0]["ProductName"]);
+			Assert.Equal(DataRowStateEnum.Unchanged, table.Rows[0].RowState);
+		}
+
+		[Fact]
+		public void BatchThatFailsIsUndoneThroughTheSession()
+		{
+			AddConstraint(products.ConstraintsRecordLevel, "UnitPrice >= 0", "Price must not be negative");
+			C1DataSet dataSet = Fill();
+			RowsetSession session = dataSet.DiagramSession.RowsetSession;
+			C1DataTable table = dataSet.GetTable("Products");
+
+			// A batch that holds ends with every changed row committed.
+			session.IsBatching = true;
+			table.Rows[0]["UnitPrice"] = 20f;
+			table.Rows[1]["UnitPrice"] = 21f;
+			session.IsBatching = false;
+			Assert.Equal(20f, table.Rows[0]["UnitPrice"]);
+			Assert.Equal(21f, table.Rows[1]["UnitPrice"]);
+			Assert.Equal(DataRowStateEnum.Modified, table.Rows[1].RowState);
+
+			// One row that breaks a constraint undoes the whole batch.
+			session.IsBatching = true;
+			table.Rows[0]["UnitPrice"] = 30f;
+			table.Rows[0]["ProductName"] = "Tea";
+			table.Rows[1]["UnitPrice"] = -1f;
+			session.IsBatching = false;
+			Assert.Equal(20f, table.Rows[0]["UnitPrice"]);
+			Assert.Equal("Chai", table.Rows[0]["ProductName"]);
+			Assert.Equal(21f, table.Rows[1]["UnitPrice"]);
+			Assert.Equal("Price must not be negative", table.Rows[1].RowError);
+		}
+
+		[Fact]
+		public void ValueOfTheWrongTypeIsRefused()
+		{
+			C1DataRow row = Fill().GetTable("Products").Rows[0];
+
+			Assert.Throws<FormatException>(() => row["UnitsInStock"] = "many");
+			Assert.Throws<InvalidCastException>(() => row["UnitsInStock"] = new object());
+			row.EndEdit();
+			Assert.Equal((short)39, row["UnitsInStock"]);
+		}
+	}
+}
