@@ -198,6 +198,12 @@ namespace App.Data
 			return GetChildIndex(viewIndex);
 		}
 
+		/// <summary>A new row of the view stands on a new row of the table.</summary>
+		internal override void AttachRow(StorageRow row)
+		{
+			row[Index] = childRowset.AddNewItem().RowIndex;
+		}
+
 		/// <summary>Every row of the view stands on a row of the table.</summary>
 		internal override bool Required
 		{

@@ -150,6 +150,14 @@ namespace App.Data
 			get { return boundViews; }
 		}
 
+		/// <summary>Adds a view whose rows are found by this column's values.</summary>
+		internal void AddBoundView(BoundView view)
+		{
+			if (boundViews == null)
+				boundViews = new ArrayList();
+			boundViews.Add(view);
+		}
+
 		/// <summary>
 		/// Reads the storage column; a version the row does not hold gives the current one, or the
 		/// original one of a deleted row.

@@ -79,13 +79,25 @@ namespace App.Data
 				listChanged(this, args);
 		}
 
-		/// <summary>One property per column of the rowset, read and written through the data items.</summary>
+		/// <summary>
+		/// One property per column of the rowset, read and written through the data items, and
+		/// one per child relation, whose value is the list of the item's child rows. With list
+		/// accessors, the properties of the child rows the last accessor leads to.
+		/// </summary>
 		public PropertyDescriptorCollection GetItemProperties(PropertyDescriptor[] listAccessors)
 		{
-			PropertyDescriptor[] properties = new PropertyDescriptor[rowset.Columns.Count];
-			for (int i = 0; i < properties.Length; i++)
-				properties[i] = new ColumnPropertyDescriptor(rowset.Columns[i]);
-			return new PropertyDescriptorCollection(properties);
+			if (listAccessors != null && listAccessors.Length != 0)
+			{
+				RelationPropertyDescriptor child = listAccessors[listAccessors.Length - 1] as RelationPropertyDescriptor;
+				if (child != null)
+					return child.Relation.ChildRowset.Items.GetItemProperties(null);
+			}
+			ArrayList properties = new ArrayList();
+			foreach (FieldDefinition column in rowset.Columns)
+				properties.Add(new ColumnPropertyDescriptor(column));
+			foreach (Relation2 relation in rowset.ChildRelations)
+				properties.Add(new RelationPropertyDescriptor(relation));
+			return new PropertyDescriptorCollection((PropertyDescriptor[])properties.ToArray(typeof(PropertyDescriptor)));
 		}
 
 		public string GetListName(PropertyDescriptor[] listAccessors)
@@ -153,6 +165,59 @@ namespace App.Data
 		public override void SetValue(object component, object value)
 		{
 			((DataItem)component)[column.No] = value;
+		}
+
+		public override bool CanResetValue(object component)
+		{
+			return false;
+		}
+
+		public override void ResetValue(object component) {}
+
+		public override bool ShouldSerializeValue(object component)
+		{
+			return false;
+		}
+	}
+
+	/// <summary>A child relation as a property of the parent's data items: the list of each item's child rows.</summary>
+	internal class RelationPropertyDescriptor : PropertyDescriptor
+	{
+		private Relation2 relation;
+
+		internal RelationPropertyDescriptor(Relation2 relation) : base(relation.RelationName, null)
+		{
+			this.relation = relation;
+		}
+
+		internal Relation2 Relation
+		{
+			get { return relation; }
+		}
+
+		public override Type ComponentType
+		{
+			get { return typeof(DataItem); }
+		}
+
+		public override Type PropertyType
+		{
+			get { return typeof(IBindingList); }
+		}
+
+		public override bool IsReadOnly
+		{
+			get { return true; }
+		}
+
+		public override object GetValue(object component)
+		{
+			return new BoundView((DataItem)component, relation);
+		}
+
+		public override void SetValue(object component, object value)
+		{
+			throw new NotSupportedException();
 		}
 
 		public override bool CanResetValue(object component)

@@ -20,6 +20,12 @@ namespace App.Data
 			this.reverse = reverse;
 		}
 
+		/// <summary>The data relation between the two storage tables.</summary>
+		internal DataRelation DataRelation
+		{
+			get { return relation; }
+		}
+
 		/// <summary>
 		/// Lets each rowset know of the other. The rows themselves stay related through the data
 		/// relation of the storage tables, so no index column is needed.
@@ -90,6 +96,12 @@ namespace App.Data
 			this.parentReversed = parentReversed;
 			this.getRowsEvent = getRowsEvent;
 			this.oneWay = oneWay;
+		}
+
+		/// <summary>The data relation between the tables behind the views; null for a get-rows-event relation.</summary>
+		internal DataRelation DataRelation
+		{
+			get { return relation; }
 		}
 
 		/// <summary>

@@ -20,6 +20,7 @@ namespace App.Data
 		internal ActionFlags dqf = ActionFlags.None;
 		private Queue queue = new Queue();
 		private Stack suspended = new Stack();
+		private ArrayList deletedIn = new ArrayList();
 
 		/// <summary>The list change notices (ChangeRequest) waiting to be raised.</summary>
 		internal Queue Queue
@@ -38,16 +39,33 @@ namespace App.Data
 			suspended.Pop();
 		}
 
-		/// <summary>Ends the hold taken for the rowset a removal came from.</summary>
+		/// <summary>
+		/// Ends the hold taken for a removal that came from the source rowset. Once no rowset is
+		/// held, the rows that the removal deleted in other rowsets (as the data relations
+		/// cascade) leave those rowsets and the rowsets that refer to them, and their lists reload.
+		/// </summary>
 		internal void ResumeFor(Rowset source)
 		{
-			throw new NotImplementedException();
+			suspended.Pop();
+			if (suspended.Count != 0)
+				return;
+			ArrayList rowsets = deletedIn;
+			deletedIn = new ArrayList();
+			foreach (Rowset rowset in rowsets)
+			{
+				new DeletedRowsRemover(rowset, source, true).RemoveDeleted();
+				rowset.RaiseListChanged(ListChangedType.Reset, -1, ChangeSource.Related, source, null, null, null);
+			}
 		}
 
-		/// <summary>Records that a row of the rowset was deleted while the thread's change runs.</summary>
+		/// <summary>
+		/// Records that a row of the rowset was deleted while the thread's change runs; a row the
+		/// held rowset deletes itself is its own to remove.
+		/// </summary>
 		internal void NotifyRowDeleted(Rowset rowset)
 		{
-			throw new NotImplementedException();
+			if (!suspended.Contains(rowset) && !deletedIn.Contains(rowset))
+				deletedIn.Add(rowset);
 		}
 	}
 

@@ -231,6 +231,14 @@ namespace App.Data
 			}
 		}
 
+		internal App.Data.RelationCollection ChildRelations
+		{
+			get
+			{
+				return childRelations;
+			}
+		}
+
 		internal System.Collections.ArrayList DependentViews
 		{
 			get

@@ -205,6 +205,24 @@ namespace AppData.Tests
 		}
 
 		[Fact]
+		public void DetailListFollowsTheMasterRowThroughTheRelation()
+		{
+			C1DataSet dataSet = Fill();
+			C1DataTable customers = dataSet.GetTableView("Customers");
+			BindingContext context = new BindingContext();
+			CurrencyManager master = (CurrencyManager)context[customers];
+			CurrencyManager detail = (CurrencyManager)context[customers, "CustomerOrders"];
+
+			Assert.Equal(1, detail.Count);
+			Assert.Equal(10249, ((DataItem)detail.Current).DataRow["OrderID"]);
+			master.Position = 2;
+			Assert.Equal("GREAL", ((DataItem)master.Current).DataRow["CustomerID"]);
+			Assert.Equal(10250, ((DataItem)detail.Current).DataRow["OrderID"]);
+			master.Position = 3;
+			Assert.Equal(0, detail.Count);
+		}
+
+		[Fact]
 		public void ConnectionThatPointsNowhereFails()
 		{
 			schema.Connections[0].ConnectionString = "Data Source=" + Path.Combine(database, "missing", "x.db");
