@@ -91,7 +91,7 @@ namespace ADODB
             string path = ConfigurationManager.AppSettings[name] ?? source;
             path = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, path);
             bool script = path.EndsWith(".sql", StringComparison.OrdinalIgnoreCase);
-            var conn = new SqliteConnection("Data Source=" + (script ? ":memory:" : path));
+            var conn = new SqliteConnection(script ? "Data Source=:memory:" : "Data Source=" + path + ";FailIfMissing=True");
             conn.Open();
             if (script)
                 using (var load = new SqliteCommand(File.ReadAllText(path), conn))
