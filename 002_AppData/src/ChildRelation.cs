@@ -1,5 +1,6 @@
 using System;
 using System.Collections;
+using System.ComponentModel;
 
 namespace App.Data
 {
@@ -47,14 +48,25 @@ namespace App.Data
 			return index == -1 ? null : (DataItem)childRowset.Items[index];
 		}
 
+		/// <summary>The item that foreignRelation reaches from the owner's item, through this link and the links beyond it.</summary>
 		internal virtual DataItem FindForeignItem(DataItem item, ChildRelation foreignRelation)
 		{
-			throw new NotImplementedException();
+			DataItem slave = FindSlaveItem(item.RowIndex);
+			if (this == foreignRelation || slave == null)
+				return slave;
+			return slave.FindRelatedItem(foreignRelation);
 		}
 
+		/// <summary>Whether the owner's field is read through this link from a field that foreignRelation reaches.</summary>
 		internal virtual bool IsRelatedChange(DataItem item, ChildRelation foreignRelation, int field)
 		{
-			throw new NotImplementedException();
+			ChildRelationInfo column = item.Rowset.Columns[field] as ChildRelationInfo;
+			if (column == null || column.Link != this)
+				return false;
+			if (this == foreignRelation)
+				return true;
+			DataItem slave = FindSlaveItem(item.RowIndex);
+			return slave != null && slave.CanCascadeField(foreignRelation, column.SourceColumn.No);
 		}
 
 		/// <summary>Whether a row of the owner refers to the item of ChildRowset.</summary>
@@ -84,40 +96,43 @@ namespace App.Data
 		{
 		}
 
+		/// <summary>Gives a new row of the owner the row it stands on; a link that keeps no reference has nothing to give.</summary>
 		internal virtual void AttachRow(StorageRow row)
 		{
-			throw new NotImplementedException();
 		}
 
+		/// <summary>Whether the link takes the notification as the first in its chain; a plain link does.</summary>
 		internal virtual bool IsTopLevelFor(Notification notification)
 		{
-			throw new NotImplementedException();
+			return true;
 		}
 
+		/// <summary>The notice a change of ChildRowset makes for the owner, or null; a link that keeps no reference passes none on.</summary>
 		internal virtual ChangeRequest TranslateChange(ChangeRequest request)
 		{
-			throw new NotImplementedException();
+			return null;
 		}
 
+		/// <summary>Whether the row may be moved onto this link at the index; a plain link takes it.</summary>
 		internal virtual bool CanAcceptRow(DataItem item, ChildRelation relation, int index)
 		{
-			throw new NotImplementedException();
+			return true;
 		}
 
+		/// <summary>Forgets the row the owner's item refers to; true if it referred to one. A link that keeps no reference forgets nothing.</summary>
 		internal virtual bool ResetKeys(DataItem item)
 		{
-			throw new NotImplementedException();
+			return false;
 		}
 
+		/// <summary>Forgets the row the owner's storage row refers to.</summary>
 		internal virtual void ResetRowKeys(StorageRow row)
 		{
-			throw new NotImplementedException();
 		}
 
-		/// <summary>Brings the cached child index of one owner row, or of all rows for -1, up to date.</summary>
+		/// <summary>Brings the cached child index of one owner row, or of all rows for -1, up to date; the base caches none.</summary>
 		internal virtual void __n5371e1a064f3cfff62decbc1(int rowIndex)
 		{
-			throw new NotImplementedException();
 		}
 	}
 
@@ -152,6 +167,32 @@ namespace App.Data
 			object value = row.RowState == System.Data.DataRowState.Deleted
 				? row[column, System.Data.DataRowVersion.Original] : row[column];
 			return value == DBNull.Value ? -1 : Convert.ToInt32(value);
+		}
+
+		/// <summary>A change of a row of ChildRowset becomes a change of the first owner row referring to it; a change of the whole list, a reload.</summary>
+		internal override ChangeRequest TranslateChange(ChangeRequest request)
+		{
+			if (request.bpv == null)
+				return new ChangeRequest(dvr, null, ChangeSource.Related, ListChangedType.Reset, request.bpy, request.bpz, request.bqa, request.bqb);
+			for (int i = 0; i < dvr.Items.Count; i++)
+			{
+				if (GetChildIndex(i) == request.bpv.RowIndex)
+					return new ChangeRequest(dvr, (DataItem)dvr.Items[i], ChangeSource.Related, request.bpx, request.bpy, request.bpz, request.bqa, request.bqb);
+			}
+			return null;
+		}
+
+		internal override bool ResetKeys(DataItem item)
+		{
+			if (GetChildIndex(item.RowIndex) == -1)
+				return false;
+			ResetRowKeys(item.StorageRow);
+			return true;
+		}
+
+		internal override void ResetRowKeys(StorageRow row)
+		{
+			row[Index] = DBNull.Value;
 		}
 
 		internal override bool HasReferenceTo(DataItem item)
