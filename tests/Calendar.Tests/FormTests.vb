@@ -76,7 +76,7 @@ Public Class FormTests
             Click(frm, "Button4")
             Dim written As String = File.ReadAllText(html)
             Assert.Contains("Calendar for " & Format(Today.AddMonths(-1), "MMMM yyyy"), written)
-            Assert.Contains("<td>" & Date.DaysInMonth(Today.AddMonths(-1).Year, Today.AddMonths(-1).Month) & "</td>", written)
+            Assert.Matches(">\s*" & Date.DaysInMonth(Today.AddMonths(-1).Year, Today.AddMonths(-1).Month) & "\s*</td>", written)
             frm.Close()
         End Using
     End Sub
