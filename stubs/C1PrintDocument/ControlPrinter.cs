@@ -99,6 +99,8 @@ namespace C1.C1PrintDocument
             if (info != null)
             {
                 table.Header.Reprint = info.RepeatColumnHeaders;
+                if (info.PageBreak == DataGridPrintInfo.PageBreaksEnum.SplitRow)
+                    foreach (TableRow row in table.Body.Rows) row.CanSplit = true;
                 if (info.VarRowHeight == DataGridPrintInfo.RowHeightEnum.FixedHeight) table.StyleTableCell.WordWrap = false;
                 if (info.VarRowHeight == DataGridPrintInfo.RowHeightEnum.RestrictedHeight && info.MaxRowHeight > 0)
                     table.MaxRowHeightPt = (float)new Unit(info.MaxRowHeight, doc.DefaultUnit).ToPoints(0);

@@ -166,27 +166,41 @@ namespace C1.C1PrintDocument
 
         float SpannedWidth(int c, int span) { return _colW.Skip(c).Take(span).Sum(); }
 
-        /// <summary>Places the rows from the top of the body, starting new pages as needed; returns the last part's area.</summary>
+        /// <summary>A row, or the part of a row that may split, placed on one page.</summary>
+        class Piece { public int Row; public float Height; public string[] Texts; }
+
+        Piece Whole(int row) { return new Piece { Row = row, Height = _rows[row].Height }; }
+
+        /// <summary>Places the rows from the top of the body, starting new pages as needed (a row that
+        /// may split is shared between pages); returns the last part's area.</summary>
         public RectangleF Place(C1PrintDocument doc, float left, float top, float bodyH, Func<float> breakPage, Func<PointF> origin)
         {
-            List<int> part = new List<int>();
+            List<Piece> part = new List<Piece>();
             float y = top;
             RectangleF last = RectangleF.Empty;
             bool any = false;
             float firstH = _rows.Take(_headerRows + 1).Sum(r => r.Height);
-            if (top > 0 && top + firstH > bodyH) y = top = breakPage();
+            if (top > 0 && top + firstH > bodyH && !(_rows.Count > _headerRows && _rows[_headerRows].Element.CanSplit)) y = top = breakPage();
             for (int i = 0; i < _rows.Count; i++)
             {
-                if (part.Any(p => p >= _headerRows || _headerRows == 0) && y + _rows[i].Height > bodyH && i >= _headerRows)
+                Piece piece = Whole(i);
+                bool fresh = false;
+                while (i >= _headerRows && y + piece.Height > bodyH)
                 {
-                    Emit(doc, part, left, top, origin);
-                    part.Clear();
+                    Piece[] split = Split(piece, bodyH - y);
+                    bool bodyOnPage = part.Any(p => p.Row >= _headerRows);
+                    // a row that cannot split and does not fit a new page is placed whole
+                    if (split == null && (fresh || (!bodyOnPage && top <= 0))) break;
+                    if (split != null) { part.Add(split[0]); bodyOnPage = true; piece = split[1]; }
+                    if (bodyOnPage) { Emit(doc, part, left, top, origin); part.Clear(); }
                     y = top = breakPage();
-                    if (_table.Header.Reprint)
-                        for (int h = 0; h < _headerRows; h++) { part.Add(h); y += _rows[h].Height; }
+                    if (bodyOnPage && _table.Header.Reprint)
+                        for (int h = 0; h < _headerRows; h++) part.Add(Whole(h));
+                    y += part.Sum(p => p.Height);
+                    fresh = true;
                 }
-                part.Add(i);
-                y += _rows[i].Height;
+                part.Add(piece);
+                y += piece.Height;
                 any = true;
             }
             if (any) last = Emit(doc, part, left, top, origin);
@@ -194,7 +208,42 @@ namespace C1.C1PrintDocument
             return last;
         }
 
-        RectangleF Emit(C1PrintDocument doc, List<int> rows, float left, float top, Func<PointF> origin)
+        /// <summary>A row that may split cut where room ends: its cells' text up to the last whole
+        /// line that fits, and the rest; null when the row may not or cannot be split.</summary>
+        Piece[] Split(Piece piece, float room)
+        {
+            int i = piece.Row, n = _colW.Length;
+            if (!_rows[i].Element.CanSplit || room <= 0) return null;
+            for (int r = 0; r <= i; r++)
+                for (int c = 0; c < n; c++)
+                {
+                    TableCell spanning = CellAt(r, c);
+                    if (spanning != null && !_covered[r, c] && SpanRows(spanning, r) > 1 && r + SpanRows(spanning, r) > i) return null;
+                }
+            string[] first = new string[n], rest = new string[n];
+            float restH = 0;
+            bool fitted = false, more = false;
+            for (int c = 0; c < n; c++)
+            {
+                TableCell cell = CellAt(i, c);
+                if (_covered[i, c] || cell == null) continue;
+                if (cell.RenderObject is RenderImage) return null;
+                string text = piece.Texts != null ? piece.Texts[c] : cell.RenderObject is RenderText ? ((RenderText)cell.RenderObject).Text : "";
+                text = text ?? "";
+                RectangleF pad = Padding(i, c);
+                float innerW = Math.Max(1, SpannedWidth(c, SpanCols(cell, c)) - pad.Left - pad.Width);
+                TextLook look = TextLook.Of(_doc, Chain(i, c));
+                int fit = text.Length == 0 ? 0 : look.Measure(text, innerW).Height + pad.Top + pad.Height <= room ? text.Length : look.Fit(text, innerW, room - pad.Top - pad.Height);
+                first[c] = text.Substring(0, fit);
+                rest[c] = text.Substring(fit).TrimStart();
+                if (fit > 0) fitted = true;
+                if (rest[c].Length > 0) { more = true; restH = Math.Max(restH, look.Measure(rest[c], innerW).Height + pad.Top + pad.Height); }
+            }
+            if (!fitted || !more) return null;
+            return new[] { new Piece { Row = i, Height = room, Texts = first }, new Piece { Row = i, Height = restH, Texts = rest } };
+        }
+
+        RectangleF Emit(C1PrintDocument doc, List<Piece> rows, float left, float top, Func<PointF> origin)
         {
             PointF o = origin();
             TableItem item = Build(o.X + left, o.Y + top, rows);
@@ -203,20 +252,20 @@ namespace C1.C1PrintDocument
             return item.Bounds;
         }
 
-        public TableItem Build(float x, float y, int from, int count) { return Build(x, y, Enumerable.Range(from, count).ToList()); }
+        public TableItem Build(float x, float y, int from, int count) { return Build(x, y, Enumerable.Range(from, count).Select(Whole).ToList()); }
 
-        TableItem Build(float x0, float y0, List<int> rows)
+        TableItem Build(float x0, float y0, List<Piece> rows)
         {
             TableItem item = new TableItem();
             _placed.Clear();
             float[] xs = new float[_colW.Length + 1];
             for (int c = 0; c < _colW.Length; c++) xs[c + 1] = xs[c] + _colW[c];
             float[] ys = new float[rows.Count + 1];
-            for (int k = 0; k < rows.Count; k++) ys[k + 1] = ys[k] + _rows[rows[k]].Height;
+            for (int k = 0; k < rows.Count; k++) ys[k + 1] = ys[k] + rows[k].Height;
             List<PageItem> lines = new List<PageItem>();
             for (int k = 0; k < rows.Count; k++)
             {
-                int i = rows[k];
+                int i = rows[k].Row;
                 Row row = _rows[i];
                 List<string> texts = new List<string>();
                 for (int c = 0; c < _colW.Length; c++)
@@ -225,7 +274,7 @@ namespace C1.C1PrintDocument
                     TableCell cell = CellAt(i, c);
                     int sc = cell == null ? 1 : SpanCols(cell, c), sr = cell == null ? 1 : SpanRows(cell, i);
                     int lastK = k;
-                    while (lastK + 1 < rows.Count && lastK - k + 1 < sr && rows[lastK + 1] == rows[lastK] + 1) lastK++;
+                    while (lastK + 1 < rows.Count && lastK - k + 1 < sr && rows[lastK + 1].Row == rows[lastK].Row + 1) lastK++;
                     RectangleF rect = RectangleF.FromLTRB(x0 + xs[c], y0 + ys[k], x0 + xs[c + sc], y0 + ys[lastK + 1]);
                     C1DocStyle[] chain = Chain(i, c);
                     TextLook look = TextLook.Of(_doc, chain);
@@ -237,7 +286,7 @@ namespace C1.C1PrintDocument
                         item.Parts.Add(CellImage((RenderImage)cell.RenderObject, inner, chain));
                     else if (cell != null && cell.RenderObject is RenderText)
                     {
-                        text = ((RenderText)cell.RenderObject).Text;
+                        text = rows[k].Texts != null ? rows[k].Texts[c] : ((RenderText)cell.RenderObject).Text;
                         look.Back = Color.Transparent;
                         item.Parts.Add(look.Item(text, inner, DocumentPageLayerEnum.MainLayer));
                     }
@@ -247,7 +296,7 @@ namespace C1.C1PrintDocument
                     // grid lines after this cell and below it
                     if (c + sc < _colW.Length && Visible(_table.StyleTableCell, _table.Columns[c + sc - 1].StyleTableCellIfMade, v: true))
                         lines.Add(ShapeItem.Line(rect.Right, rect.Top, rect.Right, rect.Bottom, _table.StyleTableCell.BorderTableVert));
-                    if (lastK + 1 < rows.Count && Visible(_table.StyleTableCell, _rows[rows[lastK]].Element.StyleTableCellIfMade, v: false))
+                    if (lastK + 1 < rows.Count && Visible(_table.StyleTableCell, _rows[rows[lastK].Row].Element.StyleTableCellIfMade, v: false))
                         lines.Add(ShapeItem.Line(rect.Left, rect.Bottom, rect.Right, rect.Bottom, _table.StyleTableCell.BorderTableHorz));
                 }
                 item.Rows.Add(texts);
@@ -255,9 +304,9 @@ namespace C1.C1PrintDocument
                 C1DocStyle rs = row.Element.StyleIfMade;
                 if (rs != null) AddBorders(lines, rowRect, rs);
                 C1DocStyle bs = row.Band.StyleIfMade;
-                if (bs != null && bs.Borders.Top.Visible && (k == 0 || _rows[rows[k - 1]].Band != row.Band))
+                if (bs != null && bs.Borders.Top.Visible && (k == 0 || _rows[rows[k - 1].Row].Band != row.Band))
                     lines.Add(ShapeItem.Line(rowRect.Left, rowRect.Top, rowRect.Right, rowRect.Top, bs.Borders.Top));
-                if (bs != null && bs.Borders.Bottom.Visible && (k == rows.Count - 1 || _rows[rows[k + 1]].Band != row.Band))
+                if (bs != null && bs.Borders.Bottom.Visible && (k == rows.Count - 1 || _rows[rows[k + 1].Row].Band != row.Band))
                     lines.Add(ShapeItem.Line(rowRect.Left, rowRect.Bottom, rowRect.Right, rowRect.Bottom, bs.Borders.Bottom));
             }
             item.Bounds = new RectangleF(x0, y0, xs[_colW.Length], ys[rows.Count]);
