@@ -206,6 +206,15 @@ namespace App.Data
 			return (ConstraintChecker)fieldCheckers[column];
 		}
 
+		/// <summary>Gives a fetched item its calculated values, as part of what was fetched.</summary>
+		internal void Fetched(DataItem item)
+		{
+			if (calculations.Count == 0)
+				return;
+			Recalculate(item, -1);
+			item.StorageRow.AcceptChanges();
+		}
+
 		/// <summary>
 		/// Gives the calculated fields of the item, other than the field just set, their values,
 		/// again until none changes (a calculation may read another).

@@ -80,13 +80,17 @@ namespace App.Data
 						tableIndex = tableRowset.FindRowIndex(key);
 					}
 					if (tableIndex == -1)
-						tableIndex = tableRowset.AddRow(values).RowIndex;
+					{
+						DataItem added = tableRowset.AddRow(values);
+						FieldCalculator.For(tableRowset).Fetched(added);
+						tableIndex = added.RowIndex;
+					}
 
 					object[] viewValues = new object[rowset.Storage.Columns.Count];
 					for (int i = 0; i < viewValues.Length; i++)
 						viewValues[i] = DBNull.Value;
 					viewValues[viewLink.Index] = tableIndex;
-					rowset.AddRow(viewValues);
+					FieldCalculator.For(rowset).Fetched(rowset.AddRow(viewValues));
 				}
 			}
 			tableRowset.RaiseListChanged(ListChangedType.Reset, -1, ChangeSource.None, null, null, null, null);

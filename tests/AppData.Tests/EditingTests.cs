@@ -246,8 +246,8 @@ namespace AppData.Tests
 		{
 			C1DataSet dataSet = Fill();
 			C1DataTable view = dataSet.GetTableView("Products");
-			view.Refresh();
 			Assert.Equal(18.0 * 39, view.Rows[0]["StockValue"]);
+			Assert.Equal(DataRowStateEnum.Unchanged, view.Rows[0].RowState);
 			Assert.Equal(19.0 * 17, view.Rows[1]["StockValue"]);
 
 			C1DataRow row = view.Rows[0];
@@ -256,11 +256,19 @@ namespace AppData.Tests
 			Assert.Equal(180.0, row["StockValue"]);
 			Assert.Equal((short)10, dataSet.GetTable("Products").Rows[0]["UnitsInStock"]);
 
+			// A value set in the field itself stands until the row or the table is refreshed.
+			row["StockValue"] = 0.0;
+			view.Rows[1]["StockValue"] = 0.0;
+			Assert.Equal(0.0, row["StockValue"]);
+			row.Refresh();
+			Assert.Equal(180.0, row["StockValue"]);
+			view.Refresh();
+			Assert.Equal(19.0 * 17, view.Rows[1]["StockValue"]);
+
 			// Where its condition does not hold, the calculation leaves the field alone.
 			schema.DataSetDefs["Shop"].TableViews["Products"].Fields["StockValue"].CalculationCondition = "Discontinued = false";
 			dataSet = Fill();
 			view = dataSet.GetTableView("Products");
-			view.Refresh();
 			Assert.Equal(DBNull.Value, view.Rows[3]["StockValue"]);
 			Assert.Equal(25.0 * 120, view.Rows[4]["StockValue"]);
 		}
