@@ -7,12 +7,16 @@ namespace App.Data
 {
 	/// <summary>
 	/// A list of rows bound to controls that shows the child rows of one parent row through a
-	/// relation: what a bound control gets for the relation's property of a parent item. It
+	/// relation: what a bound control gets for the relation's property of a parent item, kept
+	/// attached to that item. It
 	/// reads the child rows anew on Refresh, which the parent's key columns ask for when they
 	/// change.
 	/// </summary>
-	internal class BoundView : IBindingList, ITypedList
+	internal class BoundView : RowsetAttachment, IBindingList, ITypedList
 	{
+		/// <summary>The name a view is attached to its parent row under is this and the relation's name.</summary>
+		internal const string AttachmentPrefix = "BoundView:";
+
 		private DataItem parentRow;
 		private Relation2 relation;
 		private ArrayList rows = new ArrayList();

@@ -210,9 +210,20 @@ namespace App.Data
 			get { return true; }
 		}
 
+		/// <summary>The item's list of child rows, made once and kept with the item, read anew on each call.</summary>
 		public override object GetValue(object component)
 		{
-			return new BoundView((DataItem)component, relation);
+			DataItem item = (DataItem)component;
+			string key = BoundView.AttachmentPrefix + relation.RelationName;
+			BoundView view = item.FindAttachment(key) as BoundView;
+			if (view == null)
+			{
+				view = new BoundView(item, relation);
+				item.AddAttachment(key, view);
+			}
+			else
+				view.Refresh(false);
+			return view;
 		}
 
 		public override void SetValue(object component, object value)
