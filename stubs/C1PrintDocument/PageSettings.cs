@@ -128,6 +128,7 @@ namespace C1.C1PrintDocument
             Landscape = source.Landscape;
             Margins = (Margins)source.Margins.Clone();
             PaperSize p = source.PaperSize;
+            if (p == null) return;
             Tuple<string, PaperKind, int, int> std = DocumentPrinterSettings.StandardPapers.FirstOrDefault(s => s.Item3 == p.Width && s.Item4 == p.Height);
             PaperSize = std == null ? p : DocumentPrinterSettings.MakePaperSize(std.Item1, std.Item2, std.Item3, std.Item4);
         }
