@@ -21,7 +21,7 @@ namespace App.Data
 		/// <summary>Whether new rows may be added to ChildRowset through this node.</summary>
 		internal bool dvv = true;
 		protected App.Data.SchemaObjects.TableView entity;
-		private ParentRelationNode parentNode;
+		private ParentRelationNode nextNode;
 
 		internal RelationNode(Rowset ownerRowset, Rowset referencedRowset, App.Data.SchemaObjects.TableView entity,
 			int rowNoOrdinal, System.Data.DataRelation referencedRelation)
@@ -31,12 +31,23 @@ namespace App.Data
 			chu = referencedRelation;
 		}
 
-		/// <summary>Adds a child node.</summary>
+		/// <summary>
+		/// Adds a child node; a parent relation node also goes to the end of the chain of parent
+		/// relation nodes that starts at the root of the tree.
+		/// </summary>
 		internal void chv(RelationNode node)
 		{
 			cht.Add(node);
 			node.chs = this;
-			node.parentNode = this as ParentRelationNode ?? parentNode;
+			ParentRelationNode chained = node as ParentRelationNode;
+			if (chained == null)
+				return;
+			RelationNode tail = this;
+			while (tail.chs != null)
+				tail = tail.chs;
+			while (tail.nextNode != null)
+				tail = tail.nextNode;
+			tail.nextNode = chained;
 		}
 
 		/// <summary>The child node at the index.</summary>
@@ -51,10 +62,13 @@ namespace App.Data
 			get { return cht.Count; }
 		}
 
-		/// <summary>The next parent node up the chain, or null at the head.</summary>
+		/// <summary>
+		/// The next parent relation node down the chain from the root, or null at the leaf, whose
+		/// table rows stand one to one for the rows of the composite.
+		/// </summary>
 		internal ParentRelationNode chx()
 		{
-			return parentNode;
+			return nextNode;
 		}
 
 		/// <summary>The node of this subtree that references the rowset, or null.</summary>
@@ -89,16 +103,22 @@ namespace App.Data
 			get { return entity == null; }
 		}
 
-		/// <summary>Collects the owner rows whose chain leads to the given row of ChildRowset.</summary>
+		/// <summary>Collects the owner rows that refer to the given row of ChildRowset.</summary>
 		internal void __n00f0c31c59c96600c5f26bf8(ArrayList candidates, int tableIndex)
 		{
-			throw new NotImplementedException();
+			for (int i = 0; i < dvr.Items.Count; i++)
+			{
+				if (GetChildIndex(i) == tableIndex)
+					candidates.Add(i);
+			}
 		}
 
-		/// <summary>The index in the composite view of the given owner row, or -1.</summary>
+		/// <summary>The index of the first owner row (a row of the composite and of its view) that refers to the given row of ChildRowset, or -1.</summary>
 		internal int __n7b4e2c4953969294d33eb9cd(int rowIndex)
 		{
-			throw new NotImplementedException();
+			ArrayList candidates = new ArrayList();
+			__n00f0c31c59c96600c5f26bf8(candidates, rowIndex);
+			return candidates.Count == 0 ? -1 : (int)candidates[0];
 		}
 
 		internal virtual long ComputeTimestamp(int rowIndex)

@@ -1,0 +1,184 @@
+using System;
+using System.IO;
+using App.Data;
+using App.Data.SchemaObjects;
+using Mono.Data.Sqlite;
+using Xunit;
+
+namespace AppData.Tests
+{
+	/// <summary>
+	/// A composite table over Orders and Customers (one row per order, the customer looked up)
+	/// in a data set with a view of it and a view of Order Details, over the Northwind subset
+	/// (data/nwind.sql) in a temporary SQLite file with one more order that has no customer.
+	/// </summary>
+	public class CompositeTests : IDisposable
+	{
+		readonly string database = Path.Combine(Path.GetTempPath(), "appdata-" + Guid.NewGuid().ToString("N") + ".db");
+		readonly Schema schema = new Schema();
+		CompositeDefRelation lookup;
+
+		public CompositeTests()
+		{
+			string script = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "data", "nwind.sql");
+			using (SqliteConnection connection = new SqliteConnection("Data Source=" + database))
+			{
+				connection.Open();
+				SqliteCommand command = connection.CreateCommand();
+				command.CommandText = File.ReadAllText(script)
+					+ "INSERT INTO Orders (OrderID, CustomerID, OrderDate) VALUES (10251, NULL, '1996-07-09 00:00:00');";
+				command.ExecuteNonQuery();
+			}
+
+			Connection northwind = new Connection(schema);
+			northwind.Name = "Northwind";
+			northwind.ConnectionType = ConnectionType.Custom;
+			northwind.ConnectionString = "Data Source=" + database;
+			northwind.CustomProviderInfo.AssemblyName = typeof(SqliteConnection).Assembly.FullName;
+			northwind.CustomProviderInfo.ConnectionTypeName = typeof(SqliteConnection).FullName;
+			schema.Connections.Add(northwind);
+
+			DbTable customers = AddTable("Customers", "CustomerID String", "CompanyName String", "City String");
+			DbTable orders = AddTable("Orders", "OrderID Int32", "CustomerID String", "OrderDate DateTime");
+			DbTable details = AddTable("Order Details", "OrderID Int32", "ProductID Int32", "Quantity Int16");
+			details.Fields["ProductID"].PrimaryKey = true;
+			SimpleRelation customerOrders = AddRelation(customers, orders, "CustomerID");
+			SimpleRelation orderDetails = AddRelation(orders, details, "OrderID");
+
+			CompositeTable composite = new CompositeTable(schema);
+			composite.Name = "OrdersCustomers";
+			TableView ordersPart = AddView(new CompositeDefView(composite.CompositeTableDef, orders));
+			TableView customersPart = AddView(new CompositeDefView(composite.CompositeTableDef, customers));
+			lookup = new CompositeDefRelation(composite.CompositeTableDef, customerOrders);
+			lookup.Parent = ordersPart;
+			lookup.Child = customersPart;
+			foreach (TableView part in new TableView[] { ordersPart, customersPart })
+			{
+				foreach (TableViewField partField in part.Fields)
+				{
+					if (part == customersPart && partField.Name == "CustomerID")
+						continue;
+					CompositeTableField field = new CompositeTableField(composite);
+					field.Name = partField.Name;
+					field.DataType = partField.TableField.DataType;
+					field.TableViewField = partField;
+				}
+			}
+
+			DataSetDef dataSet = new DataSetDef(schema);
+			dataSet.Name = "Composite";
+			TableView compositeView = AddView(new TableView(dataSet, composite));
+			compositeView.FillSort = "OrderID";
+			TableView detailsView = AddView(new TableView(dataSet, details));
+			CompositeRelation compositeDetails = new CompositeRelation(orderDetails, composite, details);
+			compositeDetails.Name = "OrdersCustomers_Details";
+			compositeDetails.ParentTableView = ordersPart;
+			ViewRelation relation = new ViewRelation(dataSet, compositeDetails);
+			relation.Name = "OrderDetails";
+			relation.Parent = compositeView;
+			relation.Child = detailsView;
+		}
+
+		public void Dispose()
+		{
+			File.Delete(database);
+		}
+
+		/// <summary>A table over the database table of that name; fields "Name Type", the first the key.</summary>
+		DbTable AddTable(string name, params string[] fields)
+		{
+			DbTable table = new DbTable(schema);
+			table.Name = name;
+			table.DbTableName = name;
+			table.Connection = schema.Connections[0];
+			foreach (string text in fields)
+			{
+				string[] parts = text.Split(' ');
+				DbTableField field = new DbTableField(table);
+				field.Name = parts[0];
+				field.DbFieldName = parts[0];
+				field.DataType = parts[1];
+				field.PrimaryKey = table.Fields.Count == 1;
+			}
+			return table;
+		}
+
+		static SimpleRelation AddRelation(DbTable parent, DbTable child, string field)
+		{
+			SimpleRelation relation = new SimpleRelation(parent, child);
+			relation.Name = parent.Name + "_" + child.Name;
+			JoinCondition join = new JoinCondition(relation.Joins);
+			join.ParentField = parent.Fields[field];
+			join.ChildField = child.Fields[field];
+			return relation;
+		}
+
+		/// <summary>The view, named after its table, with a field for each of the table's fields.</summary>
+		static TableView AddView(TableView view)
+		{
+			view.Name = view.Table.Name.Replace(" ", "");
+			foreach (TableField field in view.Table.Fields)
+			{
+				TableViewField viewField = new TableViewField(view);
+				viewField.Name = field.Name;
+				viewField.TableField = field;
+			}
+			return view;
+		}
+
+		C1DataSet Fill()
+		{
+			C1DataSet dataSet = new C1DataSet(schema, "Composite");
+			dataSet.Fill();
+			return dataSet;
+		}
+
+		[Fact]
+		public void CompositeFillsOneRowPerOrderWithItsCustomer()
+		{
+			C1DataSet dataSet = Fill();
+
+			C1DataTable view = dataSet.GetTableView("OrdersCustomers");
+			Assert.Equal(4, view.Rows.Count);
+			DataField[] fields = new DataField[view.Fields.Count];
+			view.Fields.CopyTo(fields, 0);
+			Assert.Equal(new[] { "OrderID", "CustomerID", "OrderDate", "CompanyName", "City" }, Array.ConvertAll(fields, f => f.Name));
+			C1DataRow first = view.Rows[0];
+			Assert.Equal(10248, first["OrderID"]);
+			Assert.Equal("BONAP", first["CustomerID"]);
+			Assert.Equal("Bon app'", first["CompanyName"]);
+			Assert.Equal("Marseille", first[4]);
+			Assert.Equal("Alfreds Futterkiste", view.Rows[1]["CompanyName"]);
+			Assert.Equal(new DateTime(1996, 7, 8), view.Rows.Find(10250)["OrderDate"]);
+			// The member tables hold each order and customer once.
+			Assert.Equal(4, dataSet.GetTable("Orders").Rows.Count);
+			Assert.Equal(3, dataSet.GetTable("Customers").Rows.Count);
+		}
+
+		[Fact]
+		public void CompositeViewRelatesToOrderDetails()
+		{
+			C1DataSet dataSet = Fill();
+			C1DataRow order = dataSet.GetTableView("OrdersCustomers").Rows.Find(10249);
+
+			C1DataRow[] details = order.GetChildRows("OrderDetails");
+			Assert.Equal(new object[] { 5, 6 }, Array.ConvertAll(details, d => d["ProductID"]));
+			Assert.Same(order, details[0].GetParentRow("OrderDetails"));
+			Assert.Empty(dataSet.GetTableView("OrdersCustomers").Rows.Find(10251).GetChildRows("OrderDetails"));
+		}
+
+		[Fact]
+		public void OrderWithoutCustomerKeepsItsRowOnlyInAnOuterJoin()
+		{
+			C1DataRow order = Fill().GetTableView("OrdersCustomers").Rows.Find(10251);
+			Assert.Equal(new DateTime(1996, 7, 9), order["OrderDate"]);
+			Assert.True(order.IsNull("CompanyName"));
+			Assert.True(order.IsNull("CustomerID"));
+
+			lookup.OuterJoinInManyToOne = false;
+			C1DataTable view = Fill().GetTableView("OrdersCustomers");
+			Assert.Equal(3, view.Rows.Count);
+			Assert.Null(view.Rows.Find(10251));
+		}
+	}
+}
