@@ -228,7 +228,7 @@ namespace AppData.Tests
 			schema.Connections[0].ConnectionString = "Data Source=" + Path.Combine(database, "missing", "x.db");
 			C1DataSet dataSet = new C1DataSet(schema, "CustOrders");
 			Assert.Throws<SqliteException>(() => dataSet.Fill());
-			Assert.Equal(0, dataSet.GetTableView("Customers").Rows.Count);
+			Assert.Empty(dataSet.GetTableView("Customers").Rows);
 		}
 	}
 }
