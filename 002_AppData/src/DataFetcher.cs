@@ -44,10 +44,13 @@ namespace App.Data
 		/// <summary>
 		/// Runs the SELECT of the view's table and adds its rows: each to the table rowset (a row
 		/// already there, found by key, is used again) and to the view, which refers to it.
-		/// Views that are ignored at fill, and tables with no database table, fetch nothing.
+		/// Views that are ignored at fill, and tables with no database table, fetch nothing. The
+		/// fetch info handed back names the view and the sort its rows came in.
 		/// </summary>
 		internal override void Hookup(FilterConditions filter, ref VirtualFetchInfo virtualFetchInfo)
 		{
+			if (virtualFetchInfo == null)
+				virtualFetchInfo = new VirtualFetchInfo(tableView.Name, tableView.FillSort);
 			DbTable table = tableView.Table as DbTable;
 			if (tableView.FillIgnore || table == null || connection == null || table.DataMode == DataModeEnum.Unbound)
 				return;
