@@ -97,16 +97,35 @@ namespace App.Data
 				else if (session.IsBatching)
 					session.RecordUndo(sink.dqe);
 			}
+			ArrayList raised = new ArrayList();
 			while (sink.Queue.Count != 0)
-			{
-				ChangeRequest request = (ChangeRequest)sink.Queue.Dequeue();
-				int index = request.bpv == null ? -1 : request.bpu.Items.IndexOf(request.bpv);
-				// A notice about an item that has left the list since tells the list to reload.
-				ListChangedType type = request.bpv != null && index == -1 ? ListChangedType.Reset : request.bpx;
-				request.bpu.RaiseListChangedCore(type, index, request.bpw, request.bpy, request.bpz, request.bqa, request.bqb, false);
-			}
+				Raise((ChangeRequest)sink.Queue.Dequeue(), raised);
 			foreach (Rowset rowset in session.Rowsets)
 				rowset.EndPendingEdit();
+		}
+
+		/// <summary>
+		/// Raises a notice that waited, once for each list, item and kind, and passes it on to the
+		/// rowsets that refer to the rows of its rowset (their edit links).
+		/// </summary>
+		private static void Raise(ChangeRequest request, ArrayList raised)
+		{
+			foreach (ChangeRequest done in raised)
+			{
+				if (done.bpu == request.bpu && done.bpv == request.bpv && done.bpx == request.bpx)
+					return;
+			}
+			raised.Add(request);
+			int index = request.bpv == null ? -1 : request.bpu.Items.IndexOf(request.bpv);
+			// A notice about an item that has left the list since tells the list to reload.
+			ListChangedType type = request.bpv != null && index == -1 ? ListChangedType.Reset : request.bpx;
+			request.bpu.RaiseListChangedCore(type, index, request.bpw, request.bpy, request.bpz, request.bqa, request.bqb, false);
+			foreach (ChildRelation link in request.bpu.EditLinks)
+			{
+				ChangeRequest translated = link.TranslateChange(request);
+				if (translated != null)
+					Raise(translated, raised);
+			}
 		}
 
 		/// <summary>Keeps the value a field of the item had before the running change replaced it.</summary>
@@ -140,7 +159,7 @@ namespace App.Data
 		/// <summary>Whether the change is passed on through the link.</summary>
 		internal virtual bool TP(ChildRelation link)
 		{
-			return true;
+			return link.IsTopLevelFor(this);
 		}
 	}
 

@@ -123,6 +123,20 @@ namespace AppData.Tests
 		}
 
 		[Fact]
+		public void ChangeOfATableRowIsToldToTheViewListsShowingIt()
+		{
+			C1DataSet dataSet = Fill();
+			C1DataTable table = dataSet.GetTable("Products");
+			System.ComponentModel.IBindingList viewList = (System.ComponentModel.IBindingList)dataSet.GetTableView("Products").GetList();
+			System.Collections.Generic.List<string> notices = new System.Collections.Generic.List<string>();
+			viewList.ListChanged += delegate(object sender, System.ComponentModel.ListChangedEventArgs e) { notices.Add(e.ListChangedType + " " + e.NewIndex); };
+
+			table.Rows[2]["ProductName"] = "Syrup";
+
+			Assert.Equal(new string[] { "ItemChanged 2" }, notices);
+		}
+
+		[Fact]
 		public void AddNewGivesTheFieldsDefaultsAndEndEditAddsTheRow()
 		{
 			products.Fields["UnitsInStock"].DefaultValue = "12";
