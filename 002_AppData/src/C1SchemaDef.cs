@@ -18,6 +18,7 @@ namespace App.Data
 		private IComponent owner;
 		private Schema schema;
 		private Bitmap dummyImage;
+		private DiagramSessionPools objectPool;
 
 		public C1SchemaDef() {}
 
@@ -67,6 +68,15 @@ namespace App.Data
 		public string GetSchemaFromResources(ResourceManager resources, string name, object owner)
 		{
 			return resources.GetString(name + ".SerializedSchemaXML");
+		}
+
+		/// <summary>The pools of data sessions the component shares.</summary>
+		[DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
+		[Browsable(false)]
+		public virtual DiagramSessionPools ObjectPool
+		{
+			get { return objectPool; }
+			set { objectPool = value; }
 		}
 
 		public void BeginInit() {}

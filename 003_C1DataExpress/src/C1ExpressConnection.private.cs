@@ -2,9 +2,9 @@ namespace C1.Data.Express
 {
 	using System;
 	using System.ComponentModel;
-	using C1.Data;
-	using C1.Data.InternalImpl;
-	using C1.Data.SchemaObjects;
+	using App.Data;
+	using App.Data.InternalImpl;
+	using App.Data.SchemaObjects;
 
 	//-------------------------------------------------------------------------------------------
 	#region ** class ExpressDataSet

@@ -2,7 +2,9 @@ namespace C1.Data.Express
 {
 	using System;
 	using System.ComponentModel;
-	using C1.Data.SchemaObjects;
+	using App.Data;
+	using App.Data.Designer;
+	using App.Data.SchemaObjects;
 
 	/// <summary>
 	/// A user-facing field that mirrors a TableViewField in its table's view and pushes column
@@ -498,7 +500,7 @@ namespace C1.Data.Express
 			}
 		}
 		 
-		[TypeConverter(typeof(C1.Data.Designer.FieldNativeDBTypeConverter))]
+		[TypeConverter(typeof(App.Data.Designer.FieldNativeDBTypeConverter))]
 		public override int NativeDbType
 		{
 			get

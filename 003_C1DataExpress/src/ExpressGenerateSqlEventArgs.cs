@@ -3,8 +3,8 @@ namespace C1.Data.Express
 	using System.ComponentModel;
 	using System.Data.Common;
 	using System.Windows.Forms;
-	using C1.Data;
-	using C1.Data.SchemaObjects;
+	using App.Data;
+	using App.Data.SchemaObjects;
 
 	//-------------------------------------------------------------------------------------------
 	#region ** class ExpressGenerateSqlEventArgs

@@ -39,6 +39,15 @@ namespace App.Data.Designer
 		}
 
 		/// <summary>
+		/// Whether the view field stands for no column of its table (a field the view holds for
+		/// its related rows): it cannot be bound in a composite table.
+		/// </summary>
+		internal static bool IsHiddenRelatedField(TableViewField field)
+		{
+			return field.TableField == null;
+		}
+
+		/// <summary>
 		/// Points the table view fields that name this table field (views of its table, in the
 		/// schema's data set definitions, whose field of that name has no table field) at it.
 		/// </summary>

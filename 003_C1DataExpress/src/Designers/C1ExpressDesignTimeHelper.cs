@@ -2,7 +2,7 @@ namespace C1.Data.Express.Designers
 {
 	using System.ComponentModel;
 	using System.Collections;
-	using C1.Data.SchemaObjects;
+	using App.Data.SchemaObjects;
 
 	/// <summary>
 	/// Static bridge that lets designer code reach internal members of the express table,
