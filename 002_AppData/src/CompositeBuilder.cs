@@ -123,7 +123,7 @@ namespace App.Data
 					if (lookup != null)
 						values[lookup.TimestampOrdinal] = -2L;
 				}
-				view.AddRow(values);
+				FieldCalculator.For(view).Fetched(view.AddRow(values));
 			}
 			foreach (Rowset table in tables)
 				table.RaiseListChanged(ListChangedType.Reset, -1, ChangeSource.None, null, null, null, null);
@@ -381,7 +381,11 @@ namespace App.Data
 				return -1;
 			int index = key.Length == 0 ? -1 : table.FindRowIndex(key);
 			if (index == -1)
-				index = table.AddRow(values).RowIndex;
+			{
+				DataItem added = table.AddRow(values);
+				FieldCalculator.For(table).Fetched(added);
+				index = added.RowIndex;
+			}
 			if (!tables.Contains(table))
 				tables.Add(table);
 			return index;
