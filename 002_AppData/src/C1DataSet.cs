@@ -148,7 +148,8 @@ namespace App.Data
 
 		/// <summary>
 		/// Fills the tables and views of the data set from the database, the rows of a view limited
-		/// by its filter conditions. Relations are checked once every view is filled.
+		/// by its filter conditions. Relations are checked once every view is filled; a fill that
+		/// fails leaves the data set empty.
 		/// </summary>
 		public void Fill(FilterConditions filter)
 		{
@@ -161,10 +162,14 @@ namespace App.Data
 				rowsetSession.ClearAll();
 				loader.FetchData(filter, null, null, null, false);
 			}
-			finally
+			catch
 			{
+				// A fill that fails leaves the data set empty, and its error is the one raised.
+				rowsetSession.ClearAll();
 				rowsetSession.EnforceConstraints = enforceConstraints;
+				throw;
 			}
+			rowsetSession.EnforceConstraints = enforceConstraints;
 		}
 
 		/// <summary>The data table of the table view of that name; null if the data set has none.</summary>

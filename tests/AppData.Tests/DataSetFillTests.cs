@@ -230,5 +230,19 @@ namespace AppData.Tests
 			Assert.Throws<SqliteException>(() => dataSet.Fill());
 			Assert.Empty(dataSet.GetTableView("Customers").Rows);
 		}
+
+		[Fact]
+		public void FillThatFailsHalfwayRaisesItsErrorAndLeavesNoRows()
+		{
+			((DbTable)schema.Tables["Order Details"]).DbTableName = "Missing";
+			C1DataSet dataSet = new C1DataSet(schema, "CustOrders");
+			FilterConditions filter = new FilterConditions();
+			filter.Add(new FilterCondition(schema.DataSetDefs["CustOrders"].TableViews["Customers"], "CustomerID", "GREAL"));
+
+			// Orders of other customers are in when the details fail: the error is still the database's.
+			SqliteException error = Assert.Throws<SqliteException>(() => dataSet.Fill(filter));
+			Assert.Contains("Missing", error.Message);
+			Assert.Empty(dataSet.GetTableView("Orders").Rows);
+		}
 	}
 }
