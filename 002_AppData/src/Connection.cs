@@ -33,18 +33,26 @@ namespace App.Data
 			this.schema = schema;
 		}
 
-		/// <summary>The SQL dialect of the database: name quoting, syntax, the identity select.</summary>
+		/// <summary>The SQL dialect of the database: name quoting, syntax, the identity select. A dialect set here belongs to the connection.</summary>
 		public SqlDialectInfo SqlDialectInfo
 		{
 			get { return sqlDialectInfo; }
-			set { sqlDialectInfo = value; }
+			set
+			{
+				sqlDialectInfo = value;
+				sqlDialectInfo.AfterDeserialize(this);
+			}
 		}
 
-		/// <summary>The .NET data provider a connection of type Custom goes through.</summary>
+		/// <summary>The .NET data provider a connection of type Custom goes through. A provider set here belongs to the connection.</summary>
 		public CustomProviderInfo CustomProviderInfo
 		{
 			get { return customProviderInfo; }
-			set { customProviderInfo = value; }
+			set
+			{
+				customProviderInfo = value;
+				customProviderInfo.Connection = this;
+			}
 		}
 
 		/// <summary>After loading: the connection joins its schema, and its dialect and provider join it.</summary>

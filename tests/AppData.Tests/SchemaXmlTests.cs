@@ -268,6 +268,8 @@ namespace AppData.Tests
 			Assert.Equal(2, connections.Count);
 			Assert.Equal(ConnectionType.Custom, connections["Main"].ConnectionType);
 			Assert.Equal("Data Source=old.db; Mode=<read>", connections[1].ConnectionString);
+			Assert.Same(connections["Main"], connections["Main"].SqlDialectInfo.Connection);
+			Assert.Equal(SqlQuoteEnum.DoubleQuote, connections["Main"].SqlDialectInfo.NameQuote);
 			Assert.Null(SerializableConnections.FromXmlString("", schema));
 		}
 	}
