@@ -791,7 +791,10 @@ namespace App.Data
 				throw new DisabledOperationException(m_rowset.DataTable, OperationEnum.Delete);
 
 			CheckSuspended();
+			object[] values = m_udr.ItemArray;
+			OnPreDelete();
 			m_rowset.RemoveChild(m_rowset, m_no, false, false);
+			OnPostDelete(values);
             foreach (BaseDataTableSource dataSource in this.m_rowset.DataTable.Sources)
                 dataSource.UpdateRowCount();
 		}

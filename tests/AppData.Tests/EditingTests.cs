@@ -136,6 +136,39 @@ namespace AppData.Tests
 			Assert.Equal(new string[] { "ItemChanged 2" }, notices);
 		}
 
+		/// <summary>A row that lists the callbacks the editing actions make on it (clones share the list).</summary>
+		class RecordingRow : C1DataRow
+		{
+			internal System.Collections.Generic.List<string> Calls = new System.Collections.Generic.List<string>();
+			protected internal override void OnPreBeginEdit() => Calls.Add("PreBeginEdit");
+			protected internal override void OnPostBeginEdit() => Calls.Add("PostBeginEdit");
+			protected internal override void OnPreFirstChange() => Calls.Add("PreFirstChange");
+			protected internal override void OnPostFirstChange() => Calls.Add("PostFirstChange");
+			protected internal override void OnPreFieldChanged(int fieldNo, ref object val) => Calls.Add("PreFieldChanged " + fieldNo + " " + val);
+			protected internal override void OnPostFieldChanged(int fieldNo, object val, object oldVal) => Calls.Add("PostFieldChanged " + oldVal + ">" + val);
+			protected internal override void OnPreEndEdit(bool modified) => Calls.Add("PreEndEdit " + modified);
+			protected internal override void OnPostEndEdit(bool modified) => Calls.Add("PostEndEdit " + modified);
+			protected internal override void OnPreDelete() => Calls.Add("PreDelete");
+			protected internal override void OnPostDelete(object[] values) => Calls.Add("PostDelete " + values[1]);
+		}
+
+		[Fact]
+		public void EditAndDeleteCallTheRowsCallbacksInOrder()
+		{
+			RecordingRow prototype = new RecordingRow();
+			products.RowPrototype = prototype;
+			C1DataRow row = Fill().GetTable("Products").Rows[1];
+
+			row["ProductName"] = "Beer";
+			row.EndEdit();
+			row.Delete();
+
+			// The first change starts the edit.
+			Assert.Equal(new string[] { "PreBeginEdit", "PostBeginEdit", "PreFirstChange", "PostFirstChange",
+				"PreFieldChanged 1 Beer", "PostFieldChanged Chang>Beer", "PreEndEdit True", "PostEndEdit True",
+				"PreDelete", "PostDelete Beer" }, prototype.Calls);
+		}
+
 		[Fact]
 		public void AddNewGivesTheFieldsDefaultsAndEndEditAddsTheRow()
 		{
