@@ -1,6 +1,7 @@
 using System;
 using System.IO;
 using App.Data;
+using App.Data.SchemaObjects;
 using C1.Data.Express;
 using C1.Data.Express.Designers;
 using Mono.Data.Sqlite;
@@ -64,6 +65,118 @@ namespace C1DataExpress.Tests
 			C1DataRow[] alfkiOrders = alfki.GetChildRows(relation.Name);
 			Assert.Single(alfkiOrders);
 			Assert.Equal(10249, alfkiOrders[0]["OrderID"]);
+		}
+
+		[Fact]
+		public void FieldNameMustBeNonEmptyAndUnique()
+		{
+			C1ExpressTable customers = AddTable("Customers", "Customers");
+			C1ExpressField city = customers.Fields["City"];
+
+			Exception empty = Assert.Throws<Exception>(() => city.Name = " ");
+			Assert.Equal("Please specify non-empty field name", empty.Message);
+			Exception taken = Assert.Throws<Exception>(() => city.Name = "companyname");
+			Assert.Equal("Field name is not unique", taken.Message);
+			Assert.Equal("City", city.Name);
+			C1ExpressTable orders = AddTable("Orders", "Orders");
+			Assert.Equal("Table name is not unique", Assert.Throws<Exception>(() => orders.Name = "customers").Message);
+
+			// A renamed field renames the column of the table's rows.
+			city.Name = "Town";
+			Assert.Equal("Berlin", customers.DataTable.Rows.Find("ALFKI")["Town"]);
+		}
+
+		[Fact]
+		public void DbFieldNameBindsAFieldToATableField()
+		{
+			C1ExpressTable customers = AddTable("Customers", "Customers");
+			C1ExpressField country = new C1ExpressField(customers);
+			Assert.Equal("", country.DbTableName);
+			country.Name = "Land";
+			country.DbFieldName = "Country";
+			Assert.Equal("Customers", country.DbTableName);
+			Assert.Equal("Germany", customers.DataTable.Rows.Find("ALFKI")["Land"]);
+
+			// A valid name the table lacks leaves the field unbound; an invalid one is refused.
+			country.DbFieldName = "Nation";
+			Assert.Null(country.Connection);
+			Assert.Throws<Exception>(() => country.DbFieldName = "two words");
+			Assert.Equal("Nation", country.DbFieldName);
+		}
+
+		[Fact]
+		public void DbFieldNameBindsAFieldOfACompositeTable()
+		{
+			C1ExpressTable customerTable = AddTable("Customers", "Customers");
+			C1ExpressTable orderTable = AddTable("Orders", "Orders");
+			C1ExpressRelation relation = connection.Relations.Add(customerTable, orderTable, "CustomerID", "CustomerID");
+			Schema schema = C1ExpressDesignTimeHelper.Schema(connection);
+			CompositeTable composite = new CompositeTable(schema);
+			composite.Name = "CustOrders";
+			TableView orders = CompositeView(composite, "Orders");
+			TableView customers = CompositeView(composite, "Customers");
+			CompositeDefRelation join = new CompositeDefRelation(composite.CompositeTableDef, schema.Relations[relation.Name]);
+			join.Parent = orders;
+			join.Child = customers;
+			C1ExpressTable custOrders = new C1ExpressTable(connection);
+			C1ExpressDesignTimeHelper.SetCompositeTable(custOrders, composite);
+			Assert.True(C1ExpressDesignTimeHelper.IsComposite(custOrders));
+
+			C1ExpressField company = new C1ExpressField(custOrders);
+			company.DbTableName = "Customers";
+			company.DbFieldName = "CompanyName";
+			company.Name = "Company";
+			C1ExpressField orderId = new C1ExpressField(custOrders);
+			orderId.DbTableName = "Orders";
+			orderId.DbFieldName = "OrderID";
+			orderId.Name = "OrderID";
+			Assert.Equal(2, composite.Fields.Count);
+			Assert.Same(customers.Fields["CompanyName"], ((CompositeTableField)composite.Fields[0]).TableViewField);
+			// A second field on the same column shares its composite field.
+			C1ExpressField again = new C1ExpressField(custOrders);
+			again.DbTableName = "Customers";
+			again.DbFieldName = "CompanyName";
+			Assert.Equal(2, composite.Fields.Count);
+			Assert.Equal("Customers", again.DbTableName);
+			// A column the table view lacks is refused.
+			C1DataTable rows = custOrders.DataTable;
+			Assert.Equal(3, rows.Rows.Count);
+			foreach (C1DataRow row in rows.Rows)
+				Assert.Equal((int)row["OrderID"] == 10249, (string)row["Company"] == "Alfreds Futterkiste");
+			Assert.Throws<Exception>(() => again.DbFieldName = "Freight");
+		}
+
+		/// <summary>A view of the composite table's definition over the table of the connection's view of that name, with all its fields.</summary>
+		static TableView CompositeView(CompositeTable composite, string name)
+		{
+			Schema schema = composite.Schema;
+			CompositeDefView view = new CompositeDefView(composite.CompositeTableDef, schema.DataSetDefs[0].TableViews[name].Table);
+			view.Name = name;
+			view.RetrieveFields();
+			return view;
+		}
+
+		[Fact]
+		public void SchemaSavesToAStringAndLoadsBack()
+		{
+			C1ExpressTable customers = AddTable("Customers", "Customers");
+			C1ExpressTable orders = AddTable("Orders", "Orders");
+			connection.Relations.Add(customers, orders, "CustomerID", "CustomerID");
+			customers.Fields["City"].Name = "Town";
+			string xml = C1ExpressDesignTimeHelper.SaveExpressSchemaToString(C1ExpressDesignTimeHelper.Schema(connection));
+
+			C1ExpressConnection loaded = new C1ExpressConnection();
+			C1ExpressDesignTimeHelper.AttachToSchema(loaded, C1ExpressDesignTimeHelper.LoadSchemaFromString(loaded, xml));
+
+			Assert.Equal("Data Source=" + database, loaded.ConnectionString);
+			Assert.Equal(2, C1ExpressDesignTimeHelper.ExpressTablesArray(loaded).Count);
+			C1ExpressTable town = (C1ExpressTable)C1ExpressDesignTimeHelper.ExpressTablesArray(loaded)[0];
+			Assert.Equal("Customers", town.Name);
+			Assert.Equal("City", town.Fields["Town"].DbFieldName);
+			C1ExpressRelation relation = loaded.Relations[0];
+			Assert.Equal("Orders", relation.ChildTable.Name);
+			Assert.Equal("CustomerID", relation.ParentFields);
+			Assert.Single(town.DataTable.Rows.Find("ALFKI").GetChildRows(relation.Name));
 		}
 	}
 }
