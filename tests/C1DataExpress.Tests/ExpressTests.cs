@@ -65,6 +65,15 @@ namespace C1DataExpress.Tests
 			C1DataRow[] alfkiOrders = alfki.GetChildRows(relation.Name);
 			Assert.Single(alfkiOrders);
 			Assert.Equal(10249, alfkiOrders[0]["OrderID"]);
+
+			// A table over an SQL statement.
+			C1ExpressTable berlin = new C1ExpressTable(connection);
+			berlin.SelectCommandText = "SELECT CustomerID, CompanyName FROM Customers WHERE City = 'Berlin'";
+			berlin.RetrieveFields();
+			Assert.True(C1ExpressDesignTimeHelper.IsSqlBased(berlin));
+			Assert.Equal(2, berlin.Fields.Count);
+			Assert.Equal("Alfreds Futterkiste", berlin.DataTable.Rows[0]["CompanyName"]);
+			Assert.Single(berlin.DataTable.Rows);
 		}
 
 		[Fact]
