@@ -27,12 +27,12 @@ Namespace DataObjects
             Return New Order_DetailsRow(row)
         End Function
 
-        'The product of the detail, through the view relation Order Details - Products; Nothing
-        'when the product is not in the data set.
+        'The product of the detail, its parent row through the relation Products - Order Details;
+        'Nothing when the product is not in the data set.
         Public Function GetProductsRow() As ProductsRow
-            Dim Rows() As C1DataRow = Row.GetChildRows("Order Details - Products")
-            If Rows.Length = 0 Then Return Nothing
-            Return ProductsRow.Obj(Rows(0))
+            Dim Parent As C1DataRow = Row.GetParentRow("Products - Order Details")
+            If Parent Is Nothing Then Return Nothing
+            Return ProductsRow.Obj(Parent)
         End Function
     End Class
 

@@ -25,15 +25,15 @@ Module Program
         Ds.Fill()
 
         Dim Detail As C1DataRow = Ds.GetTableView("Order Details").Rows(0)
-        Dim Product As DataObjects.ProductsRow = DataObjects.Order_DetailsRow.Obj(Detail).GetProductsRow()
-        Console.WriteLine("Order {0}, product {1}: quantity {2}; {3} in stock, {4} on order", _
-            Detail("OrderID"), Detail("ProductID"), Detail("Quantity"), Product.UnitsInStock, Product.UnitsOnOrder)
+        Dim Product As C1DataRow = Detail.GetChildRows("Order Details - Products")(0)
+        Console.WriteLine("Order {0}, {1}: quantity {2}; {3} in stock, {4} on order", _
+            Detail("OrderID"), Product("ProductName"), Detail("Quantity"), Product("UnitsInStock"), Product("UnitsOnOrder"))
 
         Detail.BeginEdit()
         Detail("Quantity") = CShort(Detail("Quantity")) + CShort(5)
         Detail.EndEdit()
-        Console.WriteLine("Order {0}, product {1}: quantity {2}; {3} in stock, {4} on order", _
-            Detail("OrderID"), Detail("ProductID"), Detail("Quantity"), Product.UnitsInStock, Product.UnitsOnOrder)
+        Console.WriteLine("Order {0}, {1}: quantity {2}; {3} in stock, {4} on order", _
+            Detail("OrderID"), Product("ProductName"), Detail("Quantity"), Product("UnitsInStock"), Product("UnitsOnOrder"))
     End Sub
 
 End Module

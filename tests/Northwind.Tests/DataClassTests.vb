@@ -44,9 +44,12 @@ Public Class DataClassTests
         row.EndEdit()
     End Sub
 
-    Private Shared Function Stock(ByVal detailRow As C1DataRow) As Short()
-        Dim Product As DataObjects.ProductsRow = DataObjects.Order_DetailsRow.Obj(detailRow).GetProductsRow()
-        Return New Short() {Product.UnitsInStock, Product.UnitsOnOrder}
+    ' UnitsInStock and UnitsOnOrder of the product, as the data set's Products view shows them.
+    Private Function Stock(ByVal productId As Integer) As Short()
+        For Each Row As C1DataRow In Ds.GetTableView("Products").Rows
+            If CInt(Row("ProductID")) = productId Then Return New Short() {CShort(Row("UnitsInStock")), CShort(Row("UnitsOnOrder"))}
+        Next
+        Return Nothing
     End Function
 
     <Fact>
@@ -88,9 +91,9 @@ Public Class DataClassTests
         ' Chai: 39 in stock, 0 on order; the detail orders 12.
         Dim Row As C1DataRow = Detail(10248, 1)
         SetField(Row, "Quantity", CShort(20))
-        Assert.Equal(New Short() {31, 8}, Stock(Row))
+        Assert.Equal(New Short() {31, 8}, Stock(1))
         SetField(Row, "Quantity", CShort(12))
-        Assert.Equal(New Short() {39, 0}, Stock(Row))
+        Assert.Equal(New Short() {39, 0}, Stock(1))
     End Sub
 
     <Fact>
@@ -98,7 +101,7 @@ Public Class DataClassTests
         ' Chang: 17 in stock, 40 on order; the detail orders 10, raised by 30.
         Dim Row As C1DataRow = Detail(10248, 2)
         SetField(Row, "Quantity", CShort(40))
-        Assert.Equal(New Short() {0, 70}, Stock(Row))
+        Assert.Equal(New Short() {0, 70}, Stock(2))
     End Sub
 
     <Fact>
