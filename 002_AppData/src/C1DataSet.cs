@@ -140,6 +140,16 @@ namespace App.Data
 			diagramSession.RowsetSession.SetRowsetsMode(true);
 		}
 
+		/// <summary>
+		/// Writes the changes of the data set's tables to the database in one transaction per
+		/// connection, calling the schema component's update hooks; the rows written are accepted.
+		/// </summary>
+		public void Update()
+		{
+			EnsureStructure();
+			new DataSetUpdater(diagramSession, schemaDefComp).Update();
+		}
+
 		/// <summary>Fills the tables and views of the data set from the database.</summary>
 		public void Fill()
 		{

@@ -126,6 +126,45 @@ namespace App.Data
 			return status;
 		}
 
+		// The update of a data set and the fetch call the hooks through these.
+		internal DataSetEventStatusEnum BeforeUpdate(string diagramName, DiagramSession diagramSession)
+		{
+			return OnBeforeUpdate(diagramName, diagramSession);
+		}
+
+		internal DataSetEventStatusEnum AfterUpdate(string diagramName, DiagramSession diagramSession,
+			DataSetEventStatusEnum status, Exception errors)
+		{
+			return OnAfterUpdate(diagramName, diagramSession, status, errors);
+		}
+
+		internal RowEventStatusEnum BeforeUpdateRow(DiagramSession diagramSession, string diagramName, C1DataRow row,
+			ref object insertCommand, ref object deleteCommand, ref object updateCommand, ref object selectCommand)
+		{
+			return OnBeforeUpdateRow(diagramSession, diagramName, row, ref insertCommand, ref deleteCommand, ref updateCommand, ref selectCommand);
+		}
+
+		internal RowEventStatusEnum AfterUpdateRow(DiagramSession diagramSession, string diagramName, C1DataRow row,
+			RowEventStatusEnum status, ref Exception errors, ref SqlResultStatusEnum sqlStatus,
+			object insertCommand, object deleteCommand, object updateCommand, object selectCommand)
+		{
+			return OnAfterUpdateRow(diagramSession, diagramName, row, status, ref errors, ref sqlStatus,
+				insertCommand, deleteCommand, updateCommand, selectCommand);
+		}
+
+		internal DataSetEventStatusEnum BeforeGenerateSql(TableView tableView, FilterConditions filter,
+			DataSetEventStatusEnum status, ref object command, ref string sql)
+		{
+			return OnBeforeGenerateSql(tableView, filter, status, ref command, ref sql);
+		}
+
+		internal DataSetEventStatusEnum AfterGenerateSql(TableView tableView, FilterConditions filter,
+			DataSetEventStatusEnum status, ref object command, ref string sql, string clauseFields,
+			string clauseFrom, string clauseWhere, string clauseOrderBy)
+		{
+			return OnAfterGenerateSql(tableView, filter, status, ref command, ref sql, clauseFields, clauseFrom, clauseWhere, clauseOrderBy);
+		}
+
 		/// <summary>
 		/// Called after the changes of a table, or of one row when row is not null, were accepted:
 		/// the accepted values are the rows' own now, and nothing else keeps them.

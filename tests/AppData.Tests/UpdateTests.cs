@@ -1,0 +1,242 @@
+using System;
+using System.Collections;
+using System.Data;
+using System.IO;
+using App.Data;
+using App.Data.InternalImpl;
+using App.Data.SchemaObjects;
+using Mono.Data.Sqlite;
+using Xunit;
+
+namespace AppData.Tests
+{
+	/// <summary>
+	/// Writing a data set's changes back to the Northwind subset (data/nwind.sql) in a temporary
+	/// SQLite file, with two tables of its own whose master key the server numbers.
+	/// </summary>
+	public class UpdateTests : IDisposable
+	{
+		readonly string database = Path.Combine(Path.GetTempPath(), "appdata-update-" + Guid.NewGuid().ToString("N") + ".db");
+		readonly Schema schema = new Schema();
+		readonly DbTable customers;
+
+		public UpdateTests()
+		{
+			string script = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "data", "nwind.sql");
+			Execute(File.ReadAllText(script)
+				+ "CREATE TABLE Batches (BatchID INTEGER PRIMARY KEY AUTOINCREMENT, Name NVARCHAR(20));"
+				+ "CREATE TABLE Items (ItemID INT NOT NULL PRIMARY KEY, BatchID INT, Label NVARCHAR(20));");
+			Connection connection = new Connection(schema);
+			connection.Name = "Northwind";
+			connection.ConnectionType = ConnectionType.Custom;
+			connection.ConnectionString = "Data Source=" + database;
+			connection.CustomProviderInfo.AssemblyName = typeof(SqliteConnection).Assembly.FullName;
+			connection.CustomProviderInfo.ConnectionTypeName = typeof(SqliteConnection).FullName;
+			connection.SqlDialectInfo.IdentityColumnLastValueSelect = "SELECT last_insert_rowid()";
+			schema.Connections.Add(connection);
+			customers = AddTable("Customers", "CustomerID String", "CompanyName String", "City String");
+			DbTable batches = AddTable("Batches", "BatchID Int32", "Name String");
+			batches.Fields["BatchID"].AutoIncrement = AutoIncrementEnum.ClientAndServer;
+			DbTable items = AddTable("Items", "ItemID Int32", "BatchID Int32", "Label String");
+			SimpleRelation relation = new SimpleRelation(batches, items);
+			relation.Name = "Batches_Items";
+			JoinCondition join = new JoinCondition(relation.Joins);
+			join.ParentField = batches.Fields["BatchID"];
+			join.ChildField = items.Fields["BatchID"];
+			DataSetDef dataSet = new DataSetDef(schema);
+			dataSet.Name = "Shop";
+			foreach (Table table in schema.Tables)
+			{
+				TableView view = new TableView(dataSet, table);
+				view.Name = table.Name;
+				foreach (TableField field in table.Fields)
+				{
+					TableViewField viewField = new TableViewField(view);
+					viewField.Name = field.Name;
+					viewField.TableField = field;
+				}
+			}
+		}
+
+		public void Dispose()
+		{
+			File.Delete(database);
+		}
+
+		DbTable AddTable(string name, params string[] fields)
+		{
+			DbTable table = new DbTable(schema);
+			table.Name = name;
+			table.DbTableName = name;
+			table.Connection = schema.Connections[0];
+			foreach (string text in fields)
+			{
+				string[] parts = text.Split(' ');
+				DbTableField field = new DbTableField(table);
+				field.Name = parts[0];
+				field.DbFieldName = parts[0];
+				field.DataType = parts[1];
+				field.PrimaryKey = table.Fields.Count == 1;
+			}
+			return table;
+		}
+
+		object Execute(string sql)
+		{
+			using (SqliteConnection connection = new SqliteConnection("Data Source=" + database))
+			{
+				connection.Open();
+				SqliteCommand command = connection.CreateCommand();
+				command.CommandText = sql;
+				return command.ExecuteScalar();
+			}
+		}
+
+		C1DataSet Fill(C1SchemaDef schemaDef)
+		{
+			C1DataSet dataSet = new C1DataSet(schema, "Shop");
+			if (schemaDef != null)
+			{
+				schemaDef.Schema = schema;
+				dataSet.SchemaDefComp = schemaDef;
+			}
+			dataSet.Fill();
+			return dataSet;
+		}
+
+		[Fact]
+		public void EditedAddedAndDeletedRowsReachTheDatabase()
+		{
+			C1DataSet dataSet = Fill(null);
+			C1DataTable table = dataSet.GetTable("Customers");
+			table.Rows.Find("ALFKI")["City"] = "Bonn";
+			C1DataRow added = table.AddNew();
+			added["CustomerID"] = "NEWCO";
+			added["CompanyName"] = "New Company";
+			added.EndEdit();
+			table.Rows.Find("LONEP").Delete();
+
+			dataSet.Update();
+
+			Assert.Equal("Bonn", Execute("SELECT City FROM Customers WHERE CustomerID = 'ALFKI'"));
+			Assert.Equal("New Company", Execute("SELECT CompanyName FROM Customers WHERE CustomerID = 'NEWCO'"));
+			Assert.Equal(0L, Execute("SELECT COUNT(*) FROM Customers WHERE CustomerID = 'LONEP'"));
+			Assert.Equal(DataRowStateEnum.Unchanged, table.Rows.Find("ALFKI").RowState);
+			Assert.Equal(DataRowStateEnum.Unchanged, added.RowState);
+			Assert.Equal(5, table.Rows.Count);
+		}
+
+		[Fact]
+		public void NewMasterRowsIdentityReachesItsNewDetailRows()
+		{
+			Execute("INSERT INTO Batches (Name) VALUES ('first')");
+			C1DataSet dataSet = Fill(null);
+			C1DataRow batch = dataSet.GetTable("Batches").AddNew();
+			batch["Name"] = "second";
+			batch.EndEdit();
+			Assert.Equal(-1, batch["BatchID"]);
+			C1DataRow item = dataSet.GetTable("Items").AddNew();
+			item["ItemID"] = 1;
+			item["BatchID"] = batch["BatchID"];
+			item.EndEdit();
+
+			dataSet.Update();
+
+			Assert.Equal(2L, Execute("SELECT BatchID FROM Batches WHERE Name = 'second'"));
+			Assert.Equal(2, Execute("SELECT BatchID FROM Items WHERE ItemID = 1"));
+			Assert.Equal(2, batch["BatchID"]);
+			Assert.Equal(2, item["BatchID"]);
+		}
+
+		[Fact]
+		public void ARowChangedInTheDatabaseMeanwhileIsRefusedAsTheLocateModeSays()
+		{
+			C1DataSet dataSet = Fill(null);
+			C1DataTable table = dataSet.GetTable("Customers");
+			C1DataRow added = table.AddNew();
+			added["CustomerID"] = "NEWCO";
+			added["CompanyName"] = "New Company";
+			added.EndEdit();
+			table.Rows.Find("ALFKI")["City"] = "Bonn";
+			Execute("UPDATE Customers SET City = 'Hamburg' WHERE CustomerID = 'ALFKI'");
+
+			// Located by key and the changed field's old value: no record is found, nothing is written.
+			Assert.Throws<DBConcurrencyException>(() => dataSet.Update());
+			Assert.Equal("Hamburg", Execute("SELECT City FROM Customers WHERE CustomerID = 'ALFKI'"));
+			Assert.Equal(0L, Execute("SELECT COUNT(*) FROM Customers WHERE CustomerID = 'NEWCO'"));
+			Assert.Equal(DataRowStateEnum.Modified, table.Rows.Find("ALFKI").RowState);
+			Assert.Equal(DataRowStateEnum.Added, added.RowState);
+
+			// Located by the key alone, the change is written over the other.
+			customers.UpdateLocateMode = TableUpdateLocateModeEnum.PrimaryKey;
+			dataSet.Update();
+			Assert.Equal("Bonn", Execute("SELECT City FROM Customers WHERE CustomerID = 'ALFKI'"));
+			Assert.Equal(1L, Execute("SELECT COUNT(*) FROM Customers WHERE CustomerID = 'NEWCO'"));
+		}
+
+		/// <summary>A schema component that records the update hooks called and may stop the update or skip rows.</summary>
+		class RecordingSchemaDef : C1SchemaDef
+		{
+			internal ArrayList Calls = new ArrayList();
+			internal DataSetEventStatusEnum BeforeStatus = DataSetEventStatusEnum.Continue;
+			internal RowEventStatusEnum RowStatus = RowEventStatusEnum.Continue;
+
+			protected override DataSetEventStatusEnum OnBeforeUpdate(string diagramName, DiagramSession diagramSession)
+			{
+				Calls.Add("BeforeUpdate " + diagramName);
+				return BeforeStatus;
+			}
+
+			protected override DataSetEventStatusEnum OnAfterUpdate(string diagramName, DiagramSession diagramSession,
+				DataSetEventStatusEnum status, Exception errors)
+			{
+				Calls.Add("AfterUpdate " + status);
+				return status;
+			}
+
+			protected override RowEventStatusEnum OnBeforeUpdateRow(DiagramSession diagramSession, string diagramName, C1DataRow row,
+				ref object insertCommand, ref object deleteCommand, ref object updateCommand, ref object selectCommand)
+			{
+				Calls.Add("BeforeUpdateRow " + row["CustomerID"] + " " + (updateCommand != null));
+				return RowStatus;
+			}
+
+			protected override RowEventStatusEnum OnAfterUpdateRow(DiagramSession diagramSession, string diagramName, C1DataRow row,
+				RowEventStatusEnum status, ref Exception errors, ref SqlResultStatusEnum sqlStatus,
+				object insertCommand, object deleteCommand, object updateCommand, object selectCommand)
+			{
+				Calls.Add("AfterUpdateRow " + row["CustomerID"] + " " + status);
+				return status;
+			}
+		}
+
+		[Fact]
+		public void TheHooksAreCalledInOrderAndAHookThatCancelsStopsTheUpdate()
+		{
+			RecordingSchemaDef hooks = new RecordingSchemaDef();
+			C1DataSet dataSet = Fill(hooks);
+			C1DataRow alfki = dataSet.GetTable("Customers").Rows.Find("ALFKI");
+			alfki["City"] = "Bonn";
+
+			hooks.BeforeStatus = DataSetEventStatusEnum.ErrorsOccured;
+			dataSet.Update();
+			Assert.Equal(new object[] { "BeforeUpdate Shop" }, hooks.Calls.ToArray());
+			Assert.Equal("Berlin", Execute("SELECT City FROM Customers WHERE CustomerID = 'ALFKI'"));
+
+			hooks.Calls.Clear();
+			hooks.BeforeStatus = DataSetEventStatusEnum.Continue;
+			hooks.RowStatus = RowEventStatusEnum.SkipCurrentRow;
+			dataSet.Update();
+			Assert.Equal(new object[] { "BeforeUpdate Shop", "BeforeUpdateRow ALFKI True", "AfterUpdate Continue" }, hooks.Calls.ToArray());
+			Assert.Equal("Berlin", Execute("SELECT City FROM Customers WHERE CustomerID = 'ALFKI'"));
+			Assert.Equal(DataRowStateEnum.Modified, alfki.RowState);
+
+			hooks.Calls.Clear();
+			hooks.RowStatus = RowEventStatusEnum.Continue;
+			dataSet.Update();
+			Assert.Equal(new object[] { "BeforeUpdate Shop", "BeforeUpdateRow ALFKI True", "AfterUpdateRow ALFKI Continue", "AfterUpdate Continue" },
+				hooks.Calls.ToArray());
+			Assert.Equal("Bonn", Execute("SELECT City FROM Customers WHERE CustomerID = 'ALFKI'"));
+		}
+	}
+}
