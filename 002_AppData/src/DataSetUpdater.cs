@@ -393,6 +393,10 @@ namespace App.Data
 					where.Append(" IS NULL");
 				else
 				{
+					// A Single read from a double column equals it as the double its digits make,
+					// not as the Single widened.
+					if (value is float)
+						value = double.Parse(((float)value).ToString("R", CultureInfo.InvariantCulture), CultureInfo.InvariantCulture);
 					where.Append(" = ").Append(connection.GetParameterMarker(values.Count + 1, field.DbFieldName));
 					values.Add(value);
 				}

@@ -35,6 +35,7 @@ namespace AppData.Tests
 			connection.SqlDialectInfo.IdentityColumnLastValueSelect = "SELECT last_insert_rowid()";
 			schema.Connections.Add(connection);
 			customers = AddTable("Customers", "CustomerID String", "CompanyName String", "City String");
+			AddTable("Products", "ProductID Int32", "ProductName String", "UnitPrice Single");
 			DbTable batches = AddTable("Batches", "BatchID Int32", "Name String");
 			batches.Fields["BatchID"].AutoIncrement = AutoIncrementEnum.ClientAndServer;
 			DbTable items = AddTable("Items", "ItemID Int32", "BatchID Int32", "Label String");
@@ -115,12 +116,15 @@ namespace AppData.Tests
 			added["CompanyName"] = "New Company";
 			added.EndEdit();
 			table.Rows.Find("LONEP").Delete();
+			// A Single field's old value locates the record (the database holds it as a double).
+			dataSet.GetTable("Products").Rows.Find(4)["UnitPrice"] = 20f;
 
 			dataSet.Update();
 
 			Assert.Equal("Bonn", Execute("SELECT City FROM Customers WHERE CustomerID = 'ALFKI'"));
 			Assert.Equal("New Company", Execute("SELECT CompanyName FROM Customers WHERE CustomerID = 'NEWCO'"));
 			Assert.Equal(0L, Execute("SELECT COUNT(*) FROM Customers WHERE CustomerID = 'LONEP'"));
+			Assert.Equal(20f, Execute("SELECT UnitPrice FROM Products WHERE ProductID = 4"));
 			Assert.Equal(DataRowStateEnum.Unchanged, table.Rows.Find("ALFKI").RowState);
 			Assert.Equal(DataRowStateEnum.Unchanged, added.RowState);
 			Assert.Equal(5, table.Rows.Count);
