@@ -314,6 +314,12 @@ namespace App.Data {
             row[Index] = -1;
             row[timestampOrdinal] = -2L;
         }
+        /// <summary>
+        /// A new row looks its referenced row up at first read.
+        /// </summary>
+        internal override void AttachRow(StorageRow row) {
+            ResetRowKeys(row);
+        }
         internal override void PropagateValues(int rowIndex, StorageRow childRow) {
             DataItem referencedItem = chm(rowIndex);
             if (referencedItem == null)

@@ -121,6 +121,17 @@ namespace App.Data
 			return candidates.Count == 0 ? -1 : (int)candidates[0];
 		}
 
+		/// <summary>
+		/// A new row of the owner refers to a new row of ChildRowset, made for it; that row's add
+		/// is finished by the owner's commit (ResolveChildRow), not on its own.
+		/// </summary>
+		internal override void AttachRow(StorageRow row)
+		{
+			DataItem item = childRowset.AddNewItem();
+			item.IsAddNewFinished = true;
+			row[Index] = item.RowIndex;
+		}
+
 		internal virtual long ComputeTimestamp(int rowIndex)
 		{
 			throw new NotImplementedException();
@@ -146,6 +157,13 @@ namespace App.Data
 		internal ViewRootNode(Rowset ownerRowset, Rowset referencedRowset, App.Data.SchemaObjects.TableView entity)
 			: base(ownerRowset, referencedRowset, entity, -1, null)
 		{
+		}
+
+		/// <summary>The new row is also the composite rowset's: each of its relation nodes attaches to it.</summary>
+		internal override void AttachRow(StorageRow row)
+		{
+			foreach (ChildRelation link in childRowset.ChildLinks)
+				link.AttachRow(row);
 		}
 
 		/// <summary>The row of the composite rowset at the same position.</summary>

@@ -168,6 +168,20 @@ namespace AppData.Tests
 		}
 
 		[Fact]
+		public void RowAddedToTheCompositeEntersItsTable()
+		{
+			C1DataSet dataSet = Fill();
+			C1DataRow row = dataSet.GetTableView("OrdersCustomers").AddNew();
+			row["OrderID"] = 11000;
+			row["CustomerID"] = "BONAP";
+			row.EndEdit();
+
+			C1DataRow order = dataSet.GetTable("Orders").Rows.Find(11000);
+			Assert.Equal("BONAP", order["CustomerID"]);
+			Assert.Equal(DataRowStateEnum.Added, order.RowState);
+		}
+
+		[Fact]
 		public void OrderWithoutCustomerKeepsItsRowOnlyInAnOuterJoin()
 		{
 			C1DataRow order = Fill().GetTableView("OrdersCustomers").Rows.Find(10251);
