@@ -1,9 +1,9 @@
 Imports Mono.Data.Sqlite
 Imports Northwind
 
-' Creates DataClass, fills its data set ProductsOrders, raises the quantity of an order detail
-' and prints the product's stock before and after: DataClass's rules move the units from stock
-' to on order.
+' Creates DataClass, fills its data set ProductsOrders, raises the quantity of an order detail,
+' writes the change to the database and prints the product's stock before and after: DataClass's
+' rules move the units from stock to on order.
 Module Program
 
     Sub Main()
@@ -32,6 +32,7 @@ Module Program
         Detail.BeginEdit()
         Detail("Quantity") = CShort(Detail("Quantity")) + CShort(5)
         Detail.EndEdit()
+        Ds.Update()
         Console.WriteLine("Order {0}, {1}: quantity {2}; {3} in stock, {4} on order", _
             Detail("OrderID"), Product("ProductName"), Detail("Quantity"), Product("UnitsInStock"), Product("UnitsOnOrder"))
     End Sub

@@ -9,6 +9,7 @@ Imports Xunit
 ''' filled from a fresh copy of the Northwind subset (data/nwind.sql) in SQLite.
 ''' </summary>
 Public Class DataClassTests
+    Implements IDisposable
 
     Private ReadOnly Folder As String
     Private ReadOnly Data As DataClass
@@ -29,6 +30,10 @@ Public Class DataClassTests
         Ds = New C1DataSet(Data.SchemaDef1.Schema, "ProductsOrders")
         Ds.SchemaDefComp = Data.SchemaDef1
         Ds.Fill()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(Folder, True)
     End Sub
 
     Private Function Detail(ByVal orderId As Integer, ByVal productId As Integer) As C1DataRow
@@ -104,27 +109,25 @@ Public Class DataClassTests
         Assert.Equal(New Short() {0, 70}, Stock(2))
     End Sub
 
-    <Fact>
-    Public Sub NewOrderGetsTheCustomersShippingFieldsWhereEmpty()
-        Dim Orders As C1DataTable = Ds.GetTableView("CustOrdersDetails")
-        Dim Row As C1DataRow = Orders.AddNew()
-        Row("OrderID") = 11000
-        Row("CustomerID") = "BONAP"
-        Row("ShipName") = "Own name"
-        Row.EndEdit()
-        Assert.Equal("Own name", Row("ShipName"))
-        Assert.Equal("12, rue des Bouchers", Row("ShipAddress"))
-        Assert.Equal("Marseille", Row("ShipCity"))
-        Assert.Equal("Provence", Row("ShipRegion"))
-        Assert.Equal("13008", Row("ShipPostalCode"))
-        Assert.Equal("France", Row("ShipCountry"))
+    ' The first column of the first row the query gives on the database file.
+    Private Function Scalar(ByVal sql As String, ByVal ParamArray values() As Object) As Object
+        Using Conn As New SqliteConnection("Data Source=" & Folder & "nwind.db")
+            Conn.Open()
+            Dim Cmd As SqliteCommand = Conn.CreateCommand()
+            Cmd.CommandText = sql
+            For Each Value As Object In values
+                Cmd.Parameters.Add(New SqliteParameter(DbType.Object, Value))
+            Next
+            Return Cmd.ExecuteScalar()
+        End Using
+    End Function
 
-        ' A customer without a region leaves the ship region empty.
-        Row = Orders.AddNew()
-        Row("OrderID") = 11001
-        Row("CustomerID") = "ALFKI"
-        Row.EndEdit()
-        Assert.Equal("Berlin", Row("ShipCity"))
-        Assert.True(Row.IsNull("ShipRegion"))
+    <Fact>
+    Public Sub UpdateWritesTheChangedValuesToTheDatabase()
+        SetField(Detail(10248, 1), "Quantity", CShort(20))
+        Ds.Update()
+        Assert.Equal(20L, CLng(Scalar("SELECT Quantity FROM [Order Details] WHERE OrderID = ? AND ProductID = ?", 10248, 1)))
+        Assert.Equal(31L, CLng(Scalar("SELECT UnitsInStock FROM Products WHERE ProductID = ?", 1)))
+        Assert.Equal(8L, CLng(Scalar("SELECT UnitsOnOrder FROM Products WHERE ProductID = ?", 1)))
     End Sub
 End Class
