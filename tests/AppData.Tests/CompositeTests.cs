@@ -77,6 +77,13 @@ namespace AppData.Tests
 			relation.Name = "OrderDetails";
 			relation.Parent = compositeView;
 			relation.Child = detailsView;
+			CompositeRelation customersComposite = new CompositeRelation(customerOrders, customers, composite);
+			customersComposite.Name = "Customers_OrdersCustomers";
+			customersComposite.ChildTableView = ordersPart;
+			relation = new ViewRelation(dataSet, customersComposite);
+			relation.Name = "CustomerOrders";
+			relation.Parent = AddView(new TableView(dataSet, customers));
+			relation.Child = compositeView;
 		}
 
 		public void Dispose()
@@ -150,13 +157,13 @@ namespace AppData.Tests
 			Assert.Equal("Marseille", first[4]);
 			Assert.Equal("Alfreds Futterkiste", view.Rows[1]["CompanyName"]);
 			Assert.Equal(new DateTime(1996, 7, 8), view.Rows.Find(10250)["OrderDate"]);
-			// The member tables hold each order and customer once.
+			// The member tables hold each order and customer once, the customers also of their own view.
 			Assert.Equal(4, dataSet.GetTable("Orders").Rows.Count);
-			Assert.Equal(3, dataSet.GetTable("Customers").Rows.Count);
+			Assert.Equal(5, dataSet.GetTable("Customers").Rows.Count);
 		}
 
 		[Fact]
-		public void CompositeViewRelatesToOrderDetails()
+		public void CompositeViewRelatesToOrderDetailsAndCustomers()
 		{
 			C1DataSet dataSet = Fill();
 			C1DataRow order = dataSet.GetTableView("OrdersCustomers").Rows.Find(10249);
@@ -165,6 +172,32 @@ namespace AppData.Tests
 			Assert.Equal(new object[] { 5, 6 }, Array.ConvertAll(details, d => d["ProductID"]));
 			Assert.Same(order, details[0].GetParentRow("OrderDetails"));
 			Assert.Empty(dataSet.GetTableView("OrdersCustomers").Rows.Find(10251).GetChildRows("OrderDetails"));
+
+			// As the child of the customers' view.
+			C1DataRow alfki = dataSet.GetTableView("Customers").Rows.Find("ALFKI");
+			Assert.Equal(new[] { order }, alfki.GetChildRows("CustomerOrders"));
+			Assert.Same(alfki, order.GetParentRow("CustomerOrders"));
+		}
+
+		[Fact]
+		public void TablesOnTwoConnectionsJoinOnlyWhereTheCompositeAllowsIt()
+		{
+			Connection second = new Connection(schema);
+			second.Name = "Customers";
+			second.ConnectionType = ConnectionType.Custom;
+			second.ConnectionString = schema.Connections[0].ConnectionString;
+			second.CustomProviderInfo.AssemblyName = schema.Connections[0].CustomProviderInfo.AssemblyName;
+			second.CustomProviderInfo.ConnectionTypeName = schema.Connections[0].CustomProviderInfo.ConnectionTypeName;
+			schema.Connections.Add(second);
+			((DbTable)schema.Tables["Customers"]).Connection = second;
+			Assert.Throws<SchemaException>(() => Fill());
+
+			((CompositeTable)schema.Tables["OrdersCustomers"]).AllowMultipleConnections = true;
+			C1DataTable view = Fill().GetTableView("OrdersCustomers");
+			Assert.Equal(4, view.Rows.Count);
+			Assert.Equal("Bon app'", view.Rows[0]["CompanyName"]);
+			Assert.Equal("Great Lakes Food Market", view.Rows.Find(10250)["CompanyName"]);
+			Assert.True(view.Rows.Find(10251).IsNull("CompanyName"));
 		}
 
 		[Fact]
