@@ -163,6 +163,21 @@ namespace AppData.Tests
 		}
 
 		[Fact]
+		public void FilterOnTheCustomersFieldLimitsTheOrders()
+		{
+			C1DataSet dataSet = new C1DataSet(schema, "Composite");
+			FilterConditions filter = new FilterConditions();
+			filter.Add(new FilterCondition(schema.DataSetDefs["Composite"].TableViews["OrdersCustomers"], "City", "Eugene"));
+			// Details only of that order, so that none lacks its order.
+			filter.Add(new FilterCondition(schema.DataSetDefs["Composite"].TableViews["OrderDetails"], "OrderID", 10250));
+			dataSet.Fill(filter);
+
+			C1DataTable view = dataSet.GetTableView("OrdersCustomers");
+			Assert.Equal(1, view.Rows.Count);
+			Assert.Equal(10250, view.Rows[0]["OrderID"]);
+		}
+
+		[Fact]
 		public void CompositeViewRelatesToOrderDetailsAndCustomers()
 		{
 			C1DataSet dataSet = Fill();
