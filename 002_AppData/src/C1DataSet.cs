@@ -137,6 +137,7 @@ namespace App.Data
 			diagramSession = new DiagramSession(this, dataSetDef);
 			loader = new SchemaLoader(diagramSession);
 			loader.Load();
+			schemaDefComp.AttachLogic(diagramSession, dataSetDef);
 			diagramSession.RowsetSession.SetRowsetsMode(true);
 		}
 

@@ -1,4 +1,5 @@
 using System;
+using System.Collections;
 using System.ComponentModel;
 using System.Drawing;
 using System.IO;
@@ -19,6 +20,7 @@ namespace App.Data
 		private Schema schema;
 		private Bitmap dummyImage;
 		private DiagramSessionPools objectPool;
+		private ArrayList logics = new ArrayList();
 
 		public C1SchemaDef() {}
 
@@ -77,6 +79,53 @@ namespace App.Data
 		{
 			get { return objectPool; }
 			set { objectPool = value; }
+		}
+
+		/// <summary>A logic component names this component as its SchemaComponent.</summary>
+		internal void AddLogic(BaseLogic logic)
+		{
+			if (!logics.Contains(logic))
+				logics.Add(logic);
+		}
+
+		internal void RemoveLogic(BaseLogic logic)
+		{
+			logics.Remove(logic);
+		}
+
+		/// <summary>
+		/// Joins the logic components that name this component to a data set whose tables were
+		/// just made: rows of a table named by a C1TableLogic are made as TableRow on it, rows of the
+		/// views of a data set definition named by a C1DataSetLogic as DataSetRow on it, and the
+		/// data tables of those rowsets get the logic that hears of their new rows.
+		/// </summary>
+		internal void AttachLogic(DiagramSession session, DataSetDef dataSetDef)
+		{
+			foreach (BaseLogic logic in logics)
+			{
+				C1TableLogic tableLogic = logic as C1TableLogic;
+				if (tableLogic != null)
+				{
+					Table table = dataSetDef.Schema.Tables[tableLogic.Table];
+					if (table == null)
+						continue;
+					table.RowPrototype = new TableRow(tableLogic);
+					Rowset rowset = session.GetDataTable(table);
+					if (rowset != null)
+						rowset.DataTable.Logic = logic;
+					continue;
+				}
+				C1DataSetLogic dataSetLogic = logic as C1DataSetLogic;
+				if (dataSetLogic == null || dataSetDef.Schema.DataSetDefs[dataSetLogic.DataSetDef] != dataSetDef)
+					continue;
+				foreach (TableView tableView in dataSetDef.TableViews)
+				{
+					tableView.RowPrototype = new DataSetRow(dataSetLogic);
+					Rowset rowset = session.GetDataGenerator(tableView);
+					if (rowset != null)
+						rowset.DataTable.Logic = logic;
+				}
+			}
 		}
 
 		public void BeginInit() {}

@@ -17,7 +17,15 @@ namespace App.Data
 		public C1SchemaDef SchemaComponent
 		{
 			get { return schemaComponent; }
-			set { schemaComponent = value; }
+			set
+			{
+				// The component joins its logic to the data sets made after this.
+				if (schemaComponent != null)
+					schemaComponent.RemoveLogic(this);
+				schemaComponent = value;
+				if (value != null)
+					value.AddLogic(this);
+			}
 		}
 
 		/// <summary>The schema component the logic's settings are kept with.</summary>
