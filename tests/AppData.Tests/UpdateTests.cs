@@ -57,6 +57,49 @@ namespace AppData.Tests
 					viewField.TableField = field;
 				}
 			}
+
+			// The data set Composite: one view of orders with their customers looked up.
+			DbTable orders = AddTable("Orders", "OrderID Int32", "CustomerID String", "Freight Single");
+			SimpleRelation customerOrders = new SimpleRelation(customers, orders);
+			customerOrders.Name = "Customers_Orders";
+			join = new JoinCondition(customerOrders.Joins);
+			join.ParentField = customers.Fields["CustomerID"];
+			join.ChildField = orders.Fields["CustomerID"];
+			CompositeTable composite = new CompositeTable(schema);
+			composite.Name = "OrdersCustomers";
+			TableView ordersPart = AddView(new CompositeDefView(composite.CompositeTableDef, orders));
+			TableView customersPart = AddView(new CompositeDefView(composite.CompositeTableDef, customers));
+			CompositeDefRelation lookup = new CompositeDefRelation(composite.CompositeTableDef, customerOrders);
+			lookup.Parent = ordersPart;
+			lookup.Child = customersPart;
+			foreach (TableView part in new TableView[] { ordersPart, customersPart })
+			{
+				foreach (TableViewField partField in part.Fields)
+				{
+					if (part == customersPart && partField.Name == "CustomerID")
+						continue;
+					CompositeTableField field = new CompositeTableField(composite);
+					field.Name = partField.Name;
+					field.DataType = partField.TableField.DataType;
+					field.TableViewField = partField;
+				}
+			}
+			DataSetDef compositeSet = new DataSetDef(schema);
+			compositeSet.Name = "Composite";
+			AddView(new TableView(compositeSet, composite));
+		}
+
+		/// <summary>The view, named after its table, with a field for each of the table's fields.</summary>
+		static TableView AddView(TableView view)
+		{
+			view.Name = view.Table.Name;
+			foreach (TableField field in view.Table.Fields)
+			{
+				TableViewField viewField = new TableViewField(view);
+				viewField.Name = field.Name;
+				viewField.TableField = field;
+			}
+			return view;
 		}
 
 		public void Dispose()
@@ -93,9 +136,9 @@ namespace AppData.Tests
 			}
 		}
 
-		C1DataSet Fill(C1SchemaDef schemaDef)
+		C1DataSet Fill(C1SchemaDef schemaDef, string name = "Shop")
 		{
-			C1DataSet dataSet = new C1DataSet(schema, "Shop");
+			C1DataSet dataSet = new C1DataSet(schema, name);
 			if (schemaDef != null)
 			{
 				schemaDef.Schema = schema;
@@ -176,6 +219,27 @@ namespace AppData.Tests
 			dataSet.Update();
 			Assert.Equal("Bonn", Execute("SELECT City FROM Customers WHERE CustomerID = 'ALFKI'"));
 			Assert.Equal(1L, Execute("SELECT COUNT(*) FROM Customers WHERE CustomerID = 'NEWCO'"));
+		}
+
+		[Fact]
+		public void CompositeRowsAreWrittenToTheirTables()
+		{
+			C1DataSet dataSet = Fill(null, "Composite");
+			C1DataTable view = dataSet.GetTableView("OrdersCustomers");
+			C1DataRow order = view.Rows.Find(10249);
+			order["Freight"] = 12.5f;
+			order["CompanyName"] = "Alfreds";
+			C1DataRow added = view.AddNew();
+			added["OrderID"] = 11000;
+			added["CustomerID"] = "BONAP";
+			added.EndEdit();
+
+			dataSet.Update();
+
+			Assert.Equal(12.5f, Execute("SELECT Freight FROM Orders WHERE OrderID = 10249"));
+			Assert.Equal("Alfreds", Execute("SELECT CompanyName FROM Customers WHERE CustomerID = 'ALFKI'"));
+			Assert.Equal("BONAP", Execute("SELECT CustomerID FROM Orders WHERE OrderID = 11000"));
+			Assert.Equal(DataRowStateEnum.Unchanged, dataSet.GetTable("Orders").Rows.Find(11000).RowState);
 		}
 
 		/// <summary>A schema component that records the update hooks called and may stop the update or skip rows.</summary>
