@@ -1,6 +1,6 @@
-' Typed rows over the C1DataRow objects of the data set ProductsOrders (DataClass.resx): each
-' property reads or writes the field of its name, giving Nothing for DBNull and storing DBNull
-' for Nothing.
+' Typed rows over the C1DataRow objects of DataClass's schema (DataClass.resx): each property
+' reads or writes the field of its name, giving Nothing for DBNull and storing DBNull for
+' Nothing.
 Namespace DataObjects
 
     Friend Module FieldValue
@@ -15,7 +15,7 @@ Namespace DataObjects
         End Function
     End Module
 
-    'A row of the table view Order Details.
+    'A row of the table Order Details.
     Public Class Order_DetailsRow
         Private ReadOnly Row As C1DataRow
 
@@ -36,7 +36,7 @@ Namespace DataObjects
         End Function
     End Class
 
-    'A row of the table view Products.
+    'A row of the table Products.
     Public Class ProductsRow
         Private ReadOnly Row As C1DataRow
 
@@ -67,7 +67,7 @@ Namespace DataObjects
         End Property
     End Class
 
-    'A row of the table view CustOrdersDetails: an order with its customer's fields.
+    'A row of the view CustOrdersDetails of the data set ProductsOrders: an order with its customer's fields.
     Public Class CustOrdersDetailsRow_tableView
         Private ReadOnly Row As C1DataRow
 
