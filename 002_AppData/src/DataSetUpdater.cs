@@ -306,7 +306,31 @@ namespace App.Data
 
 		private static bool IsChanged(StorageRow row, int column)
 		{
-			return !row[column, DataRowVersion.Original].Equals(row[column, DataRowVersion.Current]);
+			return !DbValue(row, column).Equals(row[column, DataRowVersion.Current]);
+		}
+
+		/// <summary>
+		/// The value the database holds for the row's field: the one the row was read with, or
+		/// the new key value where the database passes a changed parent key to its child records
+		/// itself (the relation's UpdateCascadeServer), as it did when the parent row was written.
+		/// </summary>
+		private static object DbValue(StorageRow row, int column)
+		{
+			object original = row[column, DataRowVersion.Original];
+			if (row.RowState != DataRowState.Modified)
+				return original;
+			foreach (DataRelation relation in row.Table.ParentRelations)
+			{
+				SchemaDataRelation schemaRelation = relation as SchemaDataRelation;
+				int position = Array.IndexOf(relation.ChildColumns, row.Table.Columns[column]);
+				if (schemaRelation == null || position == -1 || !schemaRelation.SchemaRelation.UpdateCascadeServer)
+					continue;
+				DataRow parent = row.GetParentRow(relation);
+				if (parent != null && parent.RowState == DataRowState.Modified
+					&& parent[relation.ParentColumns[position], DataRowVersion.Original].Equals(original))
+					return row[column];
+			}
+			return original;
 		}
 
 		/// <summary>INSERT INTO table (fields) VALUES (?, ...) of the row's values of the fields that are sent.</summary>
@@ -387,7 +411,7 @@ namespace App.Data
 					continue;
 				if (where.Length != 0)
 					where.Append(" AND ");
-				object value = row[column.StorageColumn, DataRowVersion.Original];
+				object value = DbValue(row, column.StorageColumn);
 				where.Append(connection.QuoteName(field.DbFieldName));
 				if (value == DBNull.Value)
 					where.Append(" IS NULL");

@@ -19,6 +19,7 @@ namespace AppData.Tests
 		readonly string database = Path.Combine(Path.GetTempPath(), "appdata-update-" + Guid.NewGuid().ToString("N") + ".db");
 		readonly Schema schema = new Schema();
 		readonly DbTable customers;
+		readonly SimpleRelation customerOrders;
 
 		public UpdateTests()
 		{
@@ -44,6 +45,12 @@ namespace AppData.Tests
 			JoinCondition join = new JoinCondition(relation.Joins);
 			join.ParentField = batches.Fields["BatchID"];
 			join.ChildField = items.Fields["BatchID"];
+			DbTable orders = AddTable("Orders", "OrderID Int32", "CustomerID String", "Freight Single");
+			customerOrders = new SimpleRelation(customers, orders);
+			customerOrders.Name = "Customers_Orders";
+			join = new JoinCondition(customerOrders.Joins);
+			join.ParentField = customers.Fields["CustomerID"];
+			join.ChildField = orders.Fields["CustomerID"];
 			DataSetDef dataSet = new DataSetDef(schema);
 			dataSet.Name = "Shop";
 			foreach (Table table in schema.Tables)
@@ -59,12 +66,6 @@ namespace AppData.Tests
 			}
 
 			// The data set Composite: one view of orders with their customers looked up.
-			DbTable orders = AddTable("Orders", "OrderID Int32", "CustomerID String", "Freight Single");
-			SimpleRelation customerOrders = new SimpleRelation(customers, orders);
-			customerOrders.Name = "Customers_Orders";
-			join = new JoinCondition(customerOrders.Joins);
-			join.ParentField = customers.Fields["CustomerID"];
-			join.ChildField = orders.Fields["CustomerID"];
 			CompositeTable composite = new CompositeTable(schema);
 			composite.Name = "OrdersCustomers";
 			TableView ordersPart = AddView(new CompositeDefView(composite.CompositeTableDef, orders));
@@ -240,6 +241,30 @@ namespace AppData.Tests
 			Assert.Equal("Alfreds", Execute("SELECT CompanyName FROM Customers WHERE CustomerID = 'ALFKI'"));
 			Assert.Equal("BONAP", Execute("SELECT CustomerID FROM Orders WHERE OrderID = 11000"));
 			Assert.Equal(DataRowStateEnum.Unchanged, dataSet.GetTable("Orders").Rows.Find(11000).RowState);
+		}
+
+		[Fact]
+		public void AChangedParentKeyReachesTheChildRecordsOnceAsTheRelationSays()
+		{
+			// The database passes a changed CustomerID on to the orders itself.
+			Execute("CREATE TRIGGER CascadeCustomerID AFTER UPDATE OF CustomerID ON Customers BEGIN "
+				+ "UPDATE Orders SET CustomerID = NEW.CustomerID WHERE CustomerID = OLD.CustomerID; END");
+			C1DataSet dataSet = Fill(null);
+			C1DataRow customer = dataSet.GetTable("Customers").Rows.Find("BONAP");
+			customer["CustomerID"] = "BONAQ";
+			customer.EndEdit();
+			Assert.Equal("BONAQ", dataSet.GetTable("Orders").Rows.Find(10248)["CustomerID"]);
+
+			dataSet.Update();
+			Assert.Equal("BONAQ", Execute("SELECT CustomerID FROM Orders WHERE OrderID = 10248"));
+
+			// Without the server's cascade the order is written with its new key.
+			Execute("DROP TRIGGER CascadeCustomerID");
+			customerOrders.UpdateCascadeServer = false;
+			dataSet.GetTable("Customers").Rows.Find("BONAQ")["CustomerID"] = "BONAR";
+			dataSet.Update();
+			Assert.Equal("BONAR", Execute("SELECT CustomerID FROM Orders WHERE OrderID = 10248"));
+			Assert.Equal(1L, Execute("SELECT COUNT(*) FROM Customers WHERE CustomerID = 'BONAR'"));
 		}
 
 		/// <summary>A schema component that records the update hooks called and may stop the update or skip rows.</summary>
