@@ -837,7 +837,15 @@ namespace App.Data
 					((System.ComponentModel.IEditableObject)item).CancelEdit();
 				}
 
+				// Rows added or deleted since come back or go: the items are made anew.
+				bool restructured = storage.GetChanges(System.Data.DataRowState.Added | System.Data.DataRowState.Deleted) != null;
 				storage.RejectChanges();
+				if (restructured)
+				{
+					ResetItems();
+					ReindexRows(false);
+				}
+				RaiseListChanged(System.ComponentModel.ListChangedType.Reset, -1, ChangeSource.None, null, null, null, null);
 
 				if (includeViews)
 				{
@@ -846,7 +854,7 @@ namespace App.Data
 						App.Data.ViewLink view = link as App.Data.ViewLink;
 						if (view != null)
 						{
-							view.ViewRowset.Storage.AcceptChanges();
+							view.ViewRowset.RejectEdits(false);
 						}
 					}
 				}

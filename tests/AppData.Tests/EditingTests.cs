@@ -349,12 +349,31 @@ namespace AppData.Tests
 			table.Rows[0]["ProductName"] = "Tea";
 			table.Rows[0].EndEdit();
 			table.Rows[1]["UnitPrice"] = 1f;
+			table.Rows[4].Delete();
+			table.AddNew()["ProductID"] = 100;
+			C1DataTable view = dataSet.GetTableView("Products");
+			int resets = 0;
+			((System.ComponentModel.IBindingList)view.GetList()).ListChanged += delegate(object sender, System.ComponentModel.ListChangedEventArgs e)
+			{
+				if (e.ListChangedType == System.ComponentModel.ListChangedType.Reset)
+					resets++;
+			};
 
 			table.RejectChanges();
 
 			Assert.Equal("Chai", table.Rows[0]["ProductName"]);
 			Assert.Equal(19f, table.Rows[1]["UnitPrice"]);
 			Assert.Equal(DataRowStateEnum.Unchanged, table.Rows[0].RowState);
+			// The deleted row is back and the added one gone, in the table and in its view.
+			Assert.Equal(6, table.Rows.Count);
+			Assert.Equal(6, view.Rows.Count);
+			Assert.Null(table.Rows.Find(100));
+			for (int i = 0; i < 6; i++)
+			{
+				Assert.Same(table.Rows[i], table.Rows.Find(i + 1));
+				Assert.Equal(table.Rows[i]["ProductName"], view.Rows[i]["ProductName"]);
+			}
+			Assert.NotEqual(0, resets);
 
 			// One row rolls back alone; the session rolls back every table.
 			table.Rows[2]["ProductName"] = "Syrup";
