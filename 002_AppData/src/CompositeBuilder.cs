@@ -95,6 +95,11 @@ namespace App.Data
 			get { return tableView; }
 		}
 
+		internal DiagramSession Session
+		{
+			get { return session; }
+		}
+
 		/// <summary>
 		/// Runs the joined SELECT of each connection and adds one composite row per joined row:
 		/// the rows of the member tables go to their table rowsets (a row already there, found by
@@ -141,6 +146,8 @@ namespace App.Data
 		private int index;
 		private Connection connection;
 		private ArrayList tableViews = new ArrayList();
+		// The clauses of the last SELECT made, for the generate-SQL hooks.
+		private string clauseFields, clauseFrom, clauseWhere, clauseOrderBy;
 
 		internal CompositeConnectionBuilder(CompositeTableBuilder owner, int index, Connection connection)
 		{
@@ -172,12 +179,12 @@ namespace App.Data
 			{
 				ArrayList parameters = new ArrayList();
 				ArrayList columns = new ArrayList();
-				IDbCommand command = connection.CreateCommand(BuildSelect(filter, parameters, columns));
-				for (int i = 0; i < parameters.Count; i++)
-					connection.AddParameter(command, i + 1, "", parameters[i]);
-				using (IDataReader reader = command.ExecuteReader())
+				BuildSelect(filter, parameters, columns);
+				IDbCommand command = SqlGeneration.SelectCommand(owner.Session, owner.TableView, filter, connection, parameters,
+					clauseFields, clauseFrom, clauseWhere, clauseOrderBy);
+				using (IDataReader reader = command == null ? null : command.ExecuteReader())
 				{
-					while (reader.Read())
+					while (reader != null && reader.Read())
 					{
 						Hashtable row = new Hashtable();
 						int ordinal = 0;
@@ -282,6 +289,8 @@ namespace App.Data
 					firstCondition = false;
 				}
 			}
+			clauseFields = select.ToString(7, select.Length - 7);
+			clauseFrom = from.ToString(6, from.Length - 6);
 			select.Append(from.ToString());
 
 			string where = "";
@@ -304,6 +313,7 @@ namespace App.Data
 					}
 				}
 			}
+			clauseWhere = where;
 			if (where.Length != 0)
 				select.Append(" WHERE ").Append(where);
 
@@ -315,6 +325,7 @@ namespace App.Data
 				if (column != null)
 					orderBy += (orderBy.Length == 0 ? "" : ", ") + column + (words.Length > 1 ? " " + words[1].Trim() : "");
 			}
+			clauseOrderBy = orderBy;
 			if (orderBy.Length != 0)
 				select.Append(" ORDER BY ").Append(orderBy);
 			return select.ToString();

@@ -31,6 +31,8 @@ namespace App.Data
 		private SimpleTableView rowset;
 		private Connection connection;
 		private ViewLink viewLink;
+		// The clauses of the last SELECT made, for the generate-SQL hooks.
+		private string clauseFields, clauseFrom, clauseWhere, clauseOrderBy;
 
 		internal TableViewCommand(DiagramSession session, TableView tableView, SimpleTableView rowset, Connection connection, ViewLink viewLink)
 		{
@@ -56,9 +58,11 @@ namespace App.Data
 				return;
 			SimpleTable2 tableRowset = viewLink.SimpleEntity;
 			ArrayList parameters = new ArrayList();
-			IDbCommand command = connection.CreateCommand(BuildSelect(table, filter, parameters));
-			for (int i = 0; i < parameters.Count; i++)
-				connection.AddParameter(command, i + 1, "", parameters[i]);
+			BuildSelect(table, filter, parameters);
+			IDbCommand command = SqlGeneration.SelectCommand(session, tableView, filter, connection, parameters,
+				clauseFields, clauseFrom, clauseWhere, clauseOrderBy);
+			if (command == null)
+				return;
 
 			FieldDefinition[] keys = tableRowset.ColumnArray;
 			using (IDataReader reader = command.ExecuteReader())
@@ -120,11 +124,13 @@ namespace App.Data
 				sql.Append(connection.QuoteName(dbField.DbFieldName));
 				first = false;
 			}
+			clauseFields = sql.ToString(7, sql.Length - 7);
 			sql.Append(" FROM ");
 			if (table.DataMode == DataModeEnum.SqlBased)
 				sql.Append("(").Append(table.SelectCommandText).Append(") ").Append(connection.QuoteName(table.Name));
 			else
 				sql.Append(connection.QuoteName(table.DbTableName));
+			clauseFrom = sql.ToString(clauseFields.Length + 13, sql.Length - clauseFields.Length - 13);
 
 			string where = "";
 			if (filter != null)
@@ -144,6 +150,7 @@ namespace App.Data
 					}
 				}
 			}
+			clauseWhere = where;
 			if (where.Length != 0)
 				sql.Append(" WHERE ").Append(where);
 
@@ -156,6 +163,7 @@ namespace App.Data
 				orderBy += (orderBy.Length == 0 ? "" : ", ") + connection.QuoteName(DbFieldName(words[0]))
 					+ (words.Length > 1 ? " " + words[1].Trim() : "");
 			}
+			clauseOrderBy = orderBy;
 			if (orderBy.Length != 0)
 				sql.Append(" ORDER BY ").Append(orderBy);
 			return sql.ToString();

@@ -137,7 +137,7 @@ namespace AppData.Tests
 			}
 		}
 
-		C1DataSet Fill(C1SchemaDef schemaDef, string name = "Shop")
+		C1DataSet Fill(C1SchemaDef schemaDef, string name = "Shop", FilterConditions filter = null)
 		{
 			C1DataSet dataSet = new C1DataSet(schema, name);
 			if (schemaDef != null)
@@ -145,7 +145,7 @@ namespace AppData.Tests
 				schemaDef.Schema = schema;
 				dataSet.SchemaDefComp = schemaDef;
 			}
-			dataSet.Fill();
+			dataSet.Fill(filter ?? new FilterConditions());
 			return dataSet;
 		}
 
@@ -267,12 +267,29 @@ namespace AppData.Tests
 			Assert.Equal(1L, Execute("SELECT COUNT(*) FROM Customers WHERE CustomerID = 'BONAR'"));
 		}
 
+		[Fact]
+		public void TheSelectOfAViewIsMadeAsTheGenerateSqlHooksSay()
+		{
+			RecordingSchemaDef hooks = new RecordingSchemaDef();
+			FilterConditions filter = new FilterConditions();
+			filter.Add(new FilterCondition(schema.DataSetDefs["Shop"].TableViews["Orders"], "CustomerID", "ALFKI"));
+			C1DataSet dataSet = Fill(hooks, "Shop", filter);
+			Assert.Equal(new object[] { "OrderID, CustomerID, Freight | Orders | CustomerID = ? | " }, hooks.Calls.ToArray());
+			Assert.Equal(1, dataSet.GetTable("Orders").Rows.Count);
+
+			// SQL of the hook's own, with the filter's value as its parameter.
+			hooks.OrdersSql = "SELECT OrderID, CustomerID, Freight FROM Orders WHERE CustomerID = ? OR CustomerID = 'BONAP'";
+			dataSet.Fill(filter);
+			Assert.Equal(2, dataSet.GetTable("Orders").Rows.Count);
+		}
+
 		/// <summary>A schema component that records the update hooks called and may stop the update or skip rows.</summary>
 		class RecordingSchemaDef : C1SchemaDef
 		{
 			internal ArrayList Calls = new ArrayList();
 			internal DataSetEventStatusEnum BeforeStatus = DataSetEventStatusEnum.Continue;
 			internal RowEventStatusEnum RowStatus = RowEventStatusEnum.Continue;
+			internal string OrdersSql;
 
 			protected override DataSetEventStatusEnum OnBeforeUpdate(string diagramName, DiagramSession diagramSession)
 			{
@@ -301,6 +318,19 @@ namespace AppData.Tests
 				Calls.Add("AfterUpdateRow " + row["CustomerID"] + " " + status);
 				return status;
 			}
+
+			protected override DataSetEventStatusEnum OnAfterGenerateSql(TableView tableView, FilterConditions filter,
+				DataSetEventStatusEnum status, ref object command, ref string sql, string clauseFields,
+				string clauseFrom, string clauseWhere, string clauseOrderBy)
+			{
+				if (tableView.Name == "Orders")
+				{
+					Calls.Add(clauseFields + " | " + clauseFrom + " | " + clauseWhere + " | " + clauseOrderBy);
+					if (OrdersSql != null)
+						sql = OrdersSql;
+				}
+				return status;
+			}
 		}
 
 		[Fact]
@@ -310,6 +340,7 @@ namespace AppData.Tests
 			C1DataSet dataSet = Fill(hooks);
 			C1DataRow alfki = dataSet.GetTable("Customers").Rows.Find("ALFKI");
 			alfki["City"] = "Bonn";
+			hooks.Calls.Clear();
 
 			hooks.BeforeStatus = DataSetEventStatusEnum.ErrorsOccured;
 			dataSet.Update();
