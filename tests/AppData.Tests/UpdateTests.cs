@@ -197,6 +197,25 @@ namespace AppData.Tests
 		}
 
 		[Fact]
+		public void WrittenRowsAreReadBackAsTheRefreshModeSays()
+		{
+			Execute("CREATE TRIGGER LabelItem AFTER INSERT ON Items BEGIN UPDATE Items SET Label = 'new' WHERE ItemID = NEW.ItemID; END");
+			C1DataTable items = Fill(null).GetTable("Items");
+			C1DataRow read = items.AddNew();
+			read["ItemID"] = 1;
+			read.EndEdit();
+			items.DataSet.Update();
+			Assert.Equal("new", read["Label"]);
+
+			schema.Tables["Items"].UpdateRefreshMode = TableUpdateRefreshModeEnum.Never;
+			C1DataRow kept = items.AddNew();
+			kept["ItemID"] = 2;
+			kept.EndEdit();
+			items.DataSet.Update();
+			Assert.True(kept.IsNull("Label"));
+		}
+
+		[Fact]
 		public void ARowChangedInTheDatabaseMeanwhileIsRefusedAsTheLocateModeSays()
 		{
 			C1DataSet dataSet = Fill(null);
