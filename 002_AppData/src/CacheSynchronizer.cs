@@ -476,6 +476,9 @@ namespace App.Data
                 }
                 ArrayList foreignKeyArray = new ArrayList();
                 this.m_table.CollectRequired(foreignKeyArray, true);
+                // The same links of the fetched rowset, in the same order, lead its rows to theirs.
+                ArrayList rowsetKeyArray = new ArrayList();
+                rowset.CollectRequired(rowsetKeyArray, true);
                 int[] foreignRows = new int[foreignKeyArray.Count];
                 FieldDefinition[] rowSortOrder = this.m_cache.getValueColumns(rowset);
                 foreach (DataItem rowsetRow in rowset.Items)
@@ -500,7 +503,7 @@ namespace App.Data
                         if (foreignKey.ChildRowset is SimpleTable2)
                         {
                             string foreignTableName = foreignKey.ChildRowset.TableName;
-                            DataItem foreignRowsetRow = rowsetRow.FindRelatedItem(foreignKey);
+                            DataItem foreignRowsetRow = rowsetRow.FindRelatedItem((ChildRelation)rowsetKeyArray[i]);
                             if (foreignRowsetRow != null)
                             {
                                 int foreignRowsetRowIndex = foreignRowsetRow.RowIndex;
@@ -524,13 +527,14 @@ namespace App.Data
                     }
                     if (accept)
                     {
-                        // The row is accepted only after the foreign indexes are set, so it does
-                        // not count as a pending change.
+                        // The row is accepted only after its references are set to the rows of
+                        // this session's tables, so it does not count as a pending change.
                         DataItem diagramRow = this.m_table.AddRow(rowsetRow.StorageRow.ItemArray);
                         for (int i = 0; i < foreignKeyArray.Count; i++)
                         {
                             ChildRelation foreignKey = (ChildRelation)foreignKeyArray[i];
-                            diagramRow.CanCascadeField(foreignKey, foreignRows[i]);
+                            if ((object)((RowsetReference)foreignKey).dvr == (object)this.m_table)
+                                diagramRow.StorageRow[((RowsetReference)foreignKey).Index] = foreignRows[i];
                         }
                         diagramRow.StorageRow.AcceptChanges();
                     }

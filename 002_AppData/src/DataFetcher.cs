@@ -46,28 +46,33 @@ namespace App.Data
 		/// <summary>
 		/// Runs the SELECT of the view's table and adds its rows: each to the table rowset (a row
 		/// already there, found by key, is used again) and to the view, which refers to it.
-		/// Views that are ignored at fill, and tables with no database table, fetch nothing. The
-		/// fetch info handed back names the view and the sort its rows came in.
+		/// Views that are ignored at fill, and tables with no database table, fetch nothing.
+		/// A view with a data cache gets back the fetch info with the order of its rows; in a
+		/// virtual mode it reads one page of SegmentRowLimit rows in that order, after (or
+		/// before) the start values the info holds, and the info tells whether rows lie beyond.
 		/// </summary>
 		internal override void Hookup(FilterConditions filter, ref VirtualFetchInfo virtualFetchInfo)
 		{
-			if (virtualFetchInfo == null)
-				virtualFetchInfo = new VirtualFetchInfo(tableView.Name, tableView.FillSort);
+			if (virtualFetchInfo == null && rowset.DiagramBinding != null)
+				virtualFetchInfo = new VirtualFetchInfo(tableView.Name, PageSort());
+			bool paged = virtualFetchInfo != null && (tableView.DataAccessMode == DataAccessModeEnum.VirtualAutomatic
+				|| tableView.DataAccessMode == DataAccessModeEnum.VirtualUnlimited);
 			DbTable table = tableView.Table as DbTable;
 			if (tableView.FillIgnore || table == null || connection == null || table.DataMode == DataModeEnum.Unbound)
 				return;
 			SimpleTable2 tableRowset = viewLink.SimpleEntity;
 			ArrayList parameters = new ArrayList();
-			BuildSelect(table, filter, parameters);
+			BuildSelect(table, filter, parameters, paged ? virtualFetchInfo : null);
 			IDbCommand command = SqlGeneration.SelectCommand(session, tableView, filter, connection, parameters,
 				clauseFields, clauseFrom, clauseWhere, clauseOrderBy);
 			if (command == null)
 				return;
 
-			FieldDefinition[] keys = tableRowset.ColumnArray;
+			ArrayList rows = new ArrayList();
 			using (IDataReader reader = command.ExecuteReader())
 			{
-				while (reader.Read())
+				// A page reads one row more than it keeps, to know whether rows lie beyond it.
+				while ((!paged || rows.Count <= tableView.SegmentRowLimit) && reader.Read())
 				{
 					object[] values = new object[tableRowset.Storage.Columns.Count];
 					for (int i = 0; i < values.Length; i++)
@@ -78,30 +83,59 @@ namespace App.Data
 						if (column.SchemaField is DbTableField)
 							values[column.StorageColumn] = reader.GetValue(reader.GetOrdinal(((DbTableField)column.SchemaField).DbFieldName));
 					}
-					int tableIndex = -1;
-					if (keys != null)
-					{
-						object[] key = new object[keys.Length];
-						for (int k = 0; k < keys.Length; k++)
-							key[k] = values[((ColumnField)keys[k]).StorageColumn];
-						tableIndex = tableRowset.FindRowIndex(key);
-					}
-					if (tableIndex == -1)
-					{
-						DataItem added = tableRowset.AddRow(values);
-						FieldCalculator.For(tableRowset).Fetched(added);
-						tableIndex = added.RowIndex;
-					}
-
-					object[] viewValues = new object[rowset.Storage.Columns.Count];
-					for (int i = 0; i < viewValues.Length; i++)
-						viewValues[i] = DBNull.Value;
-					viewValues[viewLink.Index] = tableIndex;
-					FieldCalculator.For(rowset).Fetched(rowset.AddRow(viewValues));
+					rows.Add(values);
 				}
+			}
+			if (paged)
+			{
+				virtualFetchInfo.AtEnd = rows.Count <= tableView.SegmentRowLimit;
+				if (!virtualFetchInfo.AtEnd)
+					rows.RemoveAt(rows.Count - 1);
+				if (virtualFetchInfo.Backward)
+					rows.Reverse();
+			}
+
+			FieldDefinition[] keys = tableRowset.ColumnArray;
+			foreach (object[] values in rows)
+			{
+				int tableIndex = -1;
+				if (keys != null)
+				{
+					object[] key = new object[keys.Length];
+					for (int k = 0; k < keys.Length; k++)
+						key[k] = values[((ColumnField)keys[k]).StorageColumn];
+					tableIndex = tableRowset.FindRowIndex(key);
+				}
+				if (tableIndex == -1)
+					tableIndex = tableRowset.AddRow(values).RowIndex;
+
+				object[] viewValues = new object[rowset.Storage.Columns.Count];
+				for (int i = 0; i < viewValues.Length; i++)
+					viewValues[i] = DBNull.Value;
+				viewValues[viewLink.Index] = tableIndex;
+				rowset.AddRow(viewValues);
 			}
 			tableRowset.RaiseListChanged(ListChangedType.Reset, -1, ChangeSource.None, null, null, null, null);
 			rowset.RaiseListChanged(ListChangedType.Reset, -1, ChangeSource.None, null, null, null, null);
+		}
+
+		/// <summary>
+		/// The order of the view's rows in a data cache: FillSort, then the view fields over key
+		/// fields that it leaves out, so that no two rows sort alike.
+		/// </summary>
+		private string PageSort()
+		{
+			string sort = tableView.FillSort.Trim();
+			ArrayList named = new ArrayList();
+			foreach (string part in sort.Split(','))
+				named.Add(part.Trim().Split(' ')[0].ToUpper(System.Globalization.CultureInfo.InvariantCulture));
+			foreach (TableViewField field in tableView.Fields)
+			{
+				if (field.TableField != null && field.TableField.PrimaryKey
+					&& !named.Contains(field.Name.ToUpper(System.Globalization.CultureInfo.InvariantCulture)))
+					sort += (sort.Length == 0 ? "" : ", ") + field.Name;
+			}
+			return sort;
 		}
 
 		/// <summary>
@@ -110,7 +144,7 @@ namespace App.Data
 		/// conditions of this view hold (their values added to parameters), ORDER BY the view's
 		/// FillSort.
 		/// </summary>
-		internal string BuildSelect(DbTable table, FilterConditions filter, ArrayList parameters)
+		internal string BuildSelect(DbTable table, FilterConditions filter, ArrayList parameters, VirtualFetchInfo page)
 		{
 			StringBuilder sql = new StringBuilder("SELECT ");
 			bool first = true;
@@ -150,18 +184,40 @@ namespace App.Data
 					}
 				}
 			}
+			string[] order = (page == null ? tableView.FillSort : page.Sort).Split(',');
+			if (page != null && page.StartValues != null)
+			{
+				// Rows past the start values in the order: (a > ?) OR (a = ? AND b > ?) ..., the
+				// comparison turned for a descending column and for a page read backward.
+				string seek = "";
+				for (int i = 0; i < order.Length; i++)
+				{
+					string term = "";
+					for (int j = 0; j <= i; j++)
+					{
+						string[] words = order[j].Trim().Split(' ');
+						bool greater = (words.Length > 1 && words[words.Length - 1].ToUpper(System.Globalization.CultureInfo.InvariantCulture) == "DESC") == page.Backward;
+						term += (j == 0 ? "" : " AND ") + connection.QuoteName(DbFieldName(words[0]))
+							+ (j < i ? " = " : greater ? " > " : " < ") + connection.GetParameterMarker(parameters.Count + 1, words[0]);
+						parameters.Add(page.StartValues[j]);
+					}
+					seek += (seek.Length == 0 ? "(" : " OR (") + term + ")";
+				}
+				where += (where.Length == 0 ? "" : " AND ") + "(" + seek + ")";
+			}
 			clauseWhere = where;
 			if (where.Length != 0)
 				sql.Append(" WHERE ").Append(where);
 
 			string orderBy = "";
-			foreach (string part in tableView.FillSort.Split(','))
+			foreach (string part in order)
 			{
 				string[] words = part.Trim().Split(new char[] { ' ' }, 2);
 				if (words[0].Length == 0)
 					continue;
+				bool descending = words.Length > 1 && words[1].Trim().ToUpper(System.Globalization.CultureInfo.InvariantCulture) == "DESC";
 				orderBy += (orderBy.Length == 0 ? "" : ", ") + connection.QuoteName(DbFieldName(words[0]))
-					+ (words.Length > 1 ? " " + words[1].Trim() : "");
+					+ (page != null && page.Backward ? (descending ? " ASC" : " DESC") : (words.Length > 1 ? " " + words[1].Trim() : ""));
 			}
 			clauseOrderBy = orderBy;
 			if (orderBy.Length != 0)

@@ -376,8 +376,9 @@ namespace App.Data {
         internal C1DataRowCollection(Rowset rowset) {
             this.rowset = rowset;
         }
+        /// <summary>In a view with a data cache, the rows known so far, those before its window included.</summary>
         public int Count {
-            get { return rowset.Items.Count; }
+            get { return rowset.DiagramBinding == null ? rowset.Items.Count : rowset.DiagramBinding.Count; }
         }
         /// <summary>
         /// Not synchronized. Callers that share it must lock SyncRoot, which is the collection
@@ -422,11 +423,12 @@ namespace App.Data {
             int index = rowset.FindRowIndex(keys);
             if (index == -1)
                 return null;
-            return this[index];
+            return ((DataItem)rowset.Items[index]).UserRow;
         }
+        /// <summary>In a view with a data cache, the row at the index in the order of all its rows, fetched when not at hand.</summary>
         public C1DataRow this[int index] {
             get {
-                return ((DataItem)rowset.Items[index]).UserRow;
+                return (rowset.DiagramBinding == null ? (DataItem)rowset.Items[index] : rowset.DiagramBinding.GetItem(index)).UserRow;
             }
         }
     }

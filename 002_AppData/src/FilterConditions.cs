@@ -128,5 +128,14 @@ namespace App.Data
 			get { return sort; }
 			set { sort = value; }
 		}
+
+		/// <summary>The values, in the columns of Sort, of the row the page starts after (before, when Backward); null from the first row.</summary>
+		internal object[] StartValues;
+
+		/// <summary>Whether the page is the rows before StartValues rather than after.</summary>
+		internal bool Backward;
+
+		/// <summary>Set by the fetch: no row lies beyond the page in its direction.</summary>
+		internal bool AtEnd = true;
 	}
 }

@@ -1,0 +1,101 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using App.Data;
+using App.Data.SchemaObjects;
+using Mono.Data.Sqlite;
+using Xunit;
+
+namespace AppData.Tests
+{
+	/// <summary>
+	/// Virtual access modes and the data caches, over the Northwind subset (data/nwind.sql) in a
+	/// temporary SQLite file: a data set definition "Customers" with a view of the Customers
+	/// table, sorted by company name.
+	/// </summary>
+	public class CacheTests : IDisposable
+	{
+		readonly string folder = Path.Combine(Path.GetTempPath(), "appdata-cache-" + Guid.NewGuid().ToString("N"));
+		readonly string database;
+		readonly Schema schema = new Schema();
+		readonly TableView view;
+
+		static readonly string[] CompanyOrder = { "ALFKI", "BONAP", "GREAL", "LONEP", "SEVES" };
+
+		public CacheTests()
+		{
+			Directory.CreateDirectory(folder);
+			database = Path.Combine(folder, "nwind.db");
+			string script = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "data", "nwind.sql");
+			using (SqliteConnection connection = new SqliteConnection("Data Source=" + database))
+			{
+				connection.Open();
+				SqliteCommand command = connection.CreateCommand();
+				command.CommandText = File.ReadAllText(script);
+				command.ExecuteNonQuery();
+			}
+
+			Connection dbConnection = new Connection(schema);
+			dbConnection.Name = "Northwind";
+			dbConnection.ConnectionType = ConnectionType.Custom;
+			dbConnection.ConnectionString = "Data Source=" + database;
+			dbConnection.CustomProviderInfo.AssemblyName = typeof(SqliteConnection).Assembly.FullName;
+			dbConnection.CustomProviderInfo.ConnectionTypeName = typeof(SqliteConnection).FullName;
+			schema.Connections.Add(dbConnection);
+
+			DbTable customers = new DbTable(schema);
+			customers.Name = customers.DbTableName = "Customers";
+			customers.Connection = dbConnection;
+			DataSetDef dataSet = new DataSetDef(schema);
+			dataSet.Name = "Customers";
+			view = new TableView(dataSet, customers);
+			view.Name = "Customers";
+			view.FillSort = "CompanyName";
+			foreach (string name in new[] { "CustomerID", "CompanyName", "City" })
+			{
+				DbTableField field = new DbTableField(customers);
+				field.Name = field.DbFieldName = name;
+				field.DataType = "String";
+				field.PrimaryKey = name == "CustomerID";
+				TableViewField viewField = new TableViewField(view);
+				viewField.Name = name;
+				viewField.TableField = field;
+			}
+		}
+
+		public void Dispose()
+		{
+			Directory.Delete(folder, true);
+		}
+
+		static List<object> Read(C1DataTable table, params int[] positions)
+		{
+			List<object> ids = new List<object>();
+			foreach (int position in positions)
+				ids.Add(table.Rows[position]["CustomerID"]);
+			return ids;
+		}
+
+		[Fact]
+		public void VirtualViewReadsEveryRowInOrderAndScrollsBack()
+		{
+			view.DataAccessMode = DataAccessModeEnum.VirtualAutomatic;
+			view.VirtualSegmentSize = 2;
+			view.VirtualSegmentCount = 1;
+			C1DataSet dataSet = new C1DataSet(schema, "Customers");
+			dataSet.Fill();
+			C1DataTable customers = dataSet.GetTableView("Customers");
+
+			// The fill brings one page; reading on brings the next ones.
+			Assert.Equal(2, customers.Rows.Count);
+			List<object> ids = new List<object>();
+			for (int i = 0; i < customers.Rows.Count; i++)
+				ids.Add(customers.Rows[i]["CustomerID"]);
+			Assert.Equal(CompanyOrder, ids);
+
+			// Back to the start and on again; each row reads its own table row.
+			Assert.Equal(new object[] { "ALFKI", "BONAP", "SEVES", "GREAL" }, Read(customers, 0, 1, 4, 2));
+			Assert.Equal("Marseille", customers.Rows[1]["City"]);
+		}
+	}
+}
