@@ -133,6 +133,8 @@ namespace App.Data
 				}
 				foreach (StorageRow row in written)
 					row.AcceptChanges();
+				foreach (SimpleTable2 rowset in tables)
+					AcceptViewRows(rowset);
 			}
 			finally
 			{
@@ -143,6 +145,25 @@ namespace App.Data
 				rowset.RaiseListChanged(ListChangedType.Reset, -1, ChangeSource.None, null, null, null, null);
 				C1DataSet dataSet = session.DataSet;
 				schemaDef.DataSet_AfterTablesAccept(session, dataSet.DataSetDef, rowset.DataTable, null);
+			}
+		}
+
+		/// <summary>The rows of the table's views that stand on rows written are accepted with them.</summary>
+		private void AcceptViewRows(SimpleTable2 rowset)
+		{
+			foreach (ChildRelation link in rowset.EditLinks)
+			{
+				ViewLink view = link as ViewLink;
+				if (view == null)
+					continue;
+				foreach (StorageRow row in new ArrayList(view.ViewRowset.Storage.Rows))
+				{
+					if (row.RowState != DataRowState.Added && row.RowState != DataRowState.Modified)
+						continue;
+					object index = row[view.Index];
+					if (index is int && (int)index < rowset.Items.Count && written.Contains(((DataItem)rowset.Items[(int)index]).StorageRow))
+						row.AcceptChanges();
+				}
 			}
 		}
 

@@ -155,7 +155,8 @@ namespace AppData.Tests
 			C1DataSet dataSet = Fill(null);
 			C1DataTable table = dataSet.GetTable("Customers");
 			table.Rows.Find("ALFKI")["City"] = "Bonn";
-			C1DataRow added = table.AddNew();
+			// A row added to the view is added to its table.
+			C1DataRow added = dataSet.GetTableView("Customers").AddNew();
 			added["CustomerID"] = "NEWCO";
 			added["CompanyName"] = "New Company";
 			added.EndEdit();
