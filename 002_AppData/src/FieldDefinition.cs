@@ -171,9 +171,11 @@ namespace App.Data
 			return row[m_ordinal, rowVersion];
 		}
 
+		/// <summary>Stores the value; the rowset's change stamp moves on, so the lookups of composites that read it look again.</summary>
 		internal override void SetValue(DataItem item, object value)
 		{
 			item.StorageRow[m_ordinal] = value == null ? DBNull.Value : value;
+			rowset.SyncVersion();
 		}
 	}
 

@@ -216,16 +216,22 @@ namespace AppData.Tests
 		}
 
 		[Fact]
-		public void RowAddedToTheCompositeEntersItsTable()
+		public void EditsReachTheOrdersTableAndTheCustomerFollows()
 		{
 			C1DataSet dataSet = Fill();
-			C1DataRow row = dataSet.GetTableView("OrdersCustomers").AddNew();
-			row["OrderID"] = 11000;
-			row["CustomerID"] = "BONAP";
-			row.EndEdit();
+			C1DataTable view = dataSet.GetTableView("OrdersCustomers");
+			C1DataRow edited = view.Rows.Find(10249);
+			edited["CustomerID"] = "BONAP";
+			edited.EndEdit();
+			Assert.Equal("Bon app'", edited["CompanyName"]);
 
+			C1DataRow row = view.AddNew();
+			row["OrderID"] = 11000;
+			row["CustomerID"] = "GREAL";
+			row.EndEdit();
+			Assert.Equal("Eugene", row["City"]);
 			C1DataRow order = dataSet.GetTable("Orders").Rows.Find(11000);
-			Assert.Equal("BONAP", order["CustomerID"]);
+			Assert.Equal("GREAL", order["CustomerID"]);
 			Assert.Equal(DataRowStateEnum.Added, order.RowState);
 		}
 
