@@ -57,7 +57,7 @@ namespace App.Data
 			DataSetEventStatusEnum status = schemaDef.AfterUpdate(diagramName, session,
 				error == null ? DataSetEventStatusEnum.Continue : DataSetEventStatusEnum.ErrorsOccured, error);
 			if (error != null && status == DataSetEventStatusEnum.ErrorsOccured)
-				throw error;
+				System.Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(error).Throw();
 		}
 
 		/// <summary>
