@@ -145,6 +145,10 @@ namespace App.Data
 		{
 			//pass message to composite rowset
 			CompositeTable.CommitRow(index);
+			// The new row is in the view's storage already; its add ends here, in the view and in
+			// the composite rowset, as Rowset.CommitRow ends it for other rowsets.
+			((DataItem)items[index]).EndAddNew();
+			((DataItem)CompositeTable.Items[index]).EndAddNew();
 		}
 
 		internal override void RemoveChild(Rowset child, int index, bool first, bool second)

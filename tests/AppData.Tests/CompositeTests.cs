@@ -230,6 +230,7 @@ namespace AppData.Tests
 			row["CustomerID"] = "GREAL";
 			row.EndEdit();
 			Assert.Equal("Eugene", row["City"]);
+			Assert.Equal(DataRowStateEnum.Added, row.RowState);
 			C1DataRow order = dataSet.GetTable("Orders").Rows.Find(11000);
 			Assert.Equal("GREAL", order["CustomerID"]);
 			Assert.Equal(DataRowStateEnum.Added, order.RowState);
