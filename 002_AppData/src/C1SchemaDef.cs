@@ -216,10 +216,13 @@ namespace App.Data
 
 		/// <summary>
 		/// Called after the changes of a table, or of one row when row is not null, were accepted:
-		/// the accepted values are the rows' own now, and nothing else keeps them.
+		/// the accepted values are the rows' own now, and a cached data set's changes manager
+		/// keeps them, to apply them when it is filled from the cache.
 		/// </summary>
 		internal void DataSet_AfterTablesAccept(DiagramSession session, DataSetDef dataSetDef, C1DataTable table, C1DataRow row)
 		{
+			if (session.CachedDataChangesManager != null)
+				session.CachedDataChangesManager.Add(session, table, row);
 		}
 
 		/// <summary>

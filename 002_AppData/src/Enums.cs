@@ -6,7 +6,7 @@ namespace App.Data
 	public enum AutoIncrementEnum { None, Client, Server, ClientAndServer }
 
 	/// <summary>Under what conditions the data of a data set definition is cached.</summary>
-	public enum CacheModeEnum { NotCached, InWebForms }
+	public enum CacheModeEnum { NotCached, InWebForms, Always }
 
 	/// <summary>The storage medium of cached data.</summary>
 	public enum CacheStorageEnum { File, Memory }

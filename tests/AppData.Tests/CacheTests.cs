@@ -97,5 +97,30 @@ namespace AppData.Tests
 			Assert.Equal(new object[] { "ALFKI", "BONAP", "SEVES", "GREAL" }, Read(customers, 0, 1, 4, 2));
 			Assert.Equal("Marseille", customers.Rows[1]["City"]);
 		}
+
+		[Fact]
+		public void SecondFillComesFromTheCacheWithAChangeMadeMeanwhile()
+		{
+			CacheProperties cache = schema.DataSetDefs["Customers"].CacheProperties;
+			cache.CacheMode = CacheModeEnum.Always;
+			cache.CacheStoragePath = cache.ChangesCacheStoragePath = folder;
+			view.DataAccessMode = DataAccessModeEnum.Normal;
+			C1DataSet first = new C1DataSet(schema, "Customers");
+			first.Fill();
+			C1DataRow bonap = first.GetTable("Customers").Rows.Find("BONAP");
+			bonap["City"] = "Lyon";
+			bonap.AcceptChanges();
+
+			// No query can reach the database now.
+			File.Delete(database);
+			C1DataSet second = new C1DataSet(schema, "Customers");
+			second.Fill();
+			C1DataTable customers = second.GetTableView("Customers");
+			Assert.Equal(CompanyOrder, Read(customers, 0, 1, 2, 3, 4));
+			Assert.Equal("Lyon", customers.Rows[1]["City"]);
+			Assert.Equal("Berlin", customers.Rows[0]["City"]);
+			Assert.False(File.Exists(database));
+			Assert.Single(Directory.GetFiles(folder, "DataCache_*.data"));
+		}
 	}
 }

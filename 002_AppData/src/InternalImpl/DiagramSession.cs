@@ -34,6 +34,14 @@ namespace App.Data.InternalImpl
 			internalDataSet = new DataSet(ownerDiagram.Name);
 			rowsetSession = new RowsetSession(dataSet, exposedDataSet, internalDataSet);
 			queryHandler = new QueryHandler();
+			// A data set definition whose CacheProperties cache it shares its managers with the
+			// other sessions of that definition.
+			DataSetDef dataSetDef = ownerDiagram as DataSetDef;
+			if (dataSetDef != null)
+			{
+				cachedDataManager = CachedDataManager.For(dataSetDef);
+				cachedDataChangesManager = CachedDataChangesManager.For(dataSetDef);
+			}
 		}
 
 		internal C1DataSet DataSet
