@@ -132,19 +132,26 @@ namespace App.Data
 			row[Index] = item.RowIndex;
 		}
 
+		/// <summary>The stamp of the referenced data: here ChildRowset's change stamp.</summary>
 		internal virtual long ComputeTimestamp(int rowIndex)
 		{
-			throw new NotImplementedException();
+			return ChildRowset.ChangeStamp;
 		}
 
+		/// <summary>Passes the key values of a new owner row on to the child nodes, from the referenced row.</summary>
 		internal virtual void PropagateValues(int rowIndex, StorageRow childRow)
 		{
-			throw new NotImplementedException();
+			DataItem referencedItem = chm(rowIndex);
+			foreach (RelationNode node in cht)
+				node.PropagateValues(rowIndex, referencedItem == null ? null : referencedItem.StorageRow);
 		}
 
+		/// <summary>Passes the commit of a new owner row on to the child nodes, with the referenced row.</summary>
 		internal virtual void ResolveChildRow(int rowIndex, StorageRow childRow)
 		{
-			throw new NotImplementedException();
+			DataItem referencedItem = chm(rowIndex);
+			foreach (RelationNode node in cht)
+				node.ResolveChildRow(rowIndex, referencedItem == null ? null : referencedItem.StorageRow);
 		}
 	}
 
