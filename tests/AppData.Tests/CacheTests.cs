@@ -122,5 +122,52 @@ namespace AppData.Tests
 			Assert.False(File.Exists(database));
 			Assert.Single(Directory.GetFiles(folder, "DataCache_*.data"));
 		}
+
+		[Fact]
+		public void UnlimitedViewPagesInDescendingOrderWithinItsFilter()
+		{
+			view.DataAccessMode = DataAccessModeEnum.VirtualUnlimited;
+			view.VirtualSegmentSize = 2;
+			view.FillSort = "CompanyName DESC";
+			FilterConditions filter = new FilterConditions();
+			FilterCondition notBerlin = new FilterCondition(view, "City <> 'Berlin'");
+			notBerlin.CriteriaApplyDirectly = true;
+			filter.Add(notBerlin);
+			C1DataSet dataSet = new C1DataSet(schema, "Customers");
+			dataSet.Fill(filter);
+			C1DataTable customers = dataSet.GetTableView("Customers");
+
+			List<object> ids = new List<object>();
+			foreach (C1DataRow row in customers.Rows)
+				ids.Add(row["CustomerID"]);
+			Assert.Equal(new object[] { "SEVES", "LONEP", "GREAL", "BONAP" }, ids);
+			Assert.Equal("Eugene", customers.Rows[2]["City"]);
+		}
+
+		[Fact]
+		public void MemoryCacheKeepsEachFilterApartUpToMaxCount()
+		{
+			CacheProperties cache = schema.DataSetDefs["Customers"].CacheProperties;
+			cache.CacheMode = CacheModeEnum.Always;
+			cache.CacheStorage = cache.ChangesCacheStorage = CacheStorageEnum.Memory;
+			cache.CacheStoragePath = cache.ChangesCacheStoragePath = folder;
+			cache.MaxCount = 1;
+			view.DataAccessMode = DataAccessModeEnum.Normal;
+			FilterConditions berlin = new FilterConditions();
+			berlin.Add(new FilterCondition(view, "City", "Berlin"));
+			FilterConditions london = new FilterConditions();
+			london.Add(new FilterCondition(view, "City", "London"));
+			C1DataSet dataSet = new C1DataSet(schema, "Customers");
+			dataSet.Fill(berlin);
+			dataSet.Fill(london);
+
+			File.Delete(database);
+			dataSet.Fill(london);
+			Assert.Equal("SEVES", dataSet.GetTableView("Customers").Rows[0]["CustomerID"]);
+			Assert.Equal(1, dataSet.GetTableView("Customers").Rows.Count);
+			// Only one entry is kept: Berlin's went when London's came, so its fill needs the database.
+			Assert.ThrowsAny<Exception>(() => dataSet.Fill(berlin));
+			Assert.Empty(Directory.GetFiles(folder, "Data*_*"));
+		}
 	}
 }
