@@ -77,6 +77,54 @@ namespace C1DataExpress.Tests
 		}
 
 		[Fact]
+		public void UpdateRaisesTheConnectionsEventsAndReachesTheDatabase()
+		{
+			C1ExpressTable customers = AddTable("Customers", "Customers");
+			System.Collections.Generic.List<string> events = new System.Collections.Generic.List<string>();
+			connection.BeforeGenerateSql += (sender, e) => events.Add("BeforeGenerateSql " + e.TableName + " " + (e.Sql == null));
+			connection.AfterGenerateSql += (sender, e) => events.Add("AfterGenerateSql " + e.TableName + " " + e.ClauseFrom + " " + e.Sql.StartsWith("SELECT "));
+			connection.BeforeUpdate += (sender, e) => events.Add("BeforeUpdate " + e.Status);
+			connection.BeforeUpdateRow += (sender, e) => events.Add("BeforeUpdateRow " + e.Row["CustomerID"] + " " + (e.UpdateCommand != null));
+			connection.AfterUpdateRow += (sender, e) => events.Add("AfterUpdateRow " + e.Row["CustomerID"] + " " + e.Status + " " + (e.Errors == null));
+			connection.AfterUpdate += (sender, e) => events.Add("AfterUpdate " + e.Status + " " + (e.Errors == null));
+
+			C1DataRow alfki = customers.DataTable.Rows.Find("ALFKI");
+			alfki["City"] = "Hamburg";
+			connection.DataSet.Update();
+
+			Assert.Equal(new[] {
+				"BeforeGenerateSql Customers True", "AfterGenerateSql Customers Customers True",
+				"BeforeUpdate Continue", "BeforeUpdateRow ALFKI True", "AfterUpdateRow ALFKI Continue True", "AfterUpdate Continue True" }, events);
+			Assert.Equal("Hamburg", ReadCity("ALFKI"));
+		}
+
+		[Fact]
+		public void EventHandlersAnswersReachTheDataLayer()
+		{
+			C1ExpressTable customers = AddTable("Customers", "Customers");
+			connection.BeforeGenerateSql += (sender, e) => e.Sql = "SELECT * FROM Customers WHERE Country = 'Germany'";
+			connection.BeforeUpdateRow += (sender, e) => e.Status = RowEventStatusEnum.SkipCurrentRow;
+			Assert.Single(customers.DataTable.Rows);
+
+			customers.DataTable.Rows.Find("ALFKI")["City"] = "Hamburg";
+			connection.DataSet.Update();
+			Assert.Equal("Berlin", ReadCity("ALFKI"));
+		}
+
+		/// <summary>The City of the customer as the database file holds it.</summary>
+		string ReadCity(string customerId)
+		{
+			using (SqliteConnection sqlite = new SqliteConnection("Data Source=" + database))
+			{
+				sqlite.Open();
+				SqliteCommand command = sqlite.CreateCommand();
+				command.CommandText = "SELECT City FROM Customers WHERE CustomerID = ?";
+				command.Parameters.Add(new SqliteParameter { Value = customerId });
+				return (string)command.ExecuteScalar();
+			}
+		}
+
+		[Fact]
 		public void FieldNameMustBeNonEmptyAndUnique()
 		{
 			C1ExpressTable customers = AddTable("Customers", "Customers");
