@@ -108,6 +108,9 @@ namespace App.Data
 		/// </summary>
 		internal override void Hookup(FilterConditions filter, ref VirtualFetchInfo virtualFetchInfo)
 		{
+			// A view with a data cache gets back the order of its rows; it fetches them all.
+			if (virtualFetchInfo == null && view.DiagramBinding != null)
+				virtualFetchInfo = new VirtualFetchInfo(tableView.Name, tableView.FillSort);
 			if (tableView.FillIgnore || subConnections.Count == 0)
 				return;
 			ArrayList rows = null;

@@ -142,7 +142,8 @@ namespace App.Data
 		/// SELECT of the table's database fields from its database table (or from its own SELECT
 		/// in SqlBased mode), names quoted as the connection's dialect says, WHERE the filter
 		/// conditions of this view hold (their values added to parameters), ORDER BY the view's
-		/// FillSort.
+		/// FillSort; for a page, ORDER BY its Sort (reversed when read backward), and WHERE rows
+		/// lie past its start values.
 		/// </summary>
 		internal string BuildSelect(DbTable table, FilterConditions filter, ArrayList parameters, VirtualFetchInfo page)
 		{
