@@ -169,5 +169,16 @@ namespace AppData.Tests
 			Assert.ThrowsAny<Exception>(() => dataSet.Fill(berlin));
 			Assert.Empty(Directory.GetFiles(folder, "Data*_*"));
 		}
+
+		[Fact]
+		public void MemoryResidentViewFillsOnlyWhenReadOnly()
+		{
+			view.MemoryResident = true;
+			Assert.Throws<SchemaException>(() => new C1DataSet(schema, "Customers").Fill());
+			schema.Tables["Customers"].ReadOnly = true;
+			C1DataSet dataSet = new C1DataSet(schema, "Customers");
+			dataSet.Fill();
+			Assert.Equal(5, dataSet.GetTableView("Customers").Rows.Count);
+		}
 	}
 }
