@@ -86,6 +86,12 @@ namespace App.Data
 			refreshModStamp();
 		}
 
+		/// <summary>The position in the order of the view's rows of the rowset's first item.</summary>
+		internal int Offset
+		{
+			get { return m_offset; }
+		}
+
 		/// <summary>The rows of the view known so far: those before the window and in it.</summary>
 		internal int Count
 		{

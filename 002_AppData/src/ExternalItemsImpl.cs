@@ -403,7 +403,8 @@ namespace App.Data {
             }
         }
         public int IndexOf(C1DataRow row) {
-            return rowset.Items.IndexOf(row.ItemHandle);
+            int index = rowset.Items.IndexOf(row.ItemHandle);
+            return index == -1 || rowset.DiagramBinding == null ? index : index + rowset.DiagramBinding.Offset;
         }
         public bool Contains(C1DataRow row) {
             return IndexOf(row) >= 0;

@@ -96,6 +96,7 @@ namespace AppData.Tests
 			// Back to the start and on again; each row reads its own table row.
 			Assert.Equal(new object[] { "ALFKI", "BONAP", "SEVES", "GREAL" }, Read(customers, 0, 1, 4, 2));
 			Assert.Equal("Marseille", customers.Rows[1]["City"]);
+			Assert.Equal(4, customers.Rows.IndexOf(customers.Rows[4]));
 		}
 
 		[Fact]
