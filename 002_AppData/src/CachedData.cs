@@ -412,40 +412,66 @@ namespace App.Data
 
 		/// <summary>
 		/// Fills the table views found in the cache (table view → CachedDataSet) as a fetch does:
-		/// each view row on its table row, found by key or added. The kept changes are applied
-		/// after, by ApplyChanges.
+		/// each view row on its table rows (one per relation node of a composite view), found by
+		/// key or added. The kept changes are applied after, by ApplyChanges.
 		/// </summary>
 		internal void ApplyMemoryResident(ListDictionary memoryResident, DataSetChanges changes)
 		{
 			foreach (DictionaryEntry found in memoryResident)
 			{
-				SimpleTableView view = session.GetDataGenerator((TableView)found.Key) as SimpleTableView;
-				if (view == null)
-					continue;
+				TableView tableView = (TableView)found.Key;
+				Rowset view = session.GetDataGenerator(tableView);
 				SerializableDataSet data = ((CachedDataSet)found.Value).Data;
-				SimpleTable2 table = view.ViewLink.SimpleEntity;
-				int link = view.ViewLink.Index;
-				DataTable cachedTable = data.ExposedDataSet.Tables[table.Storage.TableName];
+				ArrayList links = new ArrayList();
+				if (view is SimpleTableView)
+					links.Add(((SimpleTableView)view).ViewLink);
+				else
+				{
+					CompositeBuilder parts = session.GetTableViewProvider(tableView);
+					for (int i = 0; i < parts.m_totalCount; i++)
+						links.Add(parts.GetConnectionTableView(i).m_tableViewGenerator);
+				}
 				foreach (DataRow cachedRow in data.InternalDataSet.Tables[view.Storage.TableName].Rows)
 				{
-					object[] values = cachedTable.Rows[Convert.ToInt32(cachedRow[link])].ItemArray;
-					int tableIndex = -1;
-					if (table.ColumnArray != null)
+					object[] values = new object[view.Storage.Columns.Count];
+					for (int i = 0; i < values.Length; i++)
+						values[i] = DBNull.Value;
+					foreach (RowsetReference link in links)
 					{
-						object[] key = new object[table.ColumnArray.Length];
-						for (int k = 0; k < key.Length; k++)
-							key[k] = values[((ColumnField)table.ColumnArray[k]).StorageColumn];
-						tableIndex = table.FindRowIndex(key);
+						// -1: an outer join found no row.
+						values[link.Index] = cachedRow[link.Index];
+						if (cachedRow[link.Index] is DBNull || Convert.ToInt32(cachedRow[link.Index]) < 0)
+							continue;
+						SimpleTable2 table = (SimpleTable2)link.ChildRowset;
+						DataRow cachedTableRow = data.ExposedDataSet.Tables[table.Storage.TableName].Rows[Convert.ToInt32(cachedRow[link.Index])];
+						values[link.Index] = TableRow(table, cachedTableRow.ItemArray);
+						// A looked-up row is found again through the data relation at first read.
+						if (link is TimestampRelationNode)
+							values[((TimestampRelationNode)link).TimestampOrdinal] = -2L;
 					}
-					if (tableIndex == -1)
-						tableIndex = table.AddRow(values).RowIndex;
-					object[] viewValues = cachedRow.ItemArray;
-					viewValues[link] = tableIndex;
-					view.AddRow(viewValues);
+					view.AddRow(values);
 				}
-				table.RaiseListChanged(System.ComponentModel.ListChangedType.Reset, -1, ChangeSource.None, null, null, null, null);
+				foreach (RowsetReference link in links)
+					link.ChildRowset.RaiseListChanged(System.ComponentModel.ListChangedType.Reset, -1, ChangeSource.None, null, null, null, null);
+				if (view is CompositeTableView)
+					((CompositeTableView)view).CompositeTable.RaiseListChanged(System.ComponentModel.ListChangedType.Reset, -1, ChangeSource.None, null, null, null, null);
 				view.RaiseListChanged(System.ComponentModel.ListChangedType.Reset, -1, ChangeSource.None, null, null, null, null);
 			}
+		}
+
+		/// <summary>The index of the table's row with the key of the values; a new row of them when there is none.</summary>
+		private static int TableRow(SimpleTable2 table, object[] values)
+		{
+			if (table.ColumnArray != null)
+			{
+				object[] key = new object[table.ColumnArray.Length];
+				for (int k = 0; k < key.Length; k++)
+					key[k] = values[((ColumnField)table.ColumnArray[k]).StorageColumn];
+				int index = table.FindRowIndex(key);
+				if (index != -1)
+					return index;
+			}
+			return table.AddRow(values).RowIndex;
 		}
 
 		/// <summary>Gives each kept row's values to the row of its table with that key, accepted; a row not there is added.</summary>

@@ -181,5 +181,75 @@ namespace AppData.Tests
 			dataSet.Fill();
 			Assert.Equal(5, dataSet.GetTableView("Customers").Rows.Count);
 		}
+
+		[Fact]
+		public void CompositeViewFillsFromTheCache()
+		{
+			DbTable customers = (DbTable)schema.Tables["Customers"];
+			DbTable orders = new DbTable(schema);
+			orders.Name = orders.DbTableName = "Orders";
+			orders.Connection = schema.Connections[0];
+			foreach (string name in new[] { "OrderID", "CustomerID" })
+			{
+				DbTableField field = new DbTableField(orders);
+				field.Name = field.DbFieldName = name;
+				field.DataType = name == "OrderID" ? "Int32" : "String";
+				field.PrimaryKey = name == "OrderID";
+			}
+			SimpleRelation customerOrders = new SimpleRelation(customers, orders);
+			customerOrders.Name = "CustomerOrders";
+			JoinCondition join = new JoinCondition(customerOrders.Joins);
+			join.ParentField = customers.Fields["CustomerID"];
+			join.ChildField = orders.Fields["CustomerID"];
+
+			// One row per order, its customer looked up.
+			CompositeTable composite = new CompositeTable(schema);
+			composite.Name = "OrdersCustomers";
+			TableView[] parts = { new CompositeDefView(composite.CompositeTableDef, orders), new CompositeDefView(composite.CompositeTableDef, customers) };
+			foreach (TableView part in parts)
+			{
+				part.Name = part.Table.Name;
+				foreach (TableField tableField in part.Table.Fields)
+				{
+					TableViewField partField = new TableViewField(part);
+					partField.Name = tableField.Name;
+					partField.TableField = tableField;
+					if (part.Table == customers && tableField.Name == "CustomerID")
+						continue;
+					CompositeTableField field = new CompositeTableField(composite);
+					field.Name = partField.Name;
+					field.DataType = tableField.DataType;
+					field.TableViewField = partField;
+				}
+			}
+			CompositeDefRelation lookup = new CompositeDefRelation(composite.CompositeTableDef, customerOrders);
+			lookup.Parent = parts[0];
+			lookup.Child = parts[1];
+
+			DataSetDef dataSetDef = new DataSetDef(schema);
+			dataSetDef.Name = "Orders";
+			dataSetDef.CacheProperties.CacheMode = CacheModeEnum.Always;
+			dataSetDef.CacheProperties.CacheStoragePath = dataSetDef.CacheProperties.ChangesCacheStoragePath = folder;
+			TableView compositeView = new TableView(dataSetDef, composite);
+			compositeView.Name = "OrdersCustomers";
+			compositeView.FillSort = "OrderID";
+			compositeView.DataAccessMode = DataAccessModeEnum.Normal;
+			foreach (TableField field in composite.Fields)
+			{
+				TableViewField viewField = new TableViewField(compositeView);
+				viewField.Name = field.Name;
+				viewField.TableField = field;
+			}
+			new C1DataSet(schema, "Orders").Fill();
+
+			File.Delete(database);
+			C1DataSet dataSet = new C1DataSet(schema, "Orders");
+			dataSet.Fill();
+			C1DataTable rows = dataSet.GetTableView("OrdersCustomers");
+			Assert.Equal(3, rows.Rows.Count);
+			Assert.Equal(10249, rows.Rows[1]["OrderID"]);
+			Assert.Equal("Alfreds Futterkiste", rows.Rows[1]["CompanyName"]);
+			Assert.Equal("Eugene", rows.Rows[2]["City"]);
+		}
 	}
 }
