@@ -163,10 +163,7 @@ namespace App.Data
 			{
 				page.ReleaseDataSets();
 			}
-			if (!backward)
-				m_atEnd = page.AtEnd;
-			else if (!add)
-				m_atEnd = false;
+			m_atEnd = !backward && page.AtEnd;
 			m_table.RaiseListChanged(ListChangedType.Reset, -1, ChangeSource.None, null, null, null, null);
 			return page;
 		}
