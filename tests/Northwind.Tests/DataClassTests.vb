@@ -130,4 +130,28 @@ Public Class DataClassTests
         Assert.Equal(31L, CLng(Scalar("SELECT UnitsInStock FROM Products WHERE ProductID = ?", 1)))
         Assert.Equal(8L, CLng(Scalar("SELECT UnitsOnOrder FROM Products WHERE ProductID = ?", 1)))
     End Sub
+
+    <Fact>
+    Public Sub NewOrderGetsTheCustomersShippingFieldsWhereEmpty()
+        Dim Orders As C1DataTable = Ds.GetTableView("CustOrdersDetails")
+        Dim Row As C1DataRow = Orders.AddNew()
+        Row("CustomerID") = "BONAP"
+        Row("ShipName") = "Own name"
+        Row("OrderID") = 11000
+        Row.EndEdit()
+        Assert.Equal("Own name", Row("ShipName"))
+        Assert.Equal("12, rue des Bouchers", Row("ShipAddress"))
+        Assert.Equal("Marseille", Row("ShipCity"))
+        Assert.Equal("Provence", Row("ShipRegion"))
+        Assert.Equal("13008", Row("ShipPostalCode"))
+        Assert.Equal("France", Row("ShipCountry"))
+
+        ' A customer without a region leaves the ship region empty.
+        Row = Orders.AddNew()
+        Row("CustomerID") = "ALFKI"
+        Row("OrderID") = 11001
+        Row.EndEdit()
+        Assert.Equal("Berlin", Row("ShipCity"))
+        Assert.True(Row.IsNull("ShipRegion"))
+    End Sub
 End Class
