@@ -632,7 +632,11 @@ namespace App.Data
 			// equal to the storage index.
 			row.StorageIndex = items.Count;
 			row.SecondaryIndex = row.StorageIndex;
-			return WrapRow(row);
+			App.Data.DataItem item = WrapRow(row);
+			// A row taken in as it stands gets its calculated values as part of it.
+			if (accept)
+				FieldCalculator.For(this).Fetched(item);
+			return item;
 		}
 
 		internal App.Data.DataItem AddNewItem()
