@@ -115,7 +115,7 @@ namespace App.Data
 		public object SyncRoot { get { return list.SyncRoot; } }
 		public IEnumerator GetEnumerator() { return list.GetEnumerator(); }
 
-		public object AddNew() { return rowset.AddNewItem(); }
+		public object AddNew() { return rowset.CreateNewItem(); }
 		public bool AllowEdit { get { return !rowset.ReadOnly; } }
 		public bool AllowNew { get { return rowset.AllowAddNew; } }
 		public bool AllowRemove { get { return rowset.AllowDelete; } }

@@ -148,6 +148,7 @@ namespace AppData.Tests
 			protected internal override void OnPostFieldChanged(int fieldNo, object val, object oldVal) => Calls.Add("PostFieldChanged " + oldVal + ">" + val);
 			protected internal override void OnPreEndEdit(bool modified) => Calls.Add("PreEndEdit " + modified);
 			protected internal override void OnPostEndEdit(bool modified) => Calls.Add("PostEndEdit " + modified);
+			protected internal override void OnPostAddNew(DataItem parentRow) => Calls.Add("PostAddNew");
 			protected internal override void OnPreDelete() => Calls.Add("PreDelete");
 			protected internal override void OnPostDelete(object[] values) => Calls.Add("PostDelete " + values[1]);
 		}
@@ -167,6 +168,19 @@ namespace AppData.Tests
 			Assert.Equal(new string[] { "PreBeginEdit", "PostBeginEdit", "PreFirstChange", "PostFirstChange",
 				"PreFieldChanged 1 Beer", "PostFieldChanged Chang>Beer", "PreEndEdit True", "PostEndEdit True",
 				"PreDelete", "PostDelete Beer" }, prototype.Calls);
+		}
+
+		[Fact]
+		public void RowAddedThroughTheBoundListIsToldItWasAdded()
+		{
+			RecordingRow prototype = new RecordingRow();
+			products.RowPrototype = prototype;
+			C1DataTable table = Fill().GetTable("Products");
+
+			DataItem item = (DataItem)((System.ComponentModel.IBindingList)table.GetList()).AddNew();
+
+			Assert.Equal(new string[] { "PostAddNew" }, prototype.Calls);
+			Assert.Same(item, table.Rows[6].DataItem);
 		}
 
 		[Fact]
