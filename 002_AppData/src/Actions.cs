@@ -238,6 +238,7 @@ namespace App.Data
 				return;
 			rowset.RefreshView();
 			item = rowset.AddNewItem();
+			RecordUndo(item, -1, null);
 			item.NotifyAddNew();
 		}
 

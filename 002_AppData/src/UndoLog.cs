@@ -8,7 +8,8 @@ namespace App.Data
 {
 	/// <summary>
 	/// The undo entries of the changes made in a batch of a rowset session: for each value a
-	/// change replaced, the item, the field and the value it had.
+	/// change replaced, the item, the field and the value it had; for each row added, the item
+	/// with the field -1.
 	/// </summary>
 	internal class UndoLog
 	{
@@ -32,7 +33,7 @@ namespace App.Data
 			get { return entries; }
 		}
 
-		/// <summary>Records the value the field of the item had before a change.</summary>
+		/// <summary>Records the value the field of the item had before a change (field -1: the item was added).</summary>
 		internal void Add(DataItem item, int field, object value)
 		{
 			Entry entry = new Entry();
@@ -116,14 +117,28 @@ namespace App.Data
 			return items;
 		}
 
-		/// <summary>Gives every field back its value, latest change first.</summary>
+		/// <summary>Gives every field back its value and takes added rows away, latest change first.</summary>
 		private void Undo()
 		{
 			ArrayList items = Items();
+			ArrayList added = new ArrayList();
+			foreach (UndoLog.Entry entry in entries)
+			{
+				if (entry.Field == -1)
+					added.Add(entry.Item);
+			}
 			for (int i = entries.Count - 1; i >= 0; i--)
 			{
 				UndoLog.Entry entry = (UndoLog.Entry)entries[i];
-				if (items.IndexOf(entry.Item) != -1 && entry.Item.EditState != DataRowStateEnum.Deleted)
+				if (items.IndexOf(entry.Item) == -1 || entry.Item.EditState == DataRowStateEnum.Deleted)
+					continue;
+				// An added row goes with its values.
+				if (entry.Field == -1)
+				{
+					entry.Item.RejectChanges();
+					items.Remove(entry.Item);
+				}
+				else if (added.IndexOf(entry.Item) == -1)
 					entry.Item.Rowset.Columns[entry.Field].SetValue(entry.Item, entry.Value);
 			}
 			foreach (DataItem item in items)

@@ -433,8 +433,13 @@ namespace AppData.Tests
 			session.IsBatching = true;
 			table.Rows[0]["UnitPrice"] = 30f;
 			table.Rows[0]["ProductName"] = "Tea";
+			C1DataRow added = table.AddNew();
+			added["ProductID"] = 100;
+			added["ProductName"] = "Kvas";
 			table.Rows[1]["UnitPrice"] = -1f;
 			session.IsBatching = false;
+			Assert.Equal(6, table.Rows.Count);
+			Assert.Null(table.Rows.Find(100));
 			Assert.Equal(20f, table.Rows[0]["UnitPrice"]);
 			Assert.Equal("Chai", table.Rows[0]["ProductName"]);
 			Assert.Equal(21f, table.Rows[1]["UnitPrice"]);
