@@ -33,7 +33,7 @@ namespace App.Data
 			constraints.Add(constraint);
 		}
 
-		/// <summary>Compiles the constraints' expressions against the rowset's columns.</summary>
+		/// <summary>Makes the evaluators of the constraints' expressions and conditions over the rowset's columns.</summary>
 		internal void Prepare()
 		{
 			expressions = new AggregateEvaluator[constraints.Count];

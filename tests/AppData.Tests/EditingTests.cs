@@ -282,6 +282,15 @@ namespace AppData.Tests
 		}
 
 		[Fact]
+		public void ConstraintOverAnUnknownFieldIsASchemaError()
+		{
+			AddConstraint(products.ConstraintsRecordLevel, "Weight > 0", "No weight");
+
+			SchemaException error = Assert.Throws<SchemaException>(() => Fill().GetTable("Products"));
+			Assert.Equal("Products", error.ObjectName);
+		}
+
+		[Fact]
 		public void BrokenFieldConstraintRefusesTheValue()
 		{
 			AddConstraint(products.ConstraintsFieldLevel, "UnitsInStock >= 0", "Stock must not be negative");
