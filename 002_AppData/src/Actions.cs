@@ -59,6 +59,8 @@ namespace App.Data
 			else if (phase == ActionPhase.Perform)
 			{
 				target.CancelPendingEdit(item.Rowset, item, null);
+				// The values a record level constraint refused are gone, and its error with them.
+				ConstraintChecker.ClearRecordError(rowset, target);
 				target.OnPostCancelEdit();
 			}
 		}

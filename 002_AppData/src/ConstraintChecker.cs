@@ -118,7 +118,13 @@ namespace App.Data
 				item.RowError = ErrorText(broken);
 				throw new InvalidDataOperationException(ErrorText(broken), rowset.DataTable, null, item.UserRow);
 			}
-			if (checker.IsConstraintError(item.StorageRow.RowError))
+			ClearRecordError(rowset, item);
+		}
+
+		/// <summary>Clears the row's error text where a record level constraint left it.</summary>
+		internal static void ClearRecordError(Rowset rowset, DataItem item)
+		{
+			if (rowset.RecordConstraints != null && rowset.RecordConstraints.IsConstraintError(item.StorageRow.RowError))
 				item.RowError = "";
 		}
 

@@ -279,6 +279,13 @@ namespace AppData.Tests
 			Assert.Equal("", row.RowError);
 			Assert.Equal(2f, row["UnitPrice"]);
 			Assert.Empty(table.GetErrors());
+
+			// Cancelling the refused values takes their error away too.
+			row["UnitPrice"] = -3f;
+			row.EndEdit();
+			row.CancelEdit();
+			Assert.Equal("", row.RowError);
+			Assert.Equal(2f, row["UnitPrice"]);
 		}
 
 		[Fact]
