@@ -140,6 +140,8 @@ namespace App.Data
 	internal class SetValueAction : FieldChangeEvent
 	{
 		private object value;
+		// The value each item reached had before the change: read before any rowset takes the new one.
+		private System.Collections.Hashtable oldValues = new System.Collections.Hashtable();
 
 		internal SetValueAction(DataItem item, int index, object value, ActionPhase phase) : base(item, index, phase)
 		{
@@ -155,13 +157,14 @@ namespace App.Data
 			{
 				if (target == item)
 					((IC1EditableObject)target).RequestModification();
+				oldValues[target] = target.GetFieldValue(field, false, DataRowVersionEnum.Default, true);
 				target.OnPreFieldChanged(field, ref value);
 			}
 			else if (phase == ActionPhase.Check)
 				ConstraintChecker.CheckField(rowset, target, field, value);
 			else if (phase == ActionPhase.Perform)
 			{
-				object oldValue = target.GetFieldValue(field, false, DataRowVersionEnum.Default, true);
+				object oldValue = oldValues.ContainsKey(target) ? oldValues[target] : target.GetFieldValue(field, false, DataRowVersionEnum.Default, true);
 				// A linked column shows the value of the rowset the change reaches through its link.
 				if (!(column is ChildRelationInfo))
 				{

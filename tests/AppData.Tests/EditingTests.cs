@@ -351,6 +351,22 @@ namespace AppData.Tests
 		}
 
 		[Fact]
+		public void CalculationThatFiresEventsTellsTheRowOfItsChange()
+		{
+			TableView products = schema.DataSetDefs["Shop"].TableViews["Products"];
+			products.Fields["StockValue"].CalculationFireEvent = true;
+			RecordingRow prototype = new RecordingRow();
+			products.RowPrototype = prototype;
+			C1DataRow row = Fill().GetTableView("Products").Rows[0];
+			prototype.Calls.Clear();
+
+			row["UnitsInStock"] = (short)10;
+
+			Assert.Equal(new string[] { "PreFieldChanged 3 10", "PreFieldChanged 5 180", "PostFieldChanged 702>180", "PostFieldChanged 39>10" },
+				prototype.Calls.FindAll(call => call.StartsWith("P") && call.Contains("FieldChanged")));
+		}
+
+		[Fact]
 		public void ComputeSumsAFieldOverTheTable()
 		{
 			C1DataTable orders = Fill().GetTable("Orders");
