@@ -109,6 +109,13 @@ namespace App.Data
 		/// </summary>
 		internal static void CheckRecord(Rowset rowset, DataItem item)
 		{
+			// The rows the item stands on (a view row's table row) are checked first.
+			foreach (ChildRelation link in rowset.ChildLinks)
+			{
+				DataItem source = link.FindSlaveItem(item.RowIndex);
+				if (source != null)
+					CheckRecord(link.ChildRowset, source);
+			}
 			ConstraintChecker checker = rowset.RecordConstraints;
 			if (checker == null)
 				return;
@@ -129,23 +136,40 @@ namespace App.Data
 		}
 
 		/// <summary>
-		/// Checks the value about to be set in a field against the field level constraints of the
-		/// rowset and the field's own: a broken one becomes the field's error text and throws.
+		/// Checks the value about to be set in a field against the field level constraints: a
+		/// broken one becomes the field's error text and throws.
 		/// </summary>
 		internal static void CheckField(Rowset rowset, DataItem item, int fieldNo, object value)
 		{
+			ConstraintInfo broken = BrokenField(rowset, item, fieldNo, value);
+			if (broken == null)
+				return;
+			item.SetFieldErrorText(fieldNo, ErrorText(broken));
+			throw new InvalidDataOperationException(ErrorText(broken), rowset.DataTable, rowset.Columns[fieldNo].Field, item.UserRow);
+		}
+
+		/// <summary>
+		/// The first field level constraint the value breaks: the rowset's, the field's own, then
+		/// those of the rowset whose field a linked field shows; null for none.
+		/// </summary>
+		private static ConstraintInfo BrokenField(Rowset rowset, DataItem item, int fieldNo, object value)
+		{
 			// The rowset has its checkers only while the data set enables constraints.
 			if (rowset.FieldConstraints == null)
-				return;
+				return null;
 			FieldDefinition column = rowset.Columns[fieldNo];
 			ConstraintInfo broken = rowset.FieldConstraints.Check(item, fieldNo, value);
 			ConstraintChecker own = FieldCalculator.For(rowset).FieldChecker(column);
 			if (broken == null && own != null)
 				broken = own.Check(item, fieldNo, value);
-			if (broken == null)
-				return;
-			item.SetFieldErrorText(fieldNo, ErrorText(broken));
-			throw new InvalidDataOperationException(ErrorText(broken), rowset.DataTable, column.Field, item.UserRow);
+			ChildRelationInfo linked = column as ChildRelationInfo;
+			if (broken == null && linked != null)
+			{
+				DataItem source = linked.Link.FindSlaveItem(item.RowIndex);
+				if (source != null)
+					broken = BrokenField(linked.dvo, source, linked.SourceColumn.No, value);
+			}
+			return broken;
 		}
 	}
 

@@ -289,6 +289,21 @@ namespace AppData.Tests
 		}
 
 		[Fact]
+		public void TableConstraintsHoldForEditsThroughAView()
+		{
+			AddConstraint(products.ConstraintsRecordLevel, "UnitPrice >= 0", "Price must not be negative");
+			AddConstraint(products.Fields["ProductName"].Constraints, "Len(ProductName) > 2", "Name too short");
+			C1DataRow row = Fill().GetTableView("Products").Rows[0];
+
+			Assert.Throws<InvalidDataOperationException>(() => row["ProductName"] = "X");
+			Assert.Equal("Name too short", row.GetFieldError("ProductName"));
+			row["UnitPrice"] = -1f;
+			row.EndEdit();
+			Assert.Equal("Price must not be negative", row.RowError);
+			Assert.Equal(DataRowStateEnum.Unchanged, row.RowState);
+		}
+
+		[Fact]
 		public void ConstraintOverAnUnknownFieldIsASchemaError()
 		{
 			AddConstraint(products.ConstraintsRecordLevel, "Weight > 0", "No weight");
