@@ -53,7 +53,7 @@ namespace C1.Win.C1Report
 			_layout.CopyFrom(source._layout);
 			_groups._list.Clear();
 			foreach (Group g in source._groups._list)
-				_groups._list.Add(new Group(this, g.Name, g.GroupBy));
+				_groups._list.Add(new Group(g.Name, g.GroupBy));
 			_sections._list.Clear();
 			foreach (Section s in source._sections._list)
 			{
@@ -63,12 +63,11 @@ namespace C1.Win.C1Report
 			}
 			_fields.Clear();
 			foreach (Field f in source._fields)
-				_fields.Add(f.Clone(this));
+				_fields.Add(f.Clone());
 		}
 	}
 
 	/// <summary>Page and column layout of a report.</summary>
-	[TypeConverter(typeof(ExpandableObjectConverter))]
 	public class Layout
 	{
 		double _width = 8640;
@@ -79,11 +78,11 @@ namespace C1.Win.C1Report
 		/// <summary>Width of the report (of one column), in twips.</summary>
 		public double Width { get { return _width; } set { _width = value; } }
 		/// <summary>Size of the page, in twips.</summary>
-		public Size PageSize { get { return _pageSize; } set { _pageSize = value; } }
-		public double MarginLeft { get { return _marginLeft; } set { _marginLeft = value; } }
-		public double MarginRight { get { return _marginRight; } set { _marginRight = value; } }
+		public Size PageSize { get { return _pageSize; } }
+		public double MarginLeft { get { return _marginLeft; } }
+		public double MarginRight { get { return _marginRight; } }
 		/// <summary>Number of columns the detail section is printed in.</summary>
-		public int Columns { get { return _columns; } set { _columns = value; } }
+		public int Columns { get { return _columns; } }
 
 		internal void CopyFrom(Layout l)
 		{
@@ -110,7 +109,7 @@ namespace C1.Win.C1Report
 			_name = name;
 		}
 
-		public string Name { get { return _name; } set { _name = value; } }
+		public string Name { get { return _name; } }
 		public SectionTypeEnum Type { get { return _type; } }
 		/// <summary>Height of the section, in twips.</summary>
 		public double Height { get { return _height; } set { _height = value; } }
@@ -139,19 +138,17 @@ namespace C1.Win.C1Report
 	/// <summary>A grouping level; it owns a header and a footer section.</summary>
 	public class Group
 	{
-		C1Report _report;
 		string _name, _groupBy;
 
-		internal Group(C1Report report, string name, string groupBy)
+		internal Group(string name, string groupBy)
 		{
-			_report = report;
 			_name = name;
 			_groupBy = groupBy;
 		}
 
-		public string Name { get { return _name; } set { _name = value; } }
+		public string Name { get { return _name; } }
 		/// <summary>The expression the records are grouped by.</summary>
-		public string GroupBy { get { return _groupBy; } set { _groupBy = value; } }
+		public string GroupBy { get { return _groupBy; } }
 	}
 
 	/// <summary>The report's groups, outermost first.</summary>
@@ -172,7 +169,7 @@ namespace C1.Win.C1Report
 		/// <summary>Adds a group and its header and footer sections (5 + 2i and 6 + 2i).</summary>
 		public Group Add(string name, string groupBy)
 		{
-			Group g = new Group(_report, name, groupBy);
+			Group g = new Group(name, groupBy);
 			int k = 5 + 2 * _list.Count;
 			_list.Add(g);
 			_report.Sections._list.Add(new Section(_report, (SectionTypeEnum)k, name + "_Header"));
@@ -184,15 +181,13 @@ namespace C1.Win.C1Report
 	/// <summary>A field placed on a section: text, font and position in twips.</summary>
 	public class Field
 	{
-		internal C1Report _report;
 		string _name, _text = string.Empty;
 		Font _font = new Font("Arial", 9);
 		double _left, _top, _width, _height;
 		SectionTypeEnum _section;
 
-		internal Field(C1Report report, SectionTypeEnum section)
+		internal Field(SectionTypeEnum section)
 		{
-			_report = report;
 			_section = section;
 		}
 
@@ -206,10 +201,9 @@ namespace C1.Win.C1Report
 		/// <summary>The section the field belongs to; setting it moves the field there.</summary>
 		public SectionTypeEnum Section { get { return _section; } set { _section = value; } }
 
-		internal Field Clone(C1Report report)
+		internal Field Clone()
 		{
 			Field f = (Field)MemberwiseClone();
-			f._report = report;
 			f._font = (Font)_font.Clone();
 			return f;
 		}
@@ -245,7 +239,7 @@ namespace C1.Win.C1Report
 		/// <summary>Adds a copy of a field, in the same section as the field.</summary>
 		public Field Add(Field template)
 		{
-			Field f = template.Clone(_report);
+			Field f = template.Clone();
 			_report._fields.Add(f);
 			return f;
 		}
@@ -254,7 +248,7 @@ namespace C1.Win.C1Report
 		/// report's collection).</summary>
 		public Field Add(string name, string text, double left, double top, double width, double height)
 		{
-			Field f = new Field(_report, _section != null ? _section.Type : SectionTypeEnum.Detail);
+			Field f = new Field(_section != null ? _section.Type : SectionTypeEnum.Detail);
 			f.Name = name;
 			f.Text = text;
 			f.Left = left;
