@@ -13,7 +13,7 @@ namespace C1.Win.C1ReportDesigner.Util
 		{
 		}
 
-		/// <summary>Releases the theme; reopened on the next drawing call.</summary>
+		/// <summary>Called when the theme changes and on dispose; no handle is held, so nothing is released.</summary>
 		internal void Close()
 		{
 		}
