@@ -1,6 +1,7 @@
 using System;
 using System.Drawing;
 using System.Windows.Forms;
+using C1.Util.Localization;
 
 namespace App.Data.Designer.Gui
 {
@@ -30,25 +31,20 @@ namespace App.Data.Designer.Gui
 			labelConnection.SetBounds(16, 16, 400, 20);
 			dbConnectionsComboBox.DropDownStyle = ComboBoxStyle.DropDownList;
 			dbConnectionsComboBox.SetBounds(16, 40, 300, 21);
-			labelObjects.Text = T("Database objects:");
+			labelObjects.Text = T.Translate("Database objects:");
 			labelObjects.SetBounds(16, 76, 400, 20);
 			checkBoxTables.CheckOnClick = true;
-			checkBoxTables.Items.AddRange(new object[] { T("Tables"), T("Views"), T("Aliases") });
+			checkBoxTables.Items.AddRange(new object[] { Consts.TablesGroupName, Consts.ViewsGroupName, Consts.AliasesGroupName });
 			checkBoxTables.SetBounds(16, 100, 300, 60);
-			checkBoxFields.Text = T("Add absent fields");
+			checkBoxFields.Text = Consts.AddAbsentFieldsCommand;
 			checkBoxFields.Checked = true;
 			checkBoxFields.SetBounds(16, 176, 300, 20);
-			checkBoxRelations.Text = T("Add absent relations");
+			checkBoxRelations.Text = T.Translate("Add absent relations");
 			checkBoxRelations.Checked = true;
 			checkBoxRelations.SetBounds(16, 200, 300, 20);
 
 			Controls.AddRange(new Control[] { labelConnection, dbConnectionsComboBox, labelObjects, checkBoxTables, checkBoxFields, checkBoxRelations });
 			Size = new Size(570, 333);
-		}
-
-		private static string T(string text)
-		{
-			return C1.Util.Localization.T.Translate(text);
 		}
 	}
 }

@@ -257,7 +257,7 @@ namespace App.Data.Designer.Gui
 			}
 			if (!valid)
 			{
-				MessageBox.Show(form, string.Format(CultureInfo.CurrentUICulture, C1.Util.Localization.T.Translate("The name '{0}' is not valid or is already used."), name),
+				MessageBox.Show(form, string.Format(CultureInfo.CurrentUICulture, Consts.RenameFailedMessage, Consts.GetObjectTypeName(obj), name),
 					Consts.DesignerTitle, MessageBoxButtons.OK, MessageBoxIcon.Warning);
 				nameProperty.SetValue(obj, oldValue, null);
 			}
