@@ -247,14 +247,8 @@ namespace App.Data.Designer.Gui
 		{
 			PropertyInfo nameProperty = obj.GetType().GetProperty("Name");
 			string name = (string)nameProperty.GetValue(obj, null);
-			bool valid = name != null && name.Length != 0;
-			foreach (object item in list)
-			{
-				if (!valid)
-					break;
-				if (item != obj && string.Compare((string)nameProperty.GetValue(item, null), name, true, CultureInfo.InvariantCulture) == 0)
-					valid = false;
-			}
+			// GetUniqueName gives the name back only when it is not empty and free in the list.
+			bool valid = Schema.GetUniqueName(list, name, name, obj) == name;
 			if (!valid)
 			{
 				MessageBox.Show(form, string.Format(CultureInfo.CurrentUICulture, Consts.RenameFailedMessage, Consts.GetObjectTypeName(obj), name),
