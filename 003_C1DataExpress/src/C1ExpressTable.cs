@@ -55,11 +55,9 @@ namespace C1.Data.Express
 					throw new Exception(ExpressStrings.EmptyTableNameMessage);
 				if (!NameRules.IsValidName(value))
 					throw new Exception(ExpressStrings.InvalidTableNameMessage);
-				foreach (C1ExpressTable table in expressConnection.ExpressTablesArray)
-				{
-					if (table != this && string.Compare(table.Name, value, true, System.Globalization.CultureInfo.InvariantCulture) == 0)
-						throw new Exception(ExpressStrings.TableNameNotUniqueMessage);
-				}
+				C1ExpressTable table = expressConnection.FindTable(value);
+				if (table != null && table != this)
+					throw new Exception(ExpressStrings.TableNameNotUniqueMessage);
 				tableView.Name = value;
 				foreach (C1ExpressRelation relation in expressConnection.Relations)
 					relation.RefreshSchemaRelName();
