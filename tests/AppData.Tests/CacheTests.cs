@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.IO;
 using App.Data;
 using App.Data.SchemaObjects;
-using Mono.Data.Sqlite;
 using Xunit;
 
 namespace AppData.Tests
@@ -26,41 +25,13 @@ namespace AppData.Tests
 		{
 			Directory.CreateDirectory(folder);
 			database = Path.Combine(folder, "nwind.db");
-			string script = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "data", "nwind.sql");
-			using (SqliteConnection connection = new SqliteConnection("Data Source=" + database))
-			{
-				connection.Open();
-				SqliteCommand command = connection.CreateCommand();
-				command.CommandText = File.ReadAllText(script);
-				command.ExecuteNonQuery();
-			}
-
-			Connection dbConnection = new Connection(schema);
-			dbConnection.Name = "Northwind";
-			dbConnection.ConnectionType = ConnectionType.Custom;
-			dbConnection.ConnectionString = "Data Source=" + database;
-			dbConnection.CustomProviderInfo.AssemblyName = typeof(SqliteConnection).Assembly.FullName;
-			dbConnection.CustomProviderInfo.ConnectionTypeName = typeof(SqliteConnection).FullName;
-			schema.Connections.Add(dbConnection);
-
-			DbTable customers = new DbTable(schema);
-			customers.Name = customers.DbTableName = "Customers";
-			customers.Connection = dbConnection;
+			Northwind.CreateDatabase(database);
+			Northwind.AddConnection(schema, database);
+			DbTable customers = Northwind.AddTable(schema, "Customers", "CustomerID String", "CompanyName String", "City String");
 			DataSetDef dataSet = new DataSetDef(schema);
 			dataSet.Name = "Customers";
-			view = new TableView(dataSet, customers);
-			view.Name = "Customers";
+			view = Northwind.AddView(new TableView(dataSet, customers));
 			view.FillSort = "CompanyName";
-			foreach (string name in new[] { "CustomerID", "CompanyName", "City" })
-			{
-				DbTableField field = new DbTableField(customers);
-				field.Name = field.DbFieldName = name;
-				field.DataType = "String";
-				field.PrimaryKey = name == "CustomerID";
-				TableViewField viewField = new TableViewField(view);
-				viewField.Name = name;
-				viewField.TableField = field;
-			}
 		}
 
 		public void Dispose()

@@ -2,7 +2,6 @@ using System;
 using System.IO;
 using App.Data;
 using App.Data.SchemaObjects;
-using Mono.Data.Sqlite;
 using Xunit;
 
 namespace AppData.Tests
@@ -20,56 +19,25 @@ namespace AppData.Tests
 
 		public CompositeTests()
 		{
-			string script = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "data", "nwind.sql");
-			using (SqliteConnection connection = new SqliteConnection("Data Source=" + database))
-			{
-				connection.Open();
-				SqliteCommand command = connection.CreateCommand();
-				command.CommandText = File.ReadAllText(script)
-					+ "INSERT INTO Orders (OrderID, CustomerID, OrderDate) VALUES (10251, NULL, '1996-07-09 00:00:00');";
-				command.ExecuteNonQuery();
-			}
+			Northwind.CreateDatabase(database, "INSERT INTO Orders (OrderID, CustomerID, OrderDate) VALUES (10251, NULL, '1996-07-09 00:00:00');");
+			Northwind.AddConnection(schema, database);
 
-			Connection northwind = new Connection(schema);
-			northwind.Name = "Northwind";
-			northwind.ConnectionType = ConnectionType.Custom;
-			northwind.ConnectionString = "Data Source=" + database;
-			northwind.CustomProviderInfo.AssemblyName = typeof(SqliteConnection).Assembly.FullName;
-			northwind.CustomProviderInfo.ConnectionTypeName = typeof(SqliteConnection).FullName;
-			schema.Connections.Add(northwind);
-
-			DbTable customers = AddTable("Customers", "CustomerID String", "CompanyName String", "City String");
-			DbTable orders = AddTable("Orders", "OrderID Int32", "CustomerID String", "OrderDate DateTime");
-			DbTable details = AddTable("Order Details", "OrderID Int32", "ProductID Int32", "Quantity Int16");
+			DbTable customers = Northwind.AddTable(schema, "Customers", "CustomerID String", "CompanyName String", "City String");
+			DbTable orders = Northwind.AddTable(schema, "Orders", "OrderID Int32", "CustomerID String", "OrderDate DateTime");
+			DbTable details = Northwind.AddTable(schema, "Order Details", "OrderID Int32", "ProductID Int32", "Quantity Int16");
 			details.Fields["ProductID"].PrimaryKey = true;
-			SimpleRelation customerOrders = AddRelation(customers, orders, "CustomerID");
-			SimpleRelation orderDetails = AddRelation(orders, details, "OrderID");
+			SimpleRelation customerOrders = Northwind.AddRelation(customers, orders, "CustomerID");
+			SimpleRelation orderDetails = Northwind.AddRelation(orders, details, "OrderID");
 
-			CompositeTable composite = new CompositeTable(schema);
-			composite.Name = "OrdersCustomers";
-			TableView ordersPart = AddView(new CompositeDefView(composite.CompositeTableDef, orders));
-			TableView customersPart = AddView(new CompositeDefView(composite.CompositeTableDef, customers));
-			lookup = new CompositeDefRelation(composite.CompositeTableDef, customerOrders);
-			lookup.Parent = ordersPart;
-			lookup.Child = customersPart;
-			foreach (TableView part in new TableView[] { ordersPart, customersPart })
-			{
-				foreach (TableViewField partField in part.Fields)
-				{
-					if (part == customersPart && partField.Name == "CustomerID")
-						continue;
-					CompositeTableField field = new CompositeTableField(composite);
-					field.Name = partField.Name;
-					field.DataType = partField.TableField.DataType;
-					field.TableViewField = partField;
-				}
-			}
+			CompositeTable composite = Northwind.AddOrdersCustomers(schema, customerOrders);
+			lookup = (CompositeDefRelation)composite.CompositeTableDef.ViewRelations[0];
+			TableView ordersPart = lookup.Parent;
 
 			DataSetDef dataSet = new DataSetDef(schema);
 			dataSet.Name = "Composite";
-			TableView compositeView = AddView(new TableView(dataSet, composite));
+			TableView compositeView = Northwind.AddView(new TableView(dataSet, composite));
 			compositeView.FillSort = "OrderID";
-			TableView detailsView = AddView(new TableView(dataSet, details));
+			TableView detailsView = Northwind.AddView(new TableView(dataSet, details));
 			CompositeRelation compositeDetails = new CompositeRelation(orderDetails, composite, details);
 			compositeDetails.Name = "OrdersCustomers_Details";
 			compositeDetails.ParentTableView = ordersPart;
@@ -82,55 +50,13 @@ namespace AppData.Tests
 			customersComposite.ChildTableView = ordersPart;
 			relation = new ViewRelation(dataSet, customersComposite);
 			relation.Name = "CustomerOrders";
-			relation.Parent = AddView(new TableView(dataSet, customers));
+			relation.Parent = Northwind.AddView(new TableView(dataSet, customers));
 			relation.Child = compositeView;
 		}
 
 		public void Dispose()
 		{
 			File.Delete(database);
-		}
-
-		/// <summary>A table over the database table of that name; fields "Name Type", the first the key.</summary>
-		DbTable AddTable(string name, params string[] fields)
-		{
-			DbTable table = new DbTable(schema);
-			table.Name = name;
-			table.DbTableName = name;
-			table.Connection = schema.Connections[0];
-			foreach (string text in fields)
-			{
-				string[] parts = text.Split(' ');
-				DbTableField field = new DbTableField(table);
-				field.Name = parts[0];
-				field.DbFieldName = parts[0];
-				field.DataType = parts[1];
-				field.PrimaryKey = table.Fields.Count == 1;
-			}
-			return table;
-		}
-
-		static SimpleRelation AddRelation(DbTable parent, DbTable child, string field)
-		{
-			SimpleRelation relation = new SimpleRelation(parent, child);
-			relation.Name = parent.Name + "_" + child.Name;
-			JoinCondition join = new JoinCondition(relation.Joins);
-			join.ParentField = parent.Fields[field];
-			join.ChildField = child.Fields[field];
-			return relation;
-		}
-
-		/// <summary>The view, named after its table, with a field for each of the table's fields.</summary>
-		static TableView AddView(TableView view)
-		{
-			view.Name = view.Table.Name.Replace(" ", "");
-			foreach (TableField field in view.Table.Fields)
-			{
-				TableViewField viewField = new TableViewField(view);
-				viewField.Name = field.Name;
-				viewField.TableField = field;
-			}
-			return view;
 		}
 
 		C1DataSet Fill()

@@ -19,15 +19,8 @@ namespace AppData.Tests
 
 		public DataSetFillTests()
 		{
-			string script = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "data", "nwind.sql");
-			using (SqliteConnection connection = new SqliteConnection("Data Source=" + database))
-			{
-				connection.Open();
-				SqliteCommand command = connection.CreateCommand();
-				command.CommandText = File.ReadAllText(script);
-				command.ExecuteNonQuery();
-			}
-			schema = MakeSchema("Data Source=" + database);
+			Northwind.CreateDatabase(database);
+			schema = MakeSchema(database);
 		}
 
 		public void Dispose()
@@ -39,30 +32,24 @@ namespace AppData.Tests
 		/// Customers, Orders and Order Details with their relations, and the data set CustOrders
 		/// with a view of each (Customers sorted by company name) and the view relations.
 		/// </summary>
-		static Schema MakeSchema(string connectionString)
+		static Schema MakeSchema(string database)
 		{
 			Schema schema = new Schema();
-			Connection connection = new Connection(schema);
-			connection.Name = "Northwind";
-			connection.ConnectionType = ConnectionType.Custom;
-			connection.ConnectionString = connectionString;
-			connection.CustomProviderInfo.AssemblyName = typeof(SqliteConnection).Assembly.FullName;
-			connection.CustomProviderInfo.ConnectionTypeName = typeof(SqliteConnection).FullName;
-			schema.Connections.Add(connection);
+			Northwind.AddConnection(schema, database);
 
-			DbTable customers = AddTable(schema, "Customers", "CustomerID String", "CompanyName String", "City String", "Region String");
-			DbTable orders = AddTable(schema, "Orders", "OrderID Int32", "CustomerID String", "OrderDate DateTime", "Freight Single");
-			DbTable details = AddTable(schema, "Order Details", "OrderID Int32", "ProductID Int32", "Quantity Int16");
+			DbTable customers = Northwind.AddTable(schema, "Customers", "CustomerID String", "CompanyName String", "City String", "Region String");
+			DbTable orders = Northwind.AddTable(schema, "Orders", "OrderID Int32", "CustomerID String", "OrderDate DateTime", "Freight Single");
+			DbTable details = Northwind.AddTable(schema, "Order Details", "OrderID Int32", "ProductID Int32", "Quantity Int16");
 			details.Fields["ProductID"].PrimaryKey = true;
-			SimpleRelation customerOrders = AddRelation(customers, orders, "CustomerID");
-			SimpleRelation orderDetails = AddRelation(orders, details, "OrderID");
+			SimpleRelation customerOrders = Northwind.AddRelation(customers, orders, "CustomerID");
+			SimpleRelation orderDetails = Northwind.AddRelation(orders, details, "OrderID");
 
 			DataSetDef dataSet = new DataSetDef(schema);
 			dataSet.Name = "CustOrders";
-			TableView customersView = AddView(dataSet, customers);
+			TableView customersView = Northwind.AddView(new TableView(dataSet, customers));
 			customersView.FillSort = "CompanyName";
-			TableView ordersView = AddView(dataSet, orders);
-			TableView detailsView = AddView(dataSet, details);
+			TableView ordersView = Northwind.AddView(new TableView(dataSet, orders));
+			TableView detailsView = Northwind.AddView(new TableView(dataSet, details));
 			ViewRelation relation = new ViewRelation(dataSet, customerOrders);
 			relation.Name = "CustomerOrders";
 			relation.Parent = customersView;
@@ -71,48 +58,6 @@ namespace AppData.Tests
 			relation.Parent = ordersView;
 			relation.Child = detailsView;
 			return schema;
-		}
-
-		/// <summary>A table of the connection over the database table of that name; fields "Name Type", the first the key.</summary>
-		static DbTable AddTable(Schema schema, string name, params string[] fields)
-		{
-			DbTable table = new DbTable(schema);
-			table.Name = name;
-			table.DbTableName = name;
-			table.Connection = schema.Connections[0];
-			foreach (string text in fields)
-			{
-				string[] parts = text.Split(' ');
-				DbTableField field = new DbTableField(table);
-				field.Name = parts[0];
-				field.DbFieldName = parts[0];
-				field.DataType = parts[1];
-				field.PrimaryKey = table.Fields.Count == 1;
-			}
-			return table;
-		}
-
-		static SimpleRelation AddRelation(DbTable parent, DbTable child, string field)
-		{
-			SimpleRelation relation = new SimpleRelation(parent, child);
-			relation.Name = parent.Name + "_" + child.Name;
-			JoinCondition join = new JoinCondition(relation.Joins);
-			join.ParentField = parent.Fields[field];
-			join.ChildField = child.Fields[field];
-			return relation;
-		}
-
-		static TableView AddView(DataSetDef dataSet, Table table)
-		{
-			TableView view = new TableView(dataSet, table);
-			view.Name = table.Name.Replace(" ", "");
-			foreach (TableField field in table.Fields)
-			{
-				TableViewField viewField = new TableViewField(view);
-				viewField.Name = field.Name;
-				viewField.TableField = field;
-			}
-			return view;
 		}
 
 		C1DataSet Fill()

@@ -3,7 +3,6 @@ using System.IO;
 using App.Data;
 using App.Data.InternalImpl;
 using App.Data.SchemaObjects;
-using Mono.Data.Sqlite;
 using Xunit;
 
 namespace AppData.Tests
@@ -20,36 +19,14 @@ namespace AppData.Tests
 
 		public EditingTests()
 		{
-			string script = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "data", "nwind.sql");
-			using (SqliteConnection connection = new SqliteConnection("Data Source=" + database))
-			{
-				connection.Open();
-				SqliteCommand command = connection.CreateCommand();
-				command.CommandText = File.ReadAllText(script);
-				command.ExecuteNonQuery();
-			}
-			Connection northwind = new Connection(schema);
-			northwind.Name = "Northwind";
-			northwind.ConnectionType = ConnectionType.Custom;
-			northwind.ConnectionString = "Data Source=" + database;
-			northwind.CustomProviderInfo.AssemblyName = typeof(SqliteConnection).Assembly.FullName;
-			northwind.CustomProviderInfo.ConnectionTypeName = typeof(SqliteConnection).FullName;
-			schema.Connections.Add(northwind);
-			products = AddTable("Products", "ProductID Int32", "ProductName String", "UnitPrice Single", "UnitsInStock Int16", "Discontinued Boolean");
-			AddTable("Orders", "OrderID Int32", "CustomerID String", "Freight Single");
+			Northwind.CreateDatabase(database);
+			Northwind.AddConnection(schema, database);
+			products = Northwind.AddTable(schema, "Products", "ProductID Int32", "ProductName String", "UnitPrice Single", "UnitsInStock Int16", "Discontinued Boolean");
+			Northwind.AddTable(schema, "Orders", "OrderID Int32", "CustomerID String", "Freight Single");
 			DataSetDef dataSet = new DataSetDef(schema);
 			dataSet.Name = "Shop";
 			foreach (Table table in schema.Tables)
-			{
-				TableView view = new TableView(dataSet, table);
-				view.Name = table.Name;
-				foreach (TableField field in table.Fields)
-				{
-					TableViewField viewField = new TableViewField(view);
-					viewField.Name = field.Name;
-					viewField.TableField = field;
-				}
-			}
+				Northwind.AddView(new TableView(dataSet, table));
 			TableViewField stockValue = new TableViewField(dataSet.TableViews["Products"]);
 			stockValue.Name = "StockValue";
 			stockValue.DataType = "Double";
@@ -59,25 +36,6 @@ namespace AppData.Tests
 		public void Dispose()
 		{
 			File.Delete(database);
-		}
-
-		/// <summary>A table over the database table of that name; fields "Name Type", the first the key.</summary>
-		DbTable AddTable(string name, params string[] fields)
-		{
-			DbTable table = new DbTable(schema);
-			table.Name = name;
-			table.DbTableName = name;
-			table.Connection = schema.Connections[0];
-			foreach (string text in fields)
-			{
-				string[] parts = text.Split(' ');
-				DbTableField field = new DbTableField(table);
-				field.Name = parts[0];
-				field.DbFieldName = parts[0];
-				field.DataType = parts[1];
-				field.PrimaryKey = table.Fields.Count == 1;
-			}
-			return table;
 		}
 
 		C1DataSet Fill()

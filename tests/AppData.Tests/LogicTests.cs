@@ -4,7 +4,6 @@ using System.IO;
 using System.Resources;
 using App.Data;
 using App.Data.SchemaObjects;
-using Mono.Data.Sqlite;
 using Xunit;
 
 namespace AppData.Tests
@@ -26,14 +25,7 @@ namespace AppData.Tests
 		{
 			Directory.CreateDirectory(folder);
 			string database = Path.Combine(folder, "nwind.db");
-			string script = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "data", "nwind.sql");
-			using (SqliteConnection connection = new SqliteConnection("Data Source=" + database))
-			{
-				connection.Open();
-				SqliteCommand command = connection.CreateCommand();
-				command.CommandText = File.ReadAllText(script);
-				command.ExecuteNonQuery();
-			}
+			Northwind.CreateDatabase(database);
 			using (ResourceWriter writer = new ResourceWriter(Path.Combine(folder, "Shop.resources")))
 				writer.AddResource("SchemaDef1.SerializedSchemaXML", MakeSchemaXml(database));
 
@@ -58,49 +50,16 @@ namespace AppData.Tests
 		static string MakeSchemaXml(string database)
 		{
 			Schema schema = new Schema();
-			Connection northwind = new Connection(schema);
-			northwind.Name = "Northwind";
-			northwind.ConnectionType = ConnectionType.Custom;
-			northwind.ConnectionString = "Data Source=" + database;
-			northwind.CustomProviderInfo.AssemblyName = typeof(SqliteConnection).Assembly.FullName;
-			northwind.CustomProviderInfo.ConnectionTypeName = typeof(SqliteConnection).FullName;
-			schema.Connections.Add(northwind);
-			AddTable(schema, "Customers", "CustomerID String", "CompanyName String", "City String");
-			AddTable(schema, "Products", "ProductID Int32", "ProductName String", "UnitsInStock Int16");
+			Northwind.AddConnection(schema, database);
+			Northwind.AddTable(schema, "Customers", "CustomerID String", "CompanyName String", "City String");
+			Northwind.AddTable(schema, "Products", "ProductID Int32", "ProductName String", "UnitsInStock Int16");
 			DataSetDef dataSet = new DataSetDef(schema);
 			dataSet.Name = "Shop";
 			foreach (Table table in schema.Tables)
-			{
-				TableView view = new TableView(dataSet, table);
-				view.Name = table.Name;
-				foreach (TableField field in table.Fields)
-				{
-					TableViewField viewField = new TableViewField(view);
-					viewField.Name = field.Name;
-					viewField.TableField = field;
-				}
-			}
+				Northwind.AddView(new TableView(dataSet, table));
 			MemoryStream stream = new MemoryStream();
 			schema.Save(stream);
 			return System.Text.Encoding.UTF8.GetString(stream.ToArray());
-		}
-
-		/// <summary>A table over the database table of that name; fields "Name Type", the first the key.</summary>
-		static void AddTable(Schema schema, string name, params string[] fields)
-		{
-			DbTable table = new DbTable(schema);
-			table.Name = name;
-			table.DbTableName = name;
-			table.Connection = schema.Connections[0];
-			foreach (string text in fields)
-			{
-				string[] parts = text.Split(' ');
-				DbTableField field = new DbTableField(table);
-				field.Name = parts[0];
-				field.DbFieldName = parts[0];
-				field.DataType = parts[1];
-				field.PrimaryKey = table.Fields.Count == 1;
-			}
 		}
 
 		C1DataSet Fill()

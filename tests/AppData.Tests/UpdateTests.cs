@@ -23,107 +23,34 @@ namespace AppData.Tests
 
 		public UpdateTests()
 		{
-			string script = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "data", "nwind.sql");
-			Execute(File.ReadAllText(script)
-				+ "CREATE TABLE Batches (BatchID INTEGER PRIMARY KEY AUTOINCREMENT, Name NVARCHAR(20));"
+			Northwind.CreateDatabase(database,
+				"CREATE TABLE Batches (BatchID INTEGER PRIMARY KEY AUTOINCREMENT, Name NVARCHAR(20));"
 				+ "CREATE TABLE Items (ItemID INT NOT NULL PRIMARY KEY, BatchID INT, Label NVARCHAR(20));");
-			Connection connection = new Connection(schema);
-			connection.Name = "Northwind";
-			connection.ConnectionType = ConnectionType.Custom;
-			connection.ConnectionString = "Data Source=" + database;
-			connection.CustomProviderInfo.AssemblyName = typeof(SqliteConnection).Assembly.FullName;
-			connection.CustomProviderInfo.ConnectionTypeName = typeof(SqliteConnection).FullName;
+			Connection connection = Northwind.AddConnection(schema, database);
 			connection.SqlDialectInfo.IdentityColumnLastValueSelect = "SELECT last_insert_rowid()";
-			schema.Connections.Add(connection);
-			customers = AddTable("Customers", "CustomerID String", "CompanyName String", "City String");
-			AddTable("Products", "ProductID Int32", "ProductName String", "UnitPrice Single");
-			DbTable batches = AddTable("Batches", "BatchID Int32", "Name String");
+			customers = Northwind.AddTable(schema, "Customers", "CustomerID String", "CompanyName String", "City String");
+			Northwind.AddTable(schema, "Products", "ProductID Int32", "ProductName String", "UnitPrice Single");
+			DbTable batches = Northwind.AddTable(schema, "Batches", "BatchID Int32", "Name String");
 			batches.Fields["BatchID"].AutoIncrement = AutoIncrementEnum.ClientAndServer;
-			DbTable items = AddTable("Items", "ItemID Int32", "BatchID Int32", "Label String");
-			SimpleRelation relation = new SimpleRelation(batches, items);
-			relation.Name = "Batches_Items";
-			JoinCondition join = new JoinCondition(relation.Joins);
-			join.ParentField = batches.Fields["BatchID"];
-			join.ChildField = items.Fields["BatchID"];
-			DbTable orders = AddTable("Orders", "OrderID Int32", "CustomerID String", "Freight Single");
-			customerOrders = new SimpleRelation(customers, orders);
-			customerOrders.Name = "Customers_Orders";
-			join = new JoinCondition(customerOrders.Joins);
-			join.ParentField = customers.Fields["CustomerID"];
-			join.ChildField = orders.Fields["CustomerID"];
+			DbTable items = Northwind.AddTable(schema, "Items", "ItemID Int32", "BatchID Int32", "Label String");
+			Northwind.AddRelation(batches, items, "BatchID");
+			DbTable orders = Northwind.AddTable(schema, "Orders", "OrderID Int32", "CustomerID String", "Freight Single");
+			customerOrders = Northwind.AddRelation(customers, orders, "CustomerID");
 			DataSetDef dataSet = new DataSetDef(schema);
 			dataSet.Name = "Shop";
 			foreach (Table table in schema.Tables)
-			{
-				TableView view = new TableView(dataSet, table);
-				view.Name = table.Name;
-				foreach (TableField field in table.Fields)
-				{
-					TableViewField viewField = new TableViewField(view);
-					viewField.Name = field.Name;
-					viewField.TableField = field;
-				}
-			}
+				Northwind.AddView(new TableView(dataSet, table));
 
 			// The data set Composite: one view of orders with their customers looked up.
-			CompositeTable composite = new CompositeTable(schema);
-			composite.Name = "OrdersCustomers";
-			TableView ordersPart = AddView(new CompositeDefView(composite.CompositeTableDef, orders));
-			TableView customersPart = AddView(new CompositeDefView(composite.CompositeTableDef, customers));
-			CompositeDefRelation lookup = new CompositeDefRelation(composite.CompositeTableDef, customerOrders);
-			lookup.Parent = ordersPart;
-			lookup.Child = customersPart;
-			foreach (TableView part in new TableView[] { ordersPart, customersPart })
-			{
-				foreach (TableViewField partField in part.Fields)
-				{
-					if (part == customersPart && partField.Name == "CustomerID")
-						continue;
-					CompositeTableField field = new CompositeTableField(composite);
-					field.Name = partField.Name;
-					field.DataType = partField.TableField.DataType;
-					field.TableViewField = partField;
-				}
-			}
+			CompositeTable composite = Northwind.AddOrdersCustomers(schema, customerOrders);
 			DataSetDef compositeSet = new DataSetDef(schema);
 			compositeSet.Name = "Composite";
-			AddView(new TableView(compositeSet, composite));
-		}
-
-		/// <summary>The view, named after its table, with a field for each of the table's fields.</summary>
-		static TableView AddView(TableView view)
-		{
-			view.Name = view.Table.Name;
-			foreach (TableField field in view.Table.Fields)
-			{
-				TableViewField viewField = new TableViewField(view);
-				viewField.Name = field.Name;
-				viewField.TableField = field;
-			}
-			return view;
+			Northwind.AddView(new TableView(compositeSet, composite));
 		}
 
 		public void Dispose()
 		{
 			File.Delete(database);
-		}
-
-		DbTable AddTable(string name, params string[] fields)
-		{
-			DbTable table = new DbTable(schema);
-			table.Name = name;
-			table.DbTableName = name;
-			table.Connection = schema.Connections[0];
-			foreach (string text in fields)
-			{
-				string[] parts = text.Split(' ');
-				DbTableField field = new DbTableField(table);
-				field.Name = parts[0];
-				field.DbFieldName = parts[0];
-				field.DataType = parts[1];
-				field.PrimaryKey = table.Fields.Count == 1;
-			}
-			return table;
 		}
 
 		object Execute(string sql)
