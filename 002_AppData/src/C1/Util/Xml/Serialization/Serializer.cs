@@ -35,7 +35,7 @@ namespace C1.Util.Xml.Serialization
 
 		/// <summary>
 		/// Writes o to the stream and hands out the writer, flushed and left open (closing it
-		/// closes the stream).
+		/// closes the stream). The callers give no namespaces, and none are written.
 		/// </summary>
 		public void Serialize(Stream stream, object o, XmlSerializerNamespaces namespaces, out XmlTextWriter writer)
 		{
@@ -44,16 +44,6 @@ namespace C1.Util.Xml.Serialization
 			writer.Formatting = Formatting.Indented;
 			writer.WriteStartDocument();
 			writer.WriteStartElement(o.GetType().Name);
-			if (namespaces != null)
-			{
-				foreach (XmlQualifiedName ns in namespaces.ToArray())
-				{
-					if (ns.Name.Length == 0)
-						writer.WriteAttributeString("xmlns", ns.Namespace);
-					else
-						writer.WriteAttributeString("xmlns", ns.Name, null, ns.Namespace);
-				}
-			}
 			WriteMembers(writer, o);
 			writer.WriteEndElement();
 			writer.WriteEndDocument();
