@@ -122,7 +122,7 @@ namespace C1.Win.C1FlexGrid
                 }
                 rows.List[row].Data[column] = value;
                 Invalidate();
-                if (CellChanged != null) CellChanged(this, new RowColEventArgs(row, col));
+                if (CellChanged != null) CellChanged(this, new RowColEventArgs());
             }
         }
 
@@ -205,10 +205,9 @@ namespace C1.Win.C1FlexGrid
             Invalidate();
         }
 
-        /// <summary>Sorts the scrollable rows by the columns col1 to col2, keeping the order of equal rows.</summary>
+        /// <summary>Sorts the scrollable rows up by the columns col1 to col2, keeping the order of equal rows.</summary>
         public void Sort(SortFlags flags, int col1, int col2)
         {
-            int sign = (flags & SortFlags.Descending) != 0 ? -1 : 1;
             List<Row> list = rows.List;
             List<Column> keys = cols.List.GetRange(col1, col2 - col1 + 1);
             Comparison<Row> compare = (a, b) =>
@@ -216,7 +215,7 @@ namespace C1.Win.C1FlexGrid
                 foreach (Column k in keys)
                 {
                     int c = CompareValues(a.Data.ContainsKey(k) ? a.Data[k] : null, b.Data.ContainsKey(k) ? b.Data[k] : null);
-                    if (c != 0) return c * sign;
+                    if (c != 0) return c;
                 }
                 return 0;
             };
@@ -436,7 +435,7 @@ namespace C1.Win.C1FlexGrid
             cols.List.RemoveAt(from);
             cols.List.Insert(c, moved);
             Invalidate();
-            if (AfterDragColumn != null) AfterDragColumn(this, new DragRowColEventArgs(from, c));
+            if (AfterDragColumn != null) AfterDragColumn(this, new DragRowColEventArgs());
         }
 
         protected override void OnDoubleClick(EventArgs e)
@@ -455,7 +454,7 @@ namespace C1.Win.C1FlexGrid
         void StartEdit()
         {
             if (Row < Rows.Fixed || col < Cols.Fixed || Row >= Rows.Count || col >= Cols.Count || !cols.List[col].AllowEditing) return;
-            var args = new RowColEventArgs(Row, col);
+            var args = new RowColEventArgs();
             if (BeforeEdit != null) BeforeEdit(this, args);
             if (args.Cancel) return;
             var depths = new List<int>();

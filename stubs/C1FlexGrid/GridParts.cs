@@ -13,7 +13,7 @@ namespace C1.Win.C1FlexGrid
     /// <summary>Built-in styles of the subtotal rows: GrandTotal for level -1, SubtotalN for level N.</summary>
     public enum CellStyleEnum { GrandTotal = -1, Subtotal0 = 0, Subtotal1 = 1 }
     public enum AggregateEnum { Clear, Sum }
-    [Flags] public enum SortFlags { None = 0, Ascending = 1, Descending = 2 }
+    [Flags] public enum SortFlags { None = 0, Ascending = 1 }
     [Flags] public enum PrintGridFlags { None = 0, FitToPage = 1, ShowPrintDialog = 2 }
     public enum BorderStyleEnum { Flat, None }
     /// <summary>General puts numbers right and other values left.</summary>
@@ -21,18 +21,12 @@ namespace C1.Win.C1FlexGrid
 
     public class RowColEventArgs : EventArgs
     {
-        public RowColEventArgs(int row, int col) { Row = row; Col = col; }
-        public int Row { get; private set; }
-        public int Col { get; private set; }
         public bool Cancel { get; set; }
     }
     public delegate void RowColEventHandler(object sender, RowColEventArgs e);
 
     public class DragRowColEventArgs : EventArgs
     {
-        public DragRowColEventArgs(int col, int position) { Col = col; Position = position; }
-        public int Col { get; private set; }
-        public int Position { get; private set; }
     }
     public delegate void DragRowColEventHandler(object sender, DragRowColEventArgs e);
 
@@ -44,8 +38,7 @@ namespace C1.Win.C1FlexGrid
     /// <summary>A named look. Empty colours and a null font are taken from the Normal style.</summary>
     public class CellStyle
     {
-        internal CellStyle(string name) { Name = name; Border = new CellBorder(); WordWrap = true; }
-        public string Name { get; private set; }
+        internal CellStyle() { Border = new CellBorder(); WordWrap = true; }
         public Color BackColor { get; set; }
         public Color ForeColor { get; set; }
         public Font Font { get; set; }
@@ -61,15 +54,15 @@ namespace C1.Win.C1FlexGrid
 
         internal CellStyleCollection()
         {
-            Normal = new CellStyle("Normal") { BackColor = SystemColors.Window, ForeColor = SystemColors.WindowText };
-            Fixed = new CellStyle("Fixed") { BackColor = SystemColors.Control, ForeColor = SystemColors.ControlText };
+            Normal = new CellStyle() { BackColor = SystemColors.Window, ForeColor = SystemColors.WindowText };
+            Fixed = new CellStyle() { BackColor = SystemColors.Control, ForeColor = SystemColors.ControlText };
         }
         public CellStyle Normal { get; private set; }
         internal CellStyle Fixed { get; private set; }
 
         public CellStyle Add(string name)
         {
-            var s = new CellStyle(name);
+            var s = new CellStyle();
             named[name] = s;
             return s;
         }
@@ -82,7 +75,7 @@ namespace C1.Win.C1FlexGrid
             get
             {
                 CellStyle s;
-                if (!builtIn.TryGetValue(kind, out s)) builtIn[kind] = s = new CellStyle(kind.ToString());
+                if (!builtIn.TryGetValue(kind, out s)) builtIn[kind] = s = new CellStyle();
                 return s;
             }
         }
