@@ -2,7 +2,6 @@ namespace C1.Data.Express
 {
 	using System;
 	using System.Collections;
-	using System.Text;
 	using App.Data.SchemaObjects;
 
 	/// <summary>
@@ -40,18 +39,6 @@ namespace C1.Data.Express
 		public C1ExpressTable ChildTable
 		{
 			get { return connection.FindTable(childName); }
-		}
-
-		/// <summary>The names of the parent table's joined fields, separated by commas.</summary>
-		public string ParentFields
-		{
-			get { return JoinedFields(ParentTable, true); }
-		}
-
-		/// <summary>The names of the child table's joined fields, separated by commas.</summary>
-		public string ChildFields
-		{
-			get { return JoinedFields(ChildTable, false); }
 		}
 
 		internal string ParentTableName
@@ -103,27 +90,6 @@ namespace C1.Data.Express
 			viewRelation.Relation.Name = schemaRelName;
 			viewRelation.Name = schemaRelName;
 		}
-
-		/// <summary>The express fields of the table bound to the parent or child fields of the joins.</summary>
-		private string JoinedFields(C1ExpressTable table, bool parent)
-		{
-			StringBuilder names = new StringBuilder();
-			foreach (JoinCondition join in SchemaRelation.Joins)
-			{
-				TableField joined = parent ? join.ParentField : join.ChildField;
-				foreach (C1ExpressField field in table.Fields)
-				{
-					if (field.TableViewFieldRef.TableField == joined)
-					{
-						if (names.Length != 0)
-							names.Append(',');
-						names.Append(field.Name);
-						break;
-					}
-				}
-			}
-			return names.ToString();
-		}
 	}
 
 	/// <summary>The relations of an express connection.</summary>
@@ -171,12 +137,6 @@ namespace C1.Data.Express
 			List.Add(expressRelation);
 			connection.ResetDataSet();
 			return expressRelation;
-		}
-
-		/// <summary>Removes the relation with its schema relation and view relation.</summary>
-		public void Remove(C1ExpressRelation relation)
-		{
-			List.Remove(relation);
 		}
 
 		/// <summary>Exchanges the places of two relations.</summary>

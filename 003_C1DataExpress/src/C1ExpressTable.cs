@@ -260,16 +260,6 @@ namespace C1.Data.Express
 			return List.Add(field);
 		}
 
-		public void Remove(C1ExpressField field)
-		{
-			List.Remove(field);
-		}
-
-		public int IndexOf(C1ExpressField field)
-		{
-			return List.IndexOf(field);
-		}
-
 		/// <summary>The fields are made anew for the view's fields, each attached to its own.</summary>
 		internal void Refresh(TableViewFieldCollection viewFields)
 		{

@@ -57,7 +57,6 @@ namespace C1DataExpress.Tests
 			C1ExpressRelation relation = connection.Relations.Add(customers, orders, "CustomerID", "CustomerID");
 
 			Assert.Equal("Customers_Orders", relation.Name);
-			Assert.Equal("CustomerID", relation.ChildFields);
 			Assert.Equal(5, customers.DataTable.Rows.Count);
 			Assert.Equal(3, orders.DataTable.Rows.Count);
 			C1DataRow alfki = customers.DataTable.Rows.Find("ALFKI");
@@ -232,7 +231,6 @@ namespace C1DataExpress.Tests
 			Assert.Equal("City", town.Fields["Town"].DbFieldName);
 			C1ExpressRelation relation = loaded.Relations[0];
 			Assert.Equal("Orders", relation.ChildTable.Name);
-			Assert.Equal("CustomerID", relation.ParentFields);
 			Assert.Single(town.DataTable.Rows.Find("ALFKI").GetChildRows(relation.Name));
 		}
 	}
