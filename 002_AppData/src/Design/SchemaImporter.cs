@@ -162,7 +162,7 @@ namespace App.Data.Design
 		/// <summary>The table's columns and primary key, read from the schema of a query on the table.</summary>
 		private static DataTable ReadTable(Connection connection, string name)
 		{
-			IDbCommand command = connection.CreateCommand("SELECT * FROM " + QuoteName(connection, name));
+			IDbCommand command = connection.CreateCommand("SELECT * FROM " + connection.QuoteName(name));
 			DataTable columns;
 			using (IDataReader reader = command.ExecuteReader(CommandBehavior.SchemaOnly | CommandBehavior.KeyInfo))
 				columns = reader.GetSchemaTable();
@@ -226,14 +226,6 @@ namespace App.Data.Design
 			if (!row.Table.Columns.Contains(name) || row[name] == DBNull.Value)
 				return defaultValue;
 			return Convert.ToBoolean(row[name], CultureInfo.InvariantCulture);
-		}
-
-		/// <summary>The name in the connection's quotation marks (brackets for OLE DB and SQL Server).</summary>
-		private static string QuoteName(Connection connection, string name)
-		{
-			if (connection.ConnectionType == ConnectionType.Custom && connection.SqlDialectInfo != null)
-				return connection.SqlDialectInfo.LeftNameQuotationMark + name + connection.SqlDialectInfo.RightNameQuotationMark;
-			return "[" + name + "]";
 		}
 
 		/// <summary>
