@@ -7,7 +7,6 @@ using System.Windows.Forms;
 using App.Data;
 using App.Data.Designer.Gui;
 using App.Data.SchemaObjects;
-using Mono.Data.Sqlite;
 using Xunit;
 
 namespace AppData.Tests
@@ -28,30 +27,10 @@ namespace AppData.Tests
 		/// <summary>A schema with a connection to the subset and the table Customers with one field.</summary>
 		Schema MakeNorthwindSchema()
 		{
-			string script = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "data", "nwind.sql");
-			using (SqliteConnection sqlite = new SqliteConnection("Data Source=" + database))
-			{
-				sqlite.Open();
-				SqliteCommand command = sqlite.CreateCommand();
-				command.CommandText = File.ReadAllText(script);
-				command.ExecuteNonQuery();
-			}
+			Northwind.CreateDatabase(database);
 			Schema schema = new Schema();
-			Connection connection = new Connection(schema);
-			connection.Name = "Northwind";
-			connection.ConnectionType = ConnectionType.Custom;
-			connection.ConnectionString = "Data Source=" + database;
-			connection.CustomProviderInfo.AssemblyName = typeof(SqliteConnection).Assembly.FullName;
-			connection.CustomProviderInfo.ConnectionTypeName = typeof(SqliteConnection).FullName;
-			schema.Connections.Add(connection);
-			DbTable customers = new DbTable(schema);
-			customers.Name = "Customers";
-			customers.DbTableName = "Customers";
-			customers.Connection = connection;
-			DbTableField id = new DbTableField(customers);
-			id.Name = id.DbFieldName = "CustomerID";
-			id.DataType = "String";
-			id.PrimaryKey = true;
+			Northwind.AddConnection(schema, database);
+			Northwind.AddTable(schema, "Customers", "CustomerID String");
 			return schema;
 		}
 

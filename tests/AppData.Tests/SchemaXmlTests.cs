@@ -28,34 +28,21 @@ namespace AppData.Tests
 			connection.CustomProviderInfo.AssemblyName = "Mono.Data.Sqlite";
 			schema.Connections.Add(connection);
 
-			DbTable customers = new DbTable(schema);
-			customers.Name = "Customers";
-			customers.DbTableName = "Customers";
-			customers.Connection = connection;
-			DbTableField customerId = AddField(customers, "CustomerID", "String", true);
-			DbTableField company = AddField(customers, "CompanyName", "String", false);
+			DbTable customers = Northwind.AddTable(schema, "Customers", "CustomerID String", "CompanyName String");
+			TableField company = customers.Fields["CompanyName"];
 			company.Constraints.Add(new ConstraintInfo());
 			company.Constraints[0].Expression = "Len(CompanyName) > 0";
 			company.Constraints[0].ErrorDescription = "Company name required";
 
-			DbTable orders = new DbTable(schema);
-			orders.Name = "Orders";
-			orders.DbTableName = "Orders";
-			orders.Connection = connection;
+			DbTable orders = Northwind.AddTable(schema, "Orders", "OrderID Int32", "CustomerID String", "Total Decimal");
 			orders.UpdateRefreshMode = TableUpdateRefreshModeEnum.Always;
-			AddField(orders, "OrderID", "Int32", true);
-			DbTableField orderCustomer = AddField(orders, "CustomerID", "String", false);
-			DbTableField total = AddField(orders, "Total", "Decimal", false);
+			TableField total = orders.Fields["Total"];
 			total.Calculations.Add(new FieldCalculationInfo());
 			total.Calculations[0].Expression = "OrderID * 2";
 			total.Calculations[0].FireEvent = true;
 
-			SimpleRelation relation = new SimpleRelation(customers, orders);
-			relation.Name = "Customers_Orders";
+			SimpleRelation relation = Northwind.AddRelation(customers, orders, "CustomerID");
 			relation.DeleteCascadeRule = ReferentialIntegrityRuleEnum.Cascade;
-			JoinCondition join = new JoinCondition(relation.Joins);
-			join.ParentField = customerId;
-			join.ChildField = orderCustomer;
 
 			CompositeTable composite = new CompositeTable(schema);
 			composite.Name = "CustomerList";
@@ -85,16 +72,6 @@ namespace AppData.Tests
 			viewRelation.Parent = customersView;
 			viewRelation.Child = ordersView;
 			return schema;
-		}
-
-		static DbTableField AddField(DbTable table, string name, string dataType, bool primaryKey)
-		{
-			DbTableField field = new DbTableField(table);
-			field.Name = name;
-			field.DbFieldName = name;
-			field.DataType = dataType;
-			field.PrimaryKey = primaryKey;
-			return field;
 		}
 
 		static string Save(Schema schema)
