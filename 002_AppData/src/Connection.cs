@@ -191,6 +191,15 @@ namespace App.Data
 			return command;
 		}
 
+		/// <summary>A command on the open connection with the values as its parameters, numbered from 1.</summary>
+		internal IDbCommand CreateCommand(string commandText, ArrayList values)
+		{
+			IDbCommand command = CreateCommand(commandText);
+			for (int i = 0; i < values.Count; i++)
+				AddParameter(command, i + 1, "", values[i]);
+			return command;
+		}
+
 		/// <summary>
 		/// The marker of parameter number (counted from 1) in SQL text: "?" for OleDb, "@p"
 		/// and the number for SqlClient, SqlParameterNameFormat for a custom provider.

@@ -375,7 +375,7 @@ namespace App.Data
 			}
 			string sql = "INSERT INTO " + connection.QuoteName(((DbTable)rowset.Entity).DbTableName)
 				+ (values.Count == 0 ? " DEFAULT VALUES" : " (" + names + ") VALUES (" + markers + ")");
-			return MakeCommand(connection, sql, values);
+			return connection.CreateCommand(sql, values);
 		}
 
 		/// <summary>
@@ -401,7 +401,7 @@ namespace App.Data
 				return null;
 			string sql = "UPDATE " + connection.QuoteName(((DbTable)rowset.Entity).DbTableName) + " SET " + set
 				+ " WHERE " + Locate(rowset, row, connection, values);
-			return MakeCommand(connection, sql, values);
+			return connection.CreateCommand(sql, values);
 		}
 
 		/// <summary>DELETE FROM table WHERE the record is located.</summary>
@@ -410,7 +410,7 @@ namespace App.Data
 			ArrayList values = new ArrayList();
 			string sql = "DELETE FROM " + connection.QuoteName(((DbTable)rowset.Entity).DbTableName)
 				+ " WHERE " + Locate(rowset, row, connection, values);
-			return MakeCommand(connection, sql, values);
+			return connection.CreateCommand(sql, values);
 		}
 
 		/// <summary>
@@ -474,16 +474,8 @@ namespace App.Data
 			}
 			if (fields.Length == 0 || keys.Count == 0)
 				return null;
-			return MakeCommand(connection, "SELECT " + fields + " FROM " + connection.QuoteName(((DbTable)rowset.Entity).DbTableName)
+			return connection.CreateCommand("SELECT " + fields + " FROM " + connection.QuoteName(((DbTable)rowset.Entity).DbTableName)
 				+ " WHERE " + where, keys);
-		}
-
-		private static IDbCommand MakeCommand(Connection connection, string sql, ArrayList values)
-		{
-			IDbCommand command = connection.CreateCommand(sql);
-			for (int i = 0; i < values.Count; i++)
-				connection.AddParameter(command, i + 1, "", values[i]);
-			return command;
 		}
 
 		/// <summary>

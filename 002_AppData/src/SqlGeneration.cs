@@ -25,7 +25,7 @@ namespace App.Data
 				+ (clauseOrderBy.Length == 0 ? "" : " ORDER BY " + clauseOrderBy);
 			C1SchemaDef schemaDef = session.DataSet == null ? null : session.DataSet.SchemaDefComp;
 			if (schemaDef == null)
-				return MakeCommand(connection, sql, parameters);
+				return connection.CreateCommand(sql, parameters);
 
 			object command = null;
 			string hookSql = null;
@@ -42,7 +42,7 @@ namespace App.Data
 				return null;
 			if (command != null)
 				return OnConnection((IDbCommand)command, connection);
-			return MakeCommand(connection, hookSql, parameters);
+			return connection.CreateCommand(hookSql, parameters);
 		}
 
 		/// <summary>A hook's own command runs on the view's connection where it names none.</summary>
@@ -53,14 +53,6 @@ namespace App.Data
 				command.Connection = connection.DbConnection;
 				command.Transaction = connection.Transaction;
 			}
-			return command;
-		}
-
-		private static IDbCommand MakeCommand(Connection connection, string sql, ArrayList parameters)
-		{
-			IDbCommand command = connection.CreateCommand(sql);
-			for (int i = 0; i < parameters.Count; i++)
-				connection.AddParameter(command, i + 1, "", parameters[i]);
 			return command;
 		}
 	}
