@@ -5,7 +5,6 @@ using System.Xml;
 using App.Data;
 using App.Data.InternalImpl;
 using App.Data.SchemaObjects;
-using C1.Util.Xml.Serialization;
 using Xunit;
 
 namespace AppData.Tests
@@ -77,7 +76,7 @@ namespace AppData.Tests
 		static string Save(Schema schema)
 		{
 			MemoryStream stream = new MemoryStream();
-			new Serializer().Serialize(stream, schema, null);
+			schema.Save(stream);
 			return Encoding.UTF8.GetString(stream.ToArray());
 		}
 
