@@ -247,14 +247,14 @@ namespace App.Data
 		}
 
 		/// <summary>
-		/// SELECT of the database fields of each table view's table under the view's alias (its
-		/// name when it has none), the views joined ON their view relations' join conditions:
+		/// The clauses of the SELECT: the database fields of each table view's table under the
+		/// view's alias (its name when it has none), the views joined ON their view relations' join conditions:
 		/// an outer join where a view looks up one row (many-to-one) and the relation asks for
 		/// it, else an inner join. WHERE the filter conditions on the composite view's fields that
 		/// come from these views hold (values as parameters); the first connection orders by the
 		/// composite view's FillSort. columns gets, per table view, the table's columns read.
 		/// </summary>
-		internal string BuildSelect(FilterConditions filter, ArrayList parameters, ArrayList columns)
+		internal void BuildSelect(FilterConditions filter, ArrayList parameters, ArrayList columns)
 		{
 			StringBuilder select = new StringBuilder();
 			StringBuilder from = new StringBuilder();
@@ -270,7 +270,7 @@ namespace App.Data
 					DbTableField dbField = column.SchemaField as DbTableField;
 					if (dbField == null)
 						continue;
-					select.Append(select.Length == 0 ? "SELECT " : ", ").Append(alias).Append('.').Append(connection.QuoteName(dbField.DbFieldName));
+					select.Append(select.Length == 0 ? "" : ", ").Append(alias).Append('.').Append(connection.QuoteName(dbField.DbFieldName));
 					fields.Add(column);
 				}
 				columns.Add(fields.ToArray(typeof(ColumnField)));
@@ -279,7 +279,7 @@ namespace App.Data
 				string source = table.DataMode == DataModeEnum.SqlBased ? "(" + table.SelectCommandText + ")" : connection.QuoteName(table.DbTableName);
 				if (k == 0)
 				{
-					from.Append(" FROM ").Append(source).Append(' ').Append(alias);
+					from.Append(source).Append(' ').Append(alias);
 					continue;
 				}
 				from.Append(IsOuter(relation) ? " LEFT OUTER JOIN " : " INNER JOIN ").Append(source).Append(' ').Append(alias).Append(" ON ");
@@ -292,9 +292,8 @@ namespace App.Data
 					firstCondition = false;
 				}
 			}
-			clauseFields = select.ToString(7, select.Length - 7);
-			clauseFrom = from.ToString(6, from.Length - 6);
-			select.Append(from.ToString());
+			clauseFields = select.ToString();
+			clauseFrom = from.ToString();
 
 			string where = "";
 			if (filter != null)
@@ -317,8 +316,6 @@ namespace App.Data
 				}
 			}
 			clauseWhere = where;
-			if (where.Length != 0)
-				select.Append(" WHERE ").Append(where);
 
 			string orderBy = "";
 			foreach (string part in index == 0 ? owner.TableView.FillSort.Split(',') : new string[0])
@@ -329,9 +326,6 @@ namespace App.Data
 					orderBy += (orderBy.Length == 0 ? "" : ", ") + column + (words.Length > 1 ? " " + words[1].Trim() : "");
 			}
 			clauseOrderBy = orderBy;
-			if (orderBy.Length != 0)
-				select.Append(" ORDER BY ").Append(orderBy);
-			return select.ToString();
 		}
 
 		/// <summary>The relation node made for the k-th table view.</summary>

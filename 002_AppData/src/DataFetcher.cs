@@ -139,15 +139,15 @@ namespace App.Data
 		}
 
 		/// <summary>
-		/// SELECT of the table's database fields from its database table (or from its own SELECT
-		/// in SqlBased mode), names quoted as the connection's dialect says, WHERE the filter
-		/// conditions of this view hold (their values added to parameters), ORDER BY the view's
-		/// FillSort; for a page, ORDER BY its Sort (reversed when read backward), and WHERE rows
-		/// lie past its start values.
+		/// The clauses of the SELECT: the table's database fields from its database table (or
+		/// from its own SELECT in SqlBased mode), names quoted as the connection's dialect says,
+		/// WHERE the filter conditions of this view hold (their values added to parameters),
+		/// ORDER BY the view's FillSort; for a page, ORDER BY its Sort (reversed when read
+		/// backward), and WHERE rows lie past its start values.
 		/// </summary>
-		internal string BuildSelect(DbTable table, FilterConditions filter, ArrayList parameters, VirtualFetchInfo page)
+		internal void BuildSelect(DbTable table, FilterConditions filter, ArrayList parameters, VirtualFetchInfo page)
 		{
-			StringBuilder sql = new StringBuilder("SELECT ");
+			StringBuilder fields = new StringBuilder();
 			bool first = true;
 			foreach (TableField field in table.Fields)
 			{
@@ -155,17 +155,15 @@ namespace App.Data
 				if (dbField == null)
 					continue;
 				if (!first)
-					sql.Append(", ");
-				sql.Append(connection.QuoteName(dbField.DbFieldName));
+					fields.Append(", ");
+				fields.Append(connection.QuoteName(dbField.DbFieldName));
 				first = false;
 			}
-			clauseFields = sql.ToString(7, sql.Length - 7);
-			sql.Append(" FROM ");
+			clauseFields = fields.ToString();
 			if (table.DataMode == DataModeEnum.SqlBased)
-				sql.Append("(").Append(table.SelectCommandText).Append(") ").Append(connection.QuoteName(table.Name));
+				clauseFrom = "(" + table.SelectCommandText + ") " + connection.QuoteName(table.Name);
 			else
-				sql.Append(connection.QuoteName(table.DbTableName));
-			clauseFrom = sql.ToString(clauseFields.Length + 13, sql.Length - clauseFields.Length - 13);
+				clauseFrom = connection.QuoteName(table.DbTableName);
 
 			string where = "";
 			if (filter != null)
@@ -207,8 +205,6 @@ namespace App.Data
 				where += (where.Length == 0 ? "" : " AND ") + "(" + seek + ")";
 			}
 			clauseWhere = where;
-			if (where.Length != 0)
-				sql.Append(" WHERE ").Append(where);
 
 			string orderBy = "";
 			foreach (string part in order)
@@ -221,9 +217,6 @@ namespace App.Data
 					+ (page != null && page.Backward ? (descending ? " ASC" : " DESC") : (words.Length > 1 ? " " + words[1].Trim() : ""));
 			}
 			clauseOrderBy = orderBy;
-			if (orderBy.Length != 0)
-				sql.Append(" ORDER BY ").Append(orderBy);
-			return sql.ToString();
 		}
 
 		/// <summary>The database field behind the view field of that name; the name itself if there is none.</summary>
