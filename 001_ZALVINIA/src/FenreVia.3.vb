@@ -34,6 +34,8 @@ Partial Public Class FenreVia
    Friend m_cury As Object
 
    Friend m_ReadyState As ReadyStateSettings
+   ' The state that EndOverlay returns to.
+   Private m_StateBeforeOverlay As ReadyStateSettings = ReadyStateSettings.vpstOpen
 
    ''' <summary>
    ''' ClientToPage uses this preview's pane to map control points to page positions.

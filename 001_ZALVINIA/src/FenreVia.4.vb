@@ -98,6 +98,9 @@ Partial Public Class FenreVia
     Public Sub EndOverlay()
         CheckOpenState()
         Doc.PageLayer = C1.C1PrintDocument.DocumentPageLayerEnum.MainLayer
+        Doc.DirectPage = 0
+        m_ReadyState = m_StateBeforeOverlay
+        m_StateBeforeOverlay = ReadyStateSettings.vpstOpen
     End Sub
 
     Public Sub EndTag()
@@ -315,9 +318,14 @@ Partial Public Class FenreVia
     End Sub
 
     Public Sub StartOverlay(ByVal page As Integer, Optional ByVal keepOld As Object = Nothing)
-        CheckOpenState()
-        ' Everything rendered until EndOverlay goes to the overlay layer; EndOverlay switches back
-        ' to the main layer.
+        ' A finished document (after EndDoc, LoadDoc, LoadFile or PrintDoc) takes an overlay too:
+        ' it is open for drawing until EndOverlay. With no document, CheckOpenState throws.
+        If m_ReadyState = ReadyStateSettings.vpstEmpty Then CheckOpenState()
+        ' Everything rendered until EndOverlay goes to the overlay layer of that page; EndOverlay
+        ' switches back to the main layer of the current page and to the state before.
+        Doc.DirectPage = page
+        m_StateBeforeOverlay = m_ReadyState
+        m_ReadyState = ReadyStateSettings.vpstOpen
         Doc.PageLayer = C1.C1PrintDocument.DocumentPageLayerEnum.OverlayLayer
     End Sub
 

@@ -49,6 +49,8 @@ namespace C1.C1PrintDocument
         /// <summary>Raised when the document starts, ends, is cleared or loaded (the preview listens).</summary>
         internal event EventHandler Changed;
         void OnChanged() { if (Changed != null) Changed(this, EventArgs.Empty); }
+        /// <summary>Raised when items were drawn on pages already shown (the preview redraws them).</summary>
+        internal event EventHandler PagesRedrawn;
 
         public C1DocStyle Style { get { return _style; } set { _style = value ?? new C1DocStyle(this, null, false); } }
         internal C1DocStyle StyleIfMade { get { return _style; } }
@@ -118,6 +120,21 @@ namespace C1.C1PrintDocument
         PointF BodyOrigin { get { return new PointF(MarginLeft + _col * (ColumnW + ColumnSpacing), MarginTop + HeaderH); } }
         PointF PrintOrigin { get { return new PointF(MarginLeft, MarginTop); } }
         PageData Page { get { if (Pages.Count == 0) NewPageInternal(); return Pages[Pages.Count - 1]; } }
+        int _directPage;
+        PageData DirectTarget { get { return _directPage > 0 ? Pages[_directPage - 1] : Page; } }
+
+        /// <summary>The page (counting from 1) that direct rendering goes to, also in a finished document;
+        /// 0 for the current page. Setting it redraws the pages shown.</summary>
+        public int DirectPage
+        {
+            get { return _directPage; }
+            set
+            {
+                if (value < 0 || value > Pages.Count) throw new ArgumentOutOfRangeException("value");
+                _directPage = value;
+                if (PagesRedrawn != null) PagesRedrawn(this, EventArgs.Empty);
+            }
+        }
 
         internal double FromPoints(double points) { return points / Unit.PointsPer(DefaultUnit); }
 
@@ -358,8 +375,8 @@ namespace C1.C1PrintDocument
         MeasureInfo AddDirect(PageItem item)
         {
             item.Layer = PageLayer;
-            Page.Items.Add(item);
-            return Info(item.Bounds, Pages.Count);
+            DirectTarget.Items.Add(item);
+            return Info(item.Bounds, _directPage > 0 ? _directPage : Pages.Count);
         }
 
         public MeasureInfo RenderDirectText(object x, object y, string text, object width, object height, C1DocStyle style)
@@ -409,7 +426,7 @@ namespace C1.C1PrintDocument
         public MeasureInfo RenderDirect(object x, object y, RenderObject ro)
         {
             PointF p = DirectPoint(x, y);
-            return Info(PlaceDirect(Page, ro, p, PrintW - (p.X - MarginLeft), PageLayer), Pages.Count);
+            return Info(PlaceDirect(DirectTarget, ro, p, PrintW - (p.X - MarginLeft), PageLayer), _directPage > 0 ? _directPage : Pages.Count);
         }
 
         RectangleF PlaceDirect(PageData page, RenderObject ro, PointF p, float availW, DocumentPageLayerEnum layer)

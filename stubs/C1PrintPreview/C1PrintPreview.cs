@@ -123,9 +123,9 @@ namespace C1.Win.C1PrintPreview
             get { return _document; }
             set
             {
-                if (_document != null) _document.Changed -= DocumentChanged;
+                if (_document != null) { _document.Changed -= DocumentChanged; _document.PagesRedrawn -= PagesRedrawn; }
                 _document = value;
-                if (_document != null) _document.Changed += DocumentChanged;
+                if (_document != null) { _document.Changed += DocumentChanged; _document.PagesRedrawn += PagesRedrawn; }
                 DocumentChanged(this, EventArgs.Empty);
             }
         }
@@ -150,6 +150,8 @@ namespace C1.Win.C1PrintPreview
             _startPage = page;
             if (PageChanged != null) PageChanged(this, new PageChangedArgs(page - 1));
         }
+
+        void PagesRedrawn(object sender, EventArgs e) { PreviewPane.Redraw(); }
 
         void DocumentChanged(object sender, EventArgs e)
         {

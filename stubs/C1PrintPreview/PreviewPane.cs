@@ -108,10 +108,17 @@ namespace C1.Win.C1PrintPreview
 
         internal void Reset()
         {
-            foreach (Bitmap b in _cache.Values) b.Dispose();
-            _cache.Clear();
+            Redraw();
             Relayout();
             AutoScrollPosition = Point.Empty;
+        }
+
+        /// <summary>Drops the page images, to draw them anew.</summary>
+        internal void Redraw()
+        {
+            foreach (Bitmap b in _cache.Values) b.Dispose();
+            _cache.Clear();
+            Invalidate();
         }
 
         void Relayout()

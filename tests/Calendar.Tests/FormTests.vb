@@ -228,20 +228,35 @@ Public Class FormTests
         End Using
     End Sub
 
+    ''' <summary>True when the preview shows the pen's red at a point of a page, in twips from the top
+    ''' left of the printable area, which lies one inch into the page.</summary>
+    Private Shared Function RedAt(ByVal vp As FenreVia, ByVal page As Integer, ByVal x As Double, ByVal y As Double) As Boolean
+        Dim preview = vp.Controls.OfType(Of C1.Win.C1PrintPreview.C1PrintPreview)().First()
+        Using image As New Bitmap(preview.Pages(page - 1).PageImage)
+            Dim c As Color = image.GetPixel(CInt(96 + x / 15), CInt(96 + y / 15))
+            Return c.R > 150 And c.G < 80 And c.B < 80
+        End Using
+    End Function
+
     <Fact>
-    Public Sub FindTextLoadsOleRtfAndFindsAWordAndThenItsNextPlace()
+    Public Sub FindTextOutlinesEachPlaceOfAWordOnItsPage()
         Using frm As New frmFindText
             frm.Show()
             Dim vp As FenreVia = Find(Of FenreVia)(frm, "vp")
-            Assert.Contains("Object Linking and Embedding", AllText(vp))
-            ' The form's own search, as Find first and Find Next run it.
-            Dim page As Integer = vp.FindText("embedded", False, 0, , 0)
-            Dim y As Double = vp.Y2
-            Assert.True(page >= 1)
-            Assert.Contains("mbedded", vp.RetrieveText(vp.X1, vp.Y1, vp.X2, vp.Y2, page))
-            Dim nextPage As Integer = vp.FindText("embedded", False, page, , y)
-            Assert.True(nextPage > page Or (nextPage = page And vp.Y1 >= y))
-            Assert.Contains("mbedded", vp.RetrieveText(vp.X1, vp.Y1, vp.X2, vp.Y2, nextPage))
+            Dim state As ReadyStateSettings = vp.ReadyState
+            Find(Of TextBox)(frm, "txtFind").Text = "linked"
+
+            Click(frm, "Button1")
+            Dim page As Integer = vp.PreviewPage, y As Double = vp.Y2
+            Assert.Contains("inked", vp.RetrieveText(vp.X1, vp.Y1, vp.X2, vp.Y2, page))
+            Assert.True(RedAt(vp, page, vp.X1, (vp.Y1 + vp.Y2) / 2))
+            Assert.True(RedAt(vp, page, (vp.X1 + vp.X2) / 2, vp.Y2))
+            Assert.Equal(state, vp.ReadyState)
+
+            Click(frm, "Button2")
+            Assert.True(vp.PreviewPage > page Or (vp.PreviewPage = page And vp.Y1 >= y))
+            Assert.Contains("inked", vp.RetrieveText(vp.X1, vp.Y1, vp.X2, vp.Y2, vp.PreviewPage))
+            Assert.True(RedAt(vp, vp.PreviewPage, vp.X1, (vp.Y1 + vp.Y2) / 2))
         End Using
     End Sub
 

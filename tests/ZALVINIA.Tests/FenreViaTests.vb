@@ -119,6 +119,24 @@ Public Class FenreViaTests
     End Sub
 
     <Fact>
+    Public Sub AnOverlayDrawsOnTheGivenPageOfAFinishedDocument()
+        Using vp As New FenreVia
+            vp.StartDoc()
+            vp.Paragraph = "first page"
+            vp.NewPage()
+            vp.Paragraph = "second page"
+            vp.EndDoc()
+            vp.StartOverlay(1)
+            vp.TextBox("marked", 0, 3000, 2000, 500)
+            vp.EndOverlay()
+            Assert.Contains("marked", PageText(vp, 1))
+            Assert.DoesNotContain("marked", PageText(vp, 2))
+            Assert.Equal(ReadyStateSettings.vpstReady, vp.ReadyState)
+            Assert.Throws(Of InvalidOperationException)(Sub() vp.DrawLine(0, 0, 10, 10))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TagsMakeOutlineEntriesThatCanBeFoundAndRetrieved()
         Using vp As New FenreVia
             vp.StartDoc()
