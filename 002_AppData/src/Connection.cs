@@ -294,10 +294,5 @@ namespace App.Data
 				connection.Schema = schema;
 			return List.Add(connection);
 		}
-
-		public void Remove(Connection connection)
-		{
-			List.Remove(connection);
-		}
 	}
 }

@@ -35,18 +35,6 @@ namespace App.Data
 			arguments.Add(argument);
 		}
 
-		/// <summary>The errors found by Check.</summary>
-		internal int ErrorCount
-		{
-			get { return errorCount; }
-		}
-
-		/// <summary>The warnings found by Check.</summary>
-		internal int WarningCount
-		{
-			get { return warningCount; }
-		}
-
 		/// <summary>
 		/// Checks the schema's tables, data set definitions, relations and connections. Each
 		/// object with findings gets its heading ("Table: {0}"...) followed by its errors, then

@@ -44,11 +44,6 @@ namespace App.Data.SchemaObjects
 		{
 			return List.Add(constraint);
 		}
-
-		public void Remove(ConstraintInfo constraint)
-		{
-			List.Remove(constraint);
-		}
 	}
 
 	/// <summary>
@@ -92,11 +87,6 @@ namespace App.Data.SchemaObjects
 		public int Add(FieldCalculationInfo calculation)
 		{
 			return List.Add(calculation);
-		}
-
-		public void Remove(FieldCalculationInfo calculation)
-		{
-			List.Remove(calculation);
 		}
 	}
 }
