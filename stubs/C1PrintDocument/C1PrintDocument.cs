@@ -161,9 +161,7 @@ namespace C1.C1PrintDocument
 
         MeasureInfo Info(RectangleF pageRect, int page)
         {
-            float k = (float)Unit.PointsPer(DefaultUnit);
-            RectangleF r = new RectangleF((pageRect.X - MarginLeft) / k, (pageRect.Y - MarginTop) / k, pageRect.Width / k, pageRect.Height / k);
-            return LastRenderedInfo = new MeasureInfo(r, page);
+            return LastRenderedInfo = new MeasureInfo(ToDefault(pageRect), page);
         }
 
         // ---- document lifecycle ----
@@ -496,7 +494,6 @@ namespace C1.C1PrintDocument
         }
 
         // ---- controls and grids ----
-        public MeasureInfo RenderBlockControlImage(System.Windows.Forms.Control control) { return RenderBlockControlImage(control, null, null, null); }
         public MeasureInfo RenderBlockControlImage(System.Windows.Forms.Control control, object width = null, object height = null, C1DocStyle style = null)
         {
             return FlowImage(ControlPrinter.Image(control), ToPoints(width, ColumnW), ToPoints(height, BodyH), style, true);
@@ -507,14 +504,10 @@ namespace C1.C1PrintDocument
         {
             MeasureInfo info = RenderBlockControlImage(control);
             foreach (System.Windows.Forms.Control grid in ControlPrinter.Grids(control))
-                info = RenderBlockC1Printable(grid, null, null, null, null);
+                info = RenderBlockC1Printable(grid);
             return info;
         }
 
-        public MeasureInfo RenderBlockC1Printable(object grid) { return RenderBlockC1Printable(grid, null, null, null, null); }
-        public MeasureInfo RenderBlockC1Printable(object grid, object width) { return RenderBlockC1Printable(grid, width, null, null, null); }
-        public MeasureInfo RenderBlockC1Printable(object grid, object width, object height) { return RenderBlockC1Printable(grid, width, height, null, null); }
-        public MeasureInfo RenderBlockC1Printable(object grid, object width, object height, object printInfo) { return RenderBlockC1Printable(grid, width, height, printInfo, null); }
         public MeasureInfo RenderBlockC1Printable(object grid, object width = null, object height = null, object printInfo = null, C1DocStyle style = null)
         {
             RenderTable table = ControlPrinter.Table(this, grid, printInfo as ControlPrinters.DataGridPrintInfo, style);

@@ -143,14 +143,18 @@ namespace C1.Win.C1PrintPreview
         protected override void OnScroll(ScrollEventArgs se)
         {
             base.OnScroll(se);
-            Invalidate();
-            int top = PageIdxAtPoint(ClientSize.Width / 2, ClientSize.Height / 3);
-            if (top >= 0) _owner.SetStartPageFromScroll(top + 1);
+            FollowScroll();
         }
 
         protected override void OnMouseWheel(MouseEventArgs e)
         {
             base.OnMouseWheel(e);
+            FollowScroll();
+        }
+
+        /// <summary>Repaints after scrolling, and makes the page shown in the upper third the start page.</summary>
+        void FollowScroll()
+        {
             Invalidate();
             int top = PageIdxAtPoint(ClientSize.Width / 2, ClientSize.Height / 3);
             if (top >= 0) _owner.SetStartPageFromScroll(top + 1);
