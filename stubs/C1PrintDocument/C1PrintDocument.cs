@@ -159,9 +159,9 @@ namespace C1.C1PrintDocument
         static float Given(float value) { return value > 0 ? value : float.NaN; }
         static float Or(float value, float fallback) { return float.IsNaN(value) ? fallback : value; }
 
-        MeasureInfo Info(RectangleF pageRect, int page)
+        MeasureInfo Info(RectangleF pageRect)
         {
-            return LastRenderedInfo = new MeasureInfo(ToDefault(pageRect), page);
+            return LastRenderedInfo = new MeasureInfo(ToDefault(pageRect));
         }
 
         // ---- document lifecycle ----
@@ -205,7 +205,7 @@ namespace C1.C1PrintDocument
             if (NewPageStarted != null)
             {
                 DocumentPageLayerEnum layer = PageLayer;
-                NewPageStarted(this, new NewPageStartedEventArgs(Pages.Count));
+                NewPageStarted(this, new NewPageStartedEventArgs());
                 PageLayer = layer;
             }
         }
@@ -251,7 +251,7 @@ namespace C1.C1PrintDocument
             TextLook look = TextLook.Of(this, style ?? Style);
             SizeF size = look.Measure(text, ToPoints(width, PrintW));
             RectangleF r = new RectangleF(PrintOrigin, new SizeF(Or(ToPoints(width, PrintW), size.Width), Math.Max(size.Height, Or(ToPoints(height, PrintH), 0))));
-            return Info(r, Pages.Count);
+            return Info(r);
         }
 
         public MeasureInfo RenderBlock(RenderObject ro) { return Flow(ro, true); }
@@ -271,7 +271,7 @@ namespace C1.C1PrintDocument
             PointF o = BodyOrigin;
             ShapeItem shape = PolyItem(poly, new PointF(o.X, o.Y + _y));
             if (place) Page.Items.Add(shape);
-            MeasureInfo info = Info(RectangleF.FromLTRB(o.X, o.Y + _y, shape.Bounds.Right, shape.Bounds.Bottom), Pages.Count);
+            MeasureInfo info = Info(RectangleF.FromLTRB(o.X, o.Y + _y, shape.Bounds.Right, shape.Bounds.Bottom));
             if (place) _y = shape.Bounds.Bottom - o.Y;
             return info;
         }
@@ -305,7 +305,7 @@ namespace C1.C1PrintDocument
                 BreakPage();
                 y = _y;
             }
-            MeasureInfo info = Info(box, Pages.Count);
+            MeasureInfo info = Info(box);
             if (place) _y = y + sp.BottomPt;
             return info;
         }
@@ -333,7 +333,7 @@ namespace C1.C1PrintDocument
                 Page.Items.Add(new ImageItem { Image = image, Bounds = box });
                 _y = y + size.Height + s.Spacing.BottomPt;
             }
-            return Info(box, Pages.Count);
+            return Info(box);
         }
 
         /// <summary>An image's size in points: as given, else its own size at its resolution, scaled down to fit.</summary>
@@ -356,10 +356,10 @@ namespace C1.C1PrintDocument
             float left = s == null ? 0 : s.Spacing.LeftPt, right = s == null ? 0 : s.Spacing.RightPt;
             TableLayout layout = new TableLayout(this, table, ColumnW - left - right);
             float top = _y + (s == null ? 0 : s.Spacing.TopPt);
-            if (!place) return Info(Box(left, top, layout.Width, layout.TotalHeight), Pages.Count);
+            if (!place) return Info(Box(left, top, layout.Width, layout.TotalHeight));
             RectangleF last = layout.Place(this, left, top, BodyH, () => { BreakPage(); return _y; }, () => Box(0, 0, 0, 0).Location);
             _y = last.Bottom - BodyOrigin.Y + (s == null ? 0 : s.Spacing.BottomPt);
-            return Info(last, Pages.Count);
+            return Info(last);
         }
 
         internal void AddItem(PageItem item) { Page.Items.Add(item); }
@@ -374,7 +374,7 @@ namespace C1.C1PrintDocument
         {
             item.Layer = PageLayer;
             DirectTarget.Items.Add(item);
-            return Info(item.Bounds, _directPage > 0 ? _directPage : Pages.Count);
+            return Info(item.Bounds);
         }
 
         public MeasureInfo RenderDirectText(object x, object y, string text, object width, object height, C1DocStyle style)
@@ -424,7 +424,7 @@ namespace C1.C1PrintDocument
         public MeasureInfo RenderDirect(object x, object y, RenderObject ro)
         {
             PointF p = DirectPoint(x, y);
-            return Info(PlaceDirect(DirectTarget, ro, p, PrintW - (p.X - MarginLeft), PageLayer), _directPage > 0 ? _directPage : Pages.Count);
+            return Info(PlaceDirect(DirectTarget, ro, p, PrintW - (p.X - MarginLeft), PageLayer));
         }
 
         RectangleF PlaceDirect(PageData page, RenderObject ro, PointF p, float availW, DocumentPageLayerEnum layer)

@@ -173,12 +173,6 @@ namespace C1.C1PrintDocument
             while (cells.Count <= col) cells.Add(null);
             return cells[col] ?? (cells[col] = new TableCell(Doc));
         }
-
-        internal TableCell CellIfMade(int row, int col)
-        {
-            List<TableCell> cells = Rows[row].Cells;
-            return col < cells.Count ? cells[col] : null;
-        }
     }
 
     public abstract class ElementCollection<T> : IEnumerable where T : DocumentElement
@@ -229,19 +223,16 @@ namespace C1.C1PrintDocument
 
     public class MeasureInfo
     {
-        internal MeasureInfo(RectangleF area, int page) { RenderedArea = area; Page = page; }
+        internal MeasureInfo(RectangleF area) { RenderedArea = area; }
         /// <summary>The area in the document's default unit, from the top left of the page's printable area.</summary>
         public RectangleF RenderedArea { get; private set; }
         public double Width { get { return RenderedArea.Width; } }
         public double Height { get { return RenderedArea.Height; } }
-        internal int Page { get; private set; }
     }
 
     public class NewPageStartedEventArgs : EventArgs
     {
-        internal NewPageStartedEventArgs(int page) { PageNumber = page; }
-        /// <summary>The new page's number, counting from 1.</summary>
-        public int PageNumber { get; private set; }
+        internal NewPageStartedEventArgs() { }
     }
 
     public delegate void NewPageStartedEventHandler(C1PrintDocument sender, NewPageStartedEventArgs e);

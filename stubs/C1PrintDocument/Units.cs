@@ -120,7 +120,6 @@ namespace C1.C1PrintDocument
     [Serializable]
     public class UnitPointCollection : CollectionBase
     {
-        public UnitPoint this[int index] { get { return (UnitPoint)List[index]; } }
         public int Add(UnitPoint point) { return List.Add(point); }
         public void AssignFrom(UnitPointCollection other)
         {
@@ -134,7 +133,7 @@ namespace C1.C1PrintDocument.DocEngine.Src
 {
     public static class LengthUnit
     {
-        public enum Units { Inch, Millimeter, Pixel, Inch0_01, Twips }
+        public enum Units { Inch, Pixel, Inch0_01, Twips }
 
         public static float Convert(float value, Units from, Units to)
         {
@@ -145,7 +144,6 @@ namespace C1.C1PrintDocument.DocEngine.Src
         {
             switch (u)
             {
-                case Units.Millimeter: return 1 / 25.4;
                 case Units.Pixel: return 1 / 96.0;
                 case Units.Inch0_01: return 0.01;
                 case Units.Twips: return 1 / 1440.0;

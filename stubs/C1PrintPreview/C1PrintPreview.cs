@@ -52,7 +52,6 @@ namespace C1.Win.C1PrintPreview
                 return new PreviewPage(_owner, index);
             }
         }
-        public int Count { get { return _owner.PageCount; } }
     }
 
     public class NavigationBar : Panel

@@ -7,9 +7,9 @@ namespace Microsoft.VisualBasic.Compatibility.VB6
 {
     public class ADODC : Control
     {
-        public enum BOFActionEnum { adDoMoveFirst, adStayBOF }
-        public enum EOFActionEnum { adDoMoveLast, adStayEOF }
-        public enum OrientationEnum { adHorizontal, adVertical }
+        public enum BOFActionEnum { adDoMoveFirst }
+        public enum EOFActionEnum { adDoMoveLast }
+        public enum OrientationEnum { adHorizontal }
 
         public string RecordSource { get; set; }
         public string ConnectionString { get; set; }
