@@ -7,7 +7,7 @@ Imports Xunit
 Public Class BuildCalendarTests
 
     <Fact>
-    Public Sub MonthStartingOnSundayFillsFourFullWeeks()
+    Public Sub MonthsAreLaidOutInWholeWeeksFromSunday()
         ' February 2026 begins on a Sunday and has 28 days.
         Dim arr(,) As Object = Nothing
         Dim row, col As Short
@@ -21,13 +21,8 @@ Public Class BuildCalendarTests
             Assert.Equal(-1S, row)
             Assert.Equal(-1S, col)
         End If
-    End Sub
 
-    <Fact>
-    Public Sub MonthStartingOnSaturdayNeedsSixWeeks()
-        ' August 2026 begins on a Saturday and has 31 days.
-        Dim arr(,) As Object = Nothing
-        Dim row, col As Short
+        ' August 2026 begins on a Saturday and has 31 days, so it needs six weeks.
         BuildCalendar(#8/1/2026#, arr, row, col)
         Assert.Equal(5, UBound(arr, 2))
         Assert.Null(arr(5, 0))
