@@ -53,7 +53,6 @@ namespace C1.C1PrintDocument
         internal event EventHandler PagesRedrawn;
 
         public C1DocStyle Style { get { return _style; } set { _style = value ?? new C1DocStyle(this, null, false); } }
-        internal C1DocStyle StyleIfMade { get { return _style; } }
         public C1DocStyle StyleTableCell { get { return _styleTableCell; } }
         public string DocumentName { get; set; }
         public int ColumnCount { get; set; }

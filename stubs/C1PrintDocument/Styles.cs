@@ -145,7 +145,7 @@ namespace C1.C1PrintDocument
         {
             object v;
             if (TryGet(key, false, out v)) return (T)v;
-            C1DocStyle root = Document == null ? null : Document.StyleIfMade;
+            C1DocStyle root = Document == null ? null : Document.Style;
             if (root != null && root != this && root.TryGet(key, true, out v)) return (T)v;
             return fallback;
         }
@@ -155,7 +155,7 @@ namespace C1.C1PrintDocument
         {
             for (C1DocStyle s = this; s != null; s = s.Parent)
             {
-                if (!includeDocument && Document != null && s == Document.StyleIfMade && s != this) break;
+                if (!includeDocument && Document != null && s == Document.Style && s != this) break;
                 if (s._own.TryGetValue(key, out value)) return true;
             }
             value = null;
