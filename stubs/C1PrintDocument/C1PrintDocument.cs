@@ -554,7 +554,7 @@ namespace C1.C1PrintDocument
         }
 
         /// <summary>Prints pages from..to (counting from 1) through a System.Drawing.Printing.PrintDocument.</summary>
-        internal void Print(DocumentPrinterSettings printer, DocumentPageSettings pageSettings, int from, int to, PrintController controller)
+        internal void Print(DocumentPrinterSettings printer, DocumentPageSettings pageSettings, int from, int to)
         {
             if (Pages.Count == 0) return;
             from = Math.Max(1, from);
@@ -574,12 +574,11 @@ namespace C1.C1PrintDocument
                 int next = from - 1;
                 pd.PrintPage += (s, e) =>
                 {
-                    if (pd.PrintController is PreviewPrintController) Pages[next].Draw(e.Graphics, e.Graphics.DpiX / 72, next + 1, Pages.Count);
-                    else Pages[next].Draw(e.Graphics, 0, next + 1, Pages.Count);
+                    Pages[next].Draw(e.Graphics, 0, next + 1, Pages.Count);
                     next++;
                     e.HasMorePages = next < to;
                 };
-                pd.PrintController = controller ?? new StandardPrintController();
+                pd.PrintController = new StandardPrintController();
                 pd.Print();
             }
         }

@@ -15,7 +15,6 @@ namespace C1.C1PrintDocument
         string _name = "";
 
         public new string PrinterName { get { return _name; } set { _name = value ?? ""; } }
-        public new bool IsValid { get { return InstalledPrinters.Cast<string>().Contains(_name); } }
 
         public new PaperSizeCollection PaperSizes
         {
@@ -45,7 +44,7 @@ namespace C1.C1PrintDocument
         {
             string setting = Environment.GetEnvironmentVariable("PRINT_STANDIN_PRINTER");
             if (!string.IsNullOrEmpty(setting)) return setting;
-            if (IsValid) return _name;
+            if (InstalledPrinters.Cast<string>().Contains(_name)) return _name;
             return new PrinterSettings().PrinterName;
         }
 

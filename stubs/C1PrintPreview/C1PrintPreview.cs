@@ -216,7 +216,7 @@ namespace C1.Win.C1PrintPreview
                     if (PrinterSettings.PrintRange == PrintRange.SomePages) { fromPage = PrinterSettings.FromPage; toPage = PrinterSettings.ToPage; }
                 }
             }
-            _document.Print(PrinterSettings, _document.PageSettings, fromPage, toPage, null);
+            _document.Print(PrinterSettings, _document.PageSettings, fromPage, toPage);
             return true;
         }
     }
