@@ -13,7 +13,6 @@ using System.IO;
 using System.Linq;
 using System.Runtime.CompilerServices;
 using System.Runtime.Serialization.Formatters.Binary;
-using System.Text;
 using C1.C1PrintDocument.Util;
 
 [assembly: InternalsVisibleTo("C1.Win.C1PrintPreview")]
@@ -75,13 +74,6 @@ namespace C1.C1PrintDocument
         /// <summary>"color:False;landscape:False;margins:l,r,t,b;papersize:w,h,name" in hundredths of an inch.</summary>
         public string C1DPageSettings
         {
-            get
-            {
-                DocumentPageSettings p = PageSettings;
-                return string.Format(CultureInfo.InvariantCulture, "color:{0};landscape:{1};margins:{2},{3},{4},{5};papersize:{6},{7},{8}",
-                    p.Color, p.Landscape, p.Margins.Left, p.Margins.Right, p.Margins.Top, p.Margins.Bottom,
-                    p.PaperSize.Width, p.PaperSize.Height, Convert.ToBase64String(Encoding.Unicode.GetBytes(p.PaperSize.PaperName)));
-            }
             set
             {
                 foreach (string part in (value ?? "").Split(';'))
