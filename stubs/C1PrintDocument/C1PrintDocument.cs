@@ -440,7 +440,7 @@ namespace C1.C1PrintDocument
             else if (ro is RenderTable)
             {
                 TableLayout layout = new TableLayout(this, (RenderTable)ro, availW);
-                TableItem t = layout.Build(p.X, p.Y, 0, layout.RowCount);
+                TableItem t = layout.Build(p.X, p.Y);
                 t.Layer = layer;
                 page.Items.Add(t);
                 return t.Bounds;

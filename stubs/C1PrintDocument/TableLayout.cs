@@ -19,7 +19,6 @@ namespace C1.C1PrintDocument
         readonly int _headerRows;
         readonly List<TableCellRenderedEventArgs> _placed = new List<TableCellRenderedEventArgs>();
         public float Width { get { return _colW.Sum(); } }
-        public int RowCount { get { return _rows.Count; } }
         public float TotalHeight { get { return _rows.Sum(r => r.Height); } }
 
         public TableLayout(C1PrintDocument doc, RenderTable table, float availW)
@@ -252,7 +251,7 @@ namespace C1.C1PrintDocument
             return item.Bounds;
         }
 
-        public TableItem Build(float x, float y, int from, int count) { return Build(x, y, Enumerable.Range(from, count).Select(Whole).ToList()); }
+        public TableItem Build(float x, float y) { return Build(x, y, Enumerable.Range(0, _rows.Count).Select(Whole).ToList()); }
 
         TableItem Build(float x0, float y0, List<Piece> rows)
         {
