@@ -128,12 +128,22 @@ namespace App.Data
 			}
 		}
 
-		/// <summary>Keeps the value a field of the item had before the running change replaced it.</summary>
+		/// <summary>Keeps the value a field of the item had before the running change or batch replaced it.</summary>
 		internal static void RecordUndo(DataItem item, int field, object oldValue)
 		{
-			RowEventSink sink = item.Rowset.Session.GetCurrentThreadContext();
+			RowsetSession session = item.Rowset.Session;
+			RowEventSink sink = session.GetCurrentThreadContext();
 			if (sink == null)
+			{
+				// A delete runs outside the change pipeline: a running batch keeps it at once.
+				if (session.IsBatching)
+				{
+					UndoLog log = new UndoLog();
+					log.Add(item, field, oldValue);
+					session.RecordUndo(log);
+				}
 				return;
+			}
 			if (sink.dqe == null)
 				sink.dqe = new UndoLog();
 			sink.dqe.Add(item, field, oldValue);

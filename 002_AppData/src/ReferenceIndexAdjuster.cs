@@ -123,6 +123,7 @@ namespace App.Data
 								sink.Suspend(reference.dvr);
 							}
 							try {
+								Notification.RecordUndo((DataItem)reference.dvr.Items[childIndex], -2, childRow.RowState == DataRowState.Modified ? childRow.ItemArray : null);
 								childRow.Delete();
 							}
 							finally {

@@ -712,6 +712,7 @@ namespace App.Data
 		{
 			App.Data.DataItem item = (DataItem)items[index];
 			RowEventSink sink = session.GetCurrentThreadContext();
+			object[] values = item.StorageRow.RowState == System.Data.DataRowState.Modified ? item.StorageRow.ItemArray : null;
 
 			bool detached = false;
 			if (remove)
@@ -791,6 +792,41 @@ namespace App.Data
 				ReferenceIndexAdjuster adjuster = (App.Data.ReferenceIndexAdjuster)(adjusters[i]);
 				adjuster.Commit();
 			}
+			// Kept after the rows it deleted in the rowsets that refer to it, so it comes back first.
+			if (!remove)
+				Notification.RecordUndo(item, -2, values);
+		}
+
+		/// <summary>
+		/// Undoes the delete of RemoveRow: the storage row and its values come back, the item
+		/// takes its place again and the references to the rows after it move up.
+		/// </summary>
+		internal void RestoreRow(App.Data.DataItem item, object[] values)
+		{
+			int index = item.RowIndex;
+			item.StorageRow.RejectChanges();
+			if (values != null)
+				item.StorageRow.ItemArray = values;
+			for (int position = index; position < items.Count; position++)
+				this.SetRowIndex(position, ((DataItem)items[position]).RowIndex + 1);
+			items.Insert(index, item);
+			foreach (ChildRelation link in editLinks)
+			{
+				RowsetReference reference = link as RowsetReference;
+				for (int i = 0; reference != null && i < reference.dvr.Items.Count; i++)
+				{
+					StorageRow row = reference.dvr.GetDataRow(i);
+					if ((int)row[reference.Index] < index)
+						continue;
+					bool editing = row.HasVersion(System.Data.DataRowVersion.Proposed);
+					if (editing)
+						row.EndEdit();
+					row[reference.Index] = (int)row[reference.Index] + 1;
+					if (editing)
+						row.BeginEdit();
+				}
+			}
+			this.RaiseListChanged(System.ComponentModel.ListChangedType.ItemAdded, index, ChangeSource.None, null, null, null, null);
 		}
 
 		internal void RefreshRows()

@@ -9,7 +9,8 @@ namespace App.Data
 	/// <summary>
 	/// The undo entries of the changes made in a batch of a rowset session: for each value a
 	/// change replaced, the item, the field and the value it had; for each row added, the item
-	/// with the field -1.
+	/// with the field -1; for each row deleted, the item with the field -2 and its values if they
+	/// had been changed.
 	/// </summary>
 	internal class UndoLog
 	{
@@ -33,7 +34,7 @@ namespace App.Data
 			get { return entries; }
 		}
 
-		/// <summary>Records the value the field of the item had before a change (field -1: the item was added).</summary>
+		/// <summary>Records the value the field of the item had before a change (field -1: the item was added; -2: deleted).</summary>
 		internal void Add(DataItem item, int field, object value)
 		{
 			Entry entry = new Entry();
@@ -117,7 +118,7 @@ namespace App.Data
 			return items;
 		}
 
-		/// <summary>Gives every field back its value and takes added rows away, latest change first.</summary>
+		/// <summary>Gives every field back its value, takes added rows away and brings deleted ones back, latest change first.</summary>
 		private void Undo()
 		{
 			ArrayList items = Items();
@@ -130,6 +131,11 @@ namespace App.Data
 			for (int i = entries.Count - 1; i >= 0; i--)
 			{
 				UndoLog.Entry entry = (UndoLog.Entry)entries[i];
+				if (entry.Field == -2 && entry.Item.StorageRow.RowState == DataRowState.Deleted)
+				{
+					entry.Item.Rowset.RestoreRow(entry.Item, (object[])entry.Value);
+					items.Add(entry.Item);
+				}
 				if (items.IndexOf(entry.Item) == -1 || entry.Item.EditState == DataRowStateEnum.Deleted)
 					continue;
 				// An added row goes with its values.
@@ -138,7 +144,7 @@ namespace App.Data
 					entry.Item.RejectChanges();
 					items.Remove(entry.Item);
 				}
-				else if (added.IndexOf(entry.Item) == -1)
+				else if (entry.Field != -2 && added.IndexOf(entry.Item) == -1)
 					entry.Item.Rowset.Columns[entry.Field].SetValue(entry.Item, entry.Value);
 			}
 			foreach (DataItem item in items)

@@ -434,21 +434,26 @@ namespace AppData.Tests
 			Assert.Equal(21f, table.Rows[1]["UnitPrice"]);
 			Assert.Equal(DataRowStateEnum.Modified, table.Rows[1].RowState);
 
-			// One row that breaks a constraint undoes the whole batch.
+			// One row that breaks a constraint undoes the whole batch, deletes included: of a row
+			// edited in it, and of a row changed before it.
+			C1DataRow first = table.Rows[0], second = table.Rows[1], third = table.Rows[2];
 			session.IsBatching = true;
-			table.Rows[0]["UnitPrice"] = 30f;
-			table.Rows[0]["ProductName"] = "Tea";
+			first["UnitPrice"] = 30f;
+			first["ProductName"] = "Tea";
 			C1DataRow added = table.AddNew();
 			added["ProductID"] = 100;
 			added["ProductName"] = "Kvas";
-			table.Rows[1]["UnitPrice"] = -1f;
+			first.Delete();
+			second.Delete();
+			third["UnitPrice"] = -1f;
 			session.IsBatching = false;
 			Assert.Equal(6, table.Rows.Count);
 			Assert.Null(table.Rows.Find(100));
 			Assert.Equal(20f, table.Rows[0]["UnitPrice"]);
 			Assert.Equal("Chai", table.Rows[0]["ProductName"]);
 			Assert.Equal(21f, table.Rows[1]["UnitPrice"]);
-			Assert.Equal("Price must not be negative", table.Rows[1].RowError);
+			Assert.Equal(10f, table.Rows[2]["UnitPrice"]);
+			Assert.Equal("Price must not be negative", table.Rows[2].RowError);
 		}
 
 		[Fact]
