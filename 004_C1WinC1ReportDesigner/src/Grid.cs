@@ -14,21 +14,12 @@ namespace C1.Win.C1ReportDesigner
 		C1ReportDesigner _owner;
 		internal Point _pixPerTick;
 		internal int _minorTicks;
-		bool _enabled;
 
 		internal Grid(C1ReportDesigner owner)
 		{
 			_owner = owner;
 			_minorTicks = 8;
 			_pixPerTick = new Point(Math.Max(owner.ToPixelsX(1440.0 / _minorTicks), 1), Math.Max(owner.ToPixelsY(1440.0 / _minorTicks), 1));
-			_enabled = true;
-		}
-
-		[DefaultValue(true), Description("Gets or sets whether fields and edges snap to the grid.")]
-		public bool Enabled
-		{
-			get { return _enabled; }
-			set { _enabled = value; }
 		}
 
 		/// <summary>
@@ -38,8 +29,6 @@ namespace C1.Win.C1ReportDesigner
 		internal Point SnapToGrid(HitTestInfo ht)
 		{
 			Point pt = new Point(ht.X, ht.Y);
-			if (!_enabled)
-				return pt;
 			Point scroll = _owner.ScrollPosition;
 			int x0 = _owner._cxRuler + scroll.X;
 			pt.X = x0 + Snap(pt.X - x0, _pixPerTick.X);

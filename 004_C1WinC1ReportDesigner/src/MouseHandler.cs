@@ -407,8 +407,8 @@ namespace C1.Win.C1ReportDesigner
 			if (rc.X + dx < minX)
 				dx = minX - rc.X;
 			// The top limit is the ruler plus 280 twips converted to pixels, so dragged fields
-			// cannot pass above that band.
-			int minY = _owner._cyRuler + _owner.ToPixelsY(280);
+			// cannot pass above that band (on screen, so the scroll position is added).
+			int minY = _owner._cyRuler + _owner.ToPixelsY(280) + _owner.ScrollPosition.Y;
 			if (rc.Y + dy < minY)
 				dy = minY - rc.Y;
 

@@ -338,7 +338,13 @@ namespace C1WinC1ReportDesigner.Tests
 			Assert.Equal(0, F("A").Top, 3);
 			Assert.Equal(480, F("A").Height, 3);
 
-			_designer.Wheel(120);
+			// scrolled on to the detail band's top: a field dragged up stops there, not lower
+			_designer.Wheel(-120);
+			sy = _designer.ScrollPosition.Y;
+			_designer.Drag(187, 197 + sy, 187, 185 + sy);
+			Assert.Equal(0, F("B").Top, 3);
+
+			_designer.Wheel(240);
 			Assert.Equal(0, _designer.ScrollPosition.Y);
 		}
 

@@ -82,11 +82,10 @@ namespace C1.Win.C1Spell
 				// and produces an object of this class.
 				DialogProperty dp = new DialogProperty();
 
-				// Pieces that do not split into exactly one name and one value are skipped, and
-				// unknown names are ignored. Any property not read keeps its default: a null title
-				// and font, and location 0,0.
-				// Splits only at the commas that start a name: the font and location texts hold
-				// commas of their own.
+				// The string is split at the commas that start a name (Title=, Font=, Location=),
+				// not at the commas the font and location texts hold. Pieces that do not split at '='
+				// into exactly one name and one value are skipped, and unknown names are ignored.
+				// Any property not read keeps its default: a null title and font, and location 0,0.
 				string[] properties = System.Text.RegularExpressions.Regex.Split(str, ",(?=Title=|Font=|Location=)");
 				if( properties != null )
 				{
