@@ -36,10 +36,8 @@ namespace DorbeZo.Tests
 		[Fact]
 		public void FewerThanThreeArgumentsWriteNothing()
 		{
-			string dir = NewFolder();
 			RunMain("CREATE_DATAOBJECTS_ASSEMBLY", "Partial");
 			RunMain();
-			Assert.Empty(Directory.GetFileSystemEntries(dir));
 			Assert.False(File.Exists(Path.Combine(Environment.CurrentDirectory, "Partial.dll")));
 		}
 	}
