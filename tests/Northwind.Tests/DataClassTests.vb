@@ -154,4 +154,17 @@ Public Class DataClassTests
         Assert.Equal("Berlin", Row("ShipCity"))
         Assert.True(Row.IsNull("ShipRegion"))
     End Sub
+
+    <Fact>
+    Public Sub NewOrderForACustomerWithoutOrdersReachesTheDatabase()
+        Dim Row As C1DataRow = Ds.GetTableView("CustOrdersDetails").AddNew()
+        Row("CustomerID") = "SEVES"
+        Row("OrderID") = 11002
+        Row.EndEdit()
+        Assert.Equal("Seven Seas Imports", Row("ShipName"))
+        Assert.Equal("London", Row("ShipCity"))
+        Assert.Equal("UK", Row("ShipCountry"))
+        Ds.Update()
+        Assert.Equal("Seven Seas Imports|London|UK", Scalar("SELECT ShipName || '|' || ShipCity || '|' || ShipCountry FROM Orders WHERE OrderID = ? AND CustomerID = ?", 11002, "SEVES"))
+    End Sub
 End Class
