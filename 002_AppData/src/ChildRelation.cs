@@ -158,7 +158,9 @@ namespace App.Data
 		{
 			if (rowIndex < 0 || rowIndex >= dvr.Items.Count)
 				return -1;
-			return ReadIndex(((DataItem)dvr.Items[rowIndex]).StorageRow, Index);
+			// A new row whose referenced new row was cancelled first refers past the end of ChildRowset.
+			int index = ReadIndex(((DataItem)dvr.Items[rowIndex]).StorageRow, Index);
+			return index < childRowset.Items.Count ? index : -1;
 		}
 
 		/// <summary>The row position kept in the column of the storage row (its original value once deleted), or -1.</summary>

@@ -164,6 +164,13 @@ namespace AppData.Tests
 			cancelled.CancelEdit();
 			Assert.Equal(7, table.Rows.Count);
 			Assert.Equal(-1, table.Rows.IndexOf(cancelled));
+			// So does one added through the view (which holds the six rows fetched), with its view row.
+			C1DataTable view = table.DataSet.GetTableView("Products");
+			cancelled = view.AddNew();
+			cancelled["ProductName"] = "Mate";
+			cancelled.CancelEdit();
+			Assert.Equal(6, view.Rows.Count);
+			Assert.Equal(7, table.Rows.Count);
 		}
 
 		[Fact]
