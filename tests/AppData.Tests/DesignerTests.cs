@@ -85,6 +85,29 @@ namespace AppData.Tests
 			}
 		}
 
+		/// <summary>The context the property grid gives a field's converter.</summary>
+		class FieldContext : ITypeDescriptorContext
+		{
+			public object Instance { get; set; }
+			public IContainer Container => null;
+			public PropertyDescriptor PropertyDescriptor => null;
+			public void OnComponentChanged() {}
+			public bool OnComponentChanging() => true;
+			public object GetService(Type type) => null;
+		}
+
+		[Fact]
+		public void NativeTypeShowsAsANameOfTheProvidersEnumeration()
+		{
+			Schema schema = new Schema();
+			Northwind.AddConnection(schema, database).CustomProviderInfo.NativeTypeTypeName = "System.Data.DbType";
+			FieldContext context = new FieldContext { Instance = Northwind.AddTable(schema, "Products", "ProductID Int32").Fields[0] };
+			TypeConverter converter = TypeDescriptor.GetProperties(context.Instance)["NativeDbType"].Converter;
+
+			Assert.Equal("Int32", converter.ConvertTo(context, null, 11, typeof(string)));
+			Assert.Equal(16, converter.ConvertFrom(context, null, "String"));
+		}
+
 		[Fact]
 		public void ImportAddsTheAbsentTablesFieldsAndRelations()
 		{

@@ -306,6 +306,8 @@ namespace App.Data.Designer
 				Type native = Type.GetType(provider.NativeTypeTypeName);
 				if (native == null)
 					native = Type.GetType(provider.NativeTypeTypeName + ", " + provider.AssemblyName);
+				if (native == null)
+					native = typeof(DbType).Assembly.GetType(provider.NativeTypeTypeName);
 				if (native != null && native.IsEnum)
 					return native;
 			}
