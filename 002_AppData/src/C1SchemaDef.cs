@@ -109,10 +109,12 @@ namespace App.Data
 					Table table = dataSetDef.Schema.Tables[tableLogic.Table];
 					if (table == null)
 						continue;
-					table.RowPrototype = new TableRow(tableLogic);
 					Rowset rowset = session.GetDataTable(table);
 					if (rowset != null)
+					{
+						rowset.rowPrototype = new TableRow(tableLogic);
 						rowset.DataTable.Logic = logic;
+					}
 					continue;
 				}
 				C1DataSetLogic dataSetLogic = logic as C1DataSetLogic;
@@ -120,10 +122,12 @@ namespace App.Data
 					continue;
 				foreach (TableView tableView in dataSetDef.TableViews)
 				{
-					tableView.RowPrototype = new DataSetRow(dataSetLogic);
 					Rowset rowset = session.GetDataGenerator(tableView);
 					if (rowset != null)
+					{
+						rowset.rowPrototype = new DataSetRow(dataSetLogic);
 						rowset.DataTable.Logic = logic;
+					}
 				}
 			}
 		}

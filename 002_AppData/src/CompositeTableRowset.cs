@@ -395,7 +395,7 @@ namespace App.Data
 		{
 			// Each composite row gets its own copy of the row prototype, which is linked back to
 			// it.
-			C1DataRow userRow = baseTable.RowPrototype.Clone();
+			C1DataRow userRow = rowPrototype.Clone();
 
 			// item
 			CompositeTableRow row = new CompositeTableRow(this, storageRow, userRow);

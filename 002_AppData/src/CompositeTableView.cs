@@ -113,7 +113,7 @@ namespace App.Data
 			if(row.RowState == DataRowState.Detached)
 				storage.Rows.Add(row);
 
-			C1DataRow userRow = baseTable.RowPrototype.Clone();
+			C1DataRow userRow = rowPrototype.Clone();
 
 			// item
 			CompositeTableViewRow item = new CompositeTableViewRow(this, row, userRow);

@@ -584,7 +584,7 @@ namespace App.Data
 				if (item.StorageRow == row)
 					return item.UserRow;
 			}
-			C1DataRow userRow = rowset.Entity.RowPrototype.Clone();
+			C1DataRow userRow = rowset.rowPrototype.Clone();
 			userRow.ItemHandle = new SimpleTableRow(rowset, row, userRow);
 			return userRow;
 		}

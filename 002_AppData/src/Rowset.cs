@@ -58,6 +58,9 @@ namespace App.Data
 
 		protected System.Collections.ArrayList editingRows = new System.Collections.ArrayList();
 
+		/// <summary>The row the rowset's rows are cloned from: its table's, or one the data set's logic gave it.</summary>
+		internal C1DataRow rowPrototype;
+
 		protected System.Collections.ArrayList errorItems;
 
 		protected System.Collections.ArrayList dependentViews;
@@ -86,6 +89,7 @@ namespace App.Data
 			// Every table gets a row prototype before columns and items are created.
 			if (baseTable.RowPrototype == null)
 				baseTable.RowPrototype = new C1DataRow();
+			rowPrototype = baseTable.RowPrototype;
 			columns = new ColumnCollection(this);
 			items = new ItemList(this);
 			dataTable = new C1DataTable(this);

@@ -54,7 +54,7 @@ namespace App.Data
 		// A detached storage row is added to the view storage before it is wrapped.
 		if (row.RowState == System.Data.DataRowState.Detached)
             storage.Rows.Add(row);
-		C1DataRow udr = baseTable.RowPrototype.Clone();
+		C1DataRow udr = rowPrototype.Clone();
 		SimpleTableViewRow item = new SimpleTableViewRow(this, row, udr);
 		udr.ItemHandle = item;
 		Items.Add(item);

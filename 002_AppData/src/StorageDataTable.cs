@@ -166,7 +166,7 @@ namespace App.Data
 
         internal override DataItem WrapRow(StorageRow row)
         {
-            C1DataRow udr = baseTable.RowPrototype.Clone();
+            C1DataRow udr = rowPrototype.Clone();
             SimpleTableRow item = new SimpleTableRow(this, row, udr);
             udr.ItemHandle = item;
             Items.Add(item);

@@ -129,6 +129,10 @@ namespace AppData.Tests
 
 			dataSet.GetTableView("Customers").Rows[2]["City"] = "Salem";
 			dataSet.GetTableView("Products").Rows[0]["ProductName"] = "Tea";
+			// A data set not given the schema component raises none of its logic's events.
+			C1DataSet other = new C1DataSet(schemaDef.Schema, "Shop");
+			other.Fill();
+			other.GetTableView("Customers").Rows[2]["City"] = "Portland";
 
 			Assert.Equal(new string[] { "City: Eugene -> Salem, row Salem" }, changes);
 		}
