@@ -159,19 +159,26 @@ namespace App.Data
 
 		/// <summary>
 		/// Fills the tables and views of the data set from the database, the rows of a view limited
-		/// by its filter conditions. Relations are checked once every view is filled; a fill that
-		/// fails leaves the data set empty.
+		/// by its filter conditions. Relations are checked once every view is filled, and not at all
+		/// where a view is virtual (it holds a page of its rows at a time); a fill that fails leaves
+		/// the data set empty.
 		/// </summary>
 		public void Fill(FilterConditions filter)
 		{
 			EnsureStructure();
 			RowsetSession rowsetSession = diagramSession.RowsetSession;
 			bool enforceConstraints = rowsetSession.EnforceConstraints;
+			foreach (TableView tableView in dataSetDef.TableViews)
+			{
+				if (tableView.DataAccessMode == DataAccessModeEnum.VirtualUnlimited || tableView.DataAccessMode == DataAccessModeEnum.VirtualAutomatic)
+					enforceConstraints = false;
+			}
 			rowsetSession.EnforceConstraints = false;
 			try
 			{
 				rowsetSession.ClearAll();
 				loader.FetchData(filter, null, null, null, false);
+				rowsetSession.EnforceConstraints = enforceConstraints;
 			}
 			catch
 			{
@@ -180,7 +187,6 @@ namespace App.Data
 				rowsetSession.EnforceConstraints = enforceConstraints;
 				throw;
 			}
-			rowsetSession.EnforceConstraints = enforceConstraints;
 		}
 
 		/// <summary>The data table of the table view of that name; null if the data set has none.</summary>

@@ -117,13 +117,14 @@ namespace App.Data
 			get { return transaction; }
 		}
 
-		/// <summary>Opens the connection through the provider its ConnectionType names.</summary>
+		/// <summary>Opens the connection through the provider its ConnectionType names, with the settings it has now.</summary>
 		internal void Open()
 		{
-			if (dbConnection == null)
+			if (dbConnection == null || dbConnection.State != ConnectionState.Open)
+			{
 				dbConnection = CreateDbConnection();
-			if (dbConnection.State != ConnectionState.Open)
 				dbConnection.Open();
+			}
 		}
 
 		internal void Close()

@@ -136,6 +136,8 @@ namespace App.Data
 				m_internalLoader = new SchemaLoader(m_internalSession);
 				m_internalLoader.Load();
 				m_internalSession.RowsetSession.SetRowsetsMode(true);
+				// The session holds one view's page without the rows it refers to, as a fill holds them before its check.
+				m_internalSession.RowsetSession.EnforceConstraints = false;
 			}
 			m_internalSession.RowsetSession.ClearAll();
 			VirtualFetchInfo info = new VirtualFetchInfo(m_rowsetTable.Name, m_rowsetSortOrder);

@@ -170,6 +170,8 @@ namespace AppData.Tests
 		[Fact]
 		public void ConnectionThatPointsNowhereFails()
 		{
+			// Set after a fill, the string applies to the next one.
+			Fill();
 			schema.Connections[0].ConnectionString = "Data Source=" + Path.Combine(database, "missing", "x.db");
 			C1DataSet dataSet = new C1DataSet(schema, "CustOrders");
 			Assert.Throws<SqliteException>(() => dataSet.Fill());
@@ -188,6 +190,24 @@ namespace AppData.Tests
 			SqliteException error = Assert.Throws<SqliteException>(() => dataSet.Fill(filter));
 			Assert.Contains("Missing", error.Message);
 			Assert.Empty(dataSet.GetTableView("Orders").Rows);
+			// With the details back, the orders of other customers break the relation.
+			((DbTable)schema.Tables["Order Details"]).DbTableName = "Order Details";
+			Assert.Throws<System.Data.ConstraintException>(() => dataSet.Fill(filter));
+			Assert.Empty(dataSet.GetTableView("Orders").Rows);
+		}
+
+		[Fact]
+		public void VirtualViewsReadTheirRowsUnderAnEnforcedRelation()
+		{
+			TableView customers = schema.DataSetDefs["CustOrders"].TableViews["Customers"];
+			TableView orders = schema.DataSetDefs["CustOrders"].TableViews["Orders"];
+			customers.DataAccessMode = DataAccessModeEnum.VirtualAutomatic;
+			orders.DataAccessMode = DataAccessModeEnum.VirtualUnlimited;
+			customers.VirtualSegmentSize = orders.VirtualSegmentSize = 2;
+			C1DataSet dataSet = Fill();
+
+			Assert.Equal("SEVES", dataSet.GetTableView("Customers").Rows[4]["CustomerID"]);
+			Assert.Equal(10250, dataSet.GetTableView("Orders").Rows[2]["OrderID"]);
 		}
 	}
 }
