@@ -457,19 +457,20 @@ Partial Public Class FenreVia
     ' The line width is 2 pixels expressed in DefaultUnit. Lines are pushed out by one width so
     ' they sit just outside the body area.
     widthLine = ut.ConvertUnit(ut.Value, UnitTypeEnum.Pixels, Doc.DefaultUnit)
-    ' Height drops the header and footer bands from the body area and adds one line width at
-    ' each edge. With body 100 x 200, a line width of 1 and header and footer of 10 each, h =
-    ' 200 + 2 - 20 = 182 and w = 102.
-    Dim h As Double = Doc.BodyAreaSize.Height + 2 * widthLine - Doc.PageHeader.Height - Doc.PageFooter.Height
+    ' Direct coordinates start at the top of the header band, and the body area (the band
+    ' between header and footer) begins one header height below it. With a header of 10, a body
+    ' of 100 x 180 and a line width of 1, t = 9, h = 10 + 180 + 2 = 192 and w = 102.
+    Dim t As Double = Doc.PageHeader.Height - widthLine
+    Dim h As Double = Doc.PageHeader.Height + Doc.BodyAreaSize.Height + 2 * widthLine
     Dim w As Double = Doc.BodyAreaSize.Width + 2 * widthLine
 
-    If _btop Then Doc.RenderDirectLine(-widthLine, -widthLine, w, -widthLine, Doc.Style)
+    If _btop Then Doc.RenderDirectLine(-widthLine, t, w, t, Doc.Style)
     If _bbottom Then Doc.RenderDirectLine(-widthLine, h, w, h, Doc.Style)
     If _bmiddle Then
-      Doc.RenderDirectLine(w / 2, -widthLine, w / 2, h, Doc.Style)
+      Doc.RenderDirectLine(w / 2, t, w / 2, h, Doc.Style)
     End If
-    If _bleft Then Doc.RenderDirectLine(-widthLine, -widthLine, -widthLine, h, Doc.Style)
-    If _bright Then Doc.RenderDirectLine(w, -widthLine, w, h, Doc.Style)
+    If _bleft Then Doc.RenderDirectLine(-widthLine, t, -widthLine, h, Doc.Style)
+    If _bright Then Doc.RenderDirectLine(w, t, w, h, Doc.Style)
 
     Doc.PageLayer = DocumentPageLayerEnum.OverContent
   End Sub

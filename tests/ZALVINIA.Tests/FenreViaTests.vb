@@ -119,6 +119,41 @@ Public Class FenreViaTests
     End Sub
 
     <Fact>
+    Public Sub PageBordersRunAlongTheBodyBetweenHeaderAndFooter()
+        Using vp As New FenreVia
+            vp.Header = "top"
+            vp.Footer = "bottom"
+            vp.PageBorder = PageBorderSettings.pbAll
+            vp.StartDoc()
+            For i As Integer = 1 To 60
+                vp.Paragraph = "line " & i
+            Next
+            vp.EndDoc()
+            ' rows dark across the printable width, in twips from its top (1in margins, 96 dpi)
+            Dim page As Bitmap = DirectCast(vp.Controls(0), C1.Win.C1PrintPreview.C1PrintPreview).Pages(0).PageImage
+            Dim lines As New List(Of Double)
+            For y As Integer = 0 To page.Height - 1
+                Dim dark As Integer = 0
+                For x As Integer = 96 To page.Width - 97 Step 4
+                    If page.GetPixel(x, y).R < 128 Then dark += 1
+                Next
+                If dark > (page.Width - 192) / 4 * 0.9 Then lines.Add((y - 96) * 15)
+            Next
+            Assert.Equal(1, vp.FindText("top"))
+            Assert.True(lines.First() > vp.Y1)
+            Assert.Equal(1, vp.FindText("bottom"))
+            Dim footerBottom As Double = vp.Y2
+            Assert.Equal(1, vp.FindText("line"))
+            Dim bodyTop As Double = vp.Y1, bodyBottom As Double = vp.Y2
+            Do While vp.FindText("line", False, 1, 1, bodyBottom) = 1
+                bodyBottom = vp.Y2
+            Loop
+            Assert.DoesNotContain(lines, Function(l) l > bodyTop + 60 AndAlso l < bodyBottom - 60)
+            Assert.True(lines.Last() > bodyBottom AndAlso lines.Last() < footerBottom)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AnOverlayDrawsOnTheGivenPageOfAFinishedDocument()
         Using vp As New FenreVia
             vp.StartDoc()
