@@ -1,8 +1,8 @@
 // Stand-in for the C1.C1PrintDocument library (not available here): printer and page settings.
 // They take any printer name and offer the standard paper sizes, sources and resolutions with their
-// kinds, as .NET does, without asking the printer; the print path hands them on as
-// System.Drawing.Printing settings to the printer named by the PRINT_STANDIN_PRINTER environment
-// variable, else to the named printer when it is installed, else to this machine's default printer.
+// kinds, as .NET does, without asking the printer; they start with this machine's default printer,
+// and the print path hands them on as System.Drawing.Printing settings to the named printer when it
+// is installed, else to the default printer.
 using System;
 using System.Drawing.Printing;
 using System.Linq;
@@ -12,7 +12,7 @@ namespace C1.C1PrintDocument
 {
     public class DocumentPrinterSettings : PrinterSettings
     {
-        string _name = "";
+        string _name = new PrinterSettings().PrinterName;
 
         public new string PrinterName { get { return _name; } set { _name = value ?? ""; } }
 
@@ -42,8 +42,6 @@ namespace C1.C1PrintDocument
         /// <summary>The printer that printing goes to: see the note at the top of this file.</summary>
         internal string TargetPrinter()
         {
-            string setting = Environment.GetEnvironmentVariable("PRINT_STANDIN_PRINTER");
-            if (!string.IsNullOrEmpty(setting)) return setting;
             if (InstalledPrinters.Cast<string>().Contains(_name)) return _name;
             return new PrinterSettings().PrinterName;
         }
