@@ -187,12 +187,12 @@ namespace C1.C1PrintDocument
         }
     }
 
-    /// <summary>A table: its cells' items, and its rows' texts for HTML.</summary>
+    /// <summary>A table: its cells' items, and its rows' texts with their column and row spans for HTML.</summary>
     [Serializable]
     internal class TableItem : PageItem
     {
         public readonly List<PageItem> Parts = new List<PageItem>();
-        public readonly List<List<string>> Rows = new List<List<string>>();
+        public readonly List<List<Tuple<string, int, int>>> Rows = new List<List<Tuple<string, int, int>>>();
 
         public override void Draw(Graphics g, float k, int pageNo, int pageCount)
         {
@@ -202,10 +202,12 @@ namespace C1.C1PrintDocument
         public override string Html(int pageNo, int pageCount)
         {
             StringBuilder sb = new StringBuilder("<table border=\"1\" cellspacing=\"0\">");
-            foreach (List<string> row in Rows)
+            foreach (List<Tuple<string, int, int>> row in Rows)
             {
                 sb.Append("<tr>");
-                foreach (string cell in row) sb.Append("<td>").Append(TextItem.Encode(Fill(cell, pageNo, pageCount))).Append("</td>");
+                foreach (Tuple<string, int, int> cell in row)
+                    sb.Append("<td").Append(cell.Item2 > 1 ? " colspan=\"" + cell.Item2 + "\"" : "").Append(cell.Item3 > 1 ? " rowspan=\"" + cell.Item3 + "\"" : "")
+                        .Append(">").Append(TextItem.Encode(Fill(cell.Item1, pageNo, pageCount))).Append("</td>");
                 sb.Append("</tr>");
             }
             return sb.Append("</table>").ToString();

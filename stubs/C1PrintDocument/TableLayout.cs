@@ -266,7 +266,7 @@ namespace C1.C1PrintDocument
             {
                 int i = rows[k].Row;
                 Row row = _rows[i];
-                List<string> texts = new List<string>();
+                List<Tuple<string, int, int>> texts = new List<Tuple<string, int, int>>();
                 for (int c = 0; c < _colW.Length; c++)
                 {
                     if (_covered[i, c]) continue;
@@ -289,7 +289,7 @@ namespace C1.C1PrintDocument
                         look.Back = Color.Transparent;
                         item.Parts.Add(look.Item(text, inner, DocumentPageLayerEnum.MainLayer));
                     }
-                    texts.Add(text);
+                    texts.Add(Tuple.Create(text, sc, lastK - k + 1));
                     _placed.Add(new TableCellRenderedEventArgs(row.Band, row.Band.Rows.Items.IndexOf(row.Element), c, text, _doc.ToDefault(rect)));
                     if (cell != null) AddBorders(lines, rect, cell.StyleIfMade, cell.StyleTableCellIfMade, row.Element.StyleTableCellIfMade, _table.Columns[c].StyleTableCellIfMade);
                     // grid lines after this cell and below it

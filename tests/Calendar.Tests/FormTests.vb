@@ -77,6 +77,7 @@ Public Class FormTests
             Dim written As String = File.ReadAllText(html)
             Assert.Contains("Calendar for " & Format(Today.AddMonths(-1), "MMMM yyyy"), written)
             Assert.Matches(">\s*" & Date.DaysInMonth(Today.AddMonths(-1).Year, Today.AddMonths(-1).Month) & "\s*</td>", written)
+            Assert.Contains("<td colspan=""7"">Calendar for", written)
             frm.Close()
         End Using
     End Sub
