@@ -308,6 +308,7 @@ Partial Public Class FenreVia
         CType(Doc.PageFooter, C1.C1PrintDocument.DocumentElementWithRO).RenderObject = _
             MakeHeader(m_footertext, False)
         RaiseEvent AfterFooter()
+        _hasOutlineTag = False
         Doc.StartDoc()
 
         ' save state:

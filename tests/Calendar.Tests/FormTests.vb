@@ -192,6 +192,8 @@ Public Class FormTests
                     Assert.Contains(title, text)
                 Next
                 Assert.Equal(titles(b - 1).Length > 3, vp.PageCount >= 4)
+                ' only the Tags sample has an outline
+                Assert.Equal(b = 3, vp.Controls.OfType(Of C1.Win.C1PrintPreview.C1PrintPreview)().First().NavigationBar.Visible)
             Next
         End Using
     End Sub
