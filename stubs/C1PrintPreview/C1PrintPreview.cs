@@ -124,7 +124,7 @@ namespace C1.Win.C1PrintPreview
             {
                 if (_document != null) { _document.Changed -= DocumentChanged; _document.PagesRedrawn -= PagesRedrawn; }
                 _document = value;
-                if (_document != null) { _document.Changed += DocumentChanged; _document.PagesRedrawn += PagesRedrawn; }
+                if (_document != null) { _document.Changed += DocumentChanged; _document.PagesRedrawn += PagesRedrawn; PageSettings = _document.PageSettings; }
                 DocumentChanged(this, EventArgs.Empty);
             }
         }
@@ -181,7 +181,8 @@ namespace C1.Win.C1PrintPreview
             return new ArrayList(page.Owner.Document.Outline.Where(e => e.Page == pageIndex).ToArray());
         }
 
-        /// <summary>Shows the page setup dialog; True when the user accepted it.</summary>
+        /// <summary>Shows the page setup dialog for PageSettings (the document's, once one is shown, so
+        /// the choice reaches its printing and next layout); True when the user accepted it.</summary>
         public bool PageSetup()
         {
             PageSettings settings = new PageSettings();
