@@ -217,17 +217,25 @@ Partial Public Class FenreVia
     Optional ByVal StartY As Object = Nothing) As Integer
         Get
             If EndPage = -1 Then EndPage = Doc.PageCount
-            Dim comparison As StringComparison = If(CaseSensitive, StringComparison.Ordinal, StringComparison.OrdinalIgnoreCase)
+            Dim comparison As StringComparison = StringComparison.OrdinalIgnoreCase
+            If CaseSensitive Then comparison = StringComparison.Ordinal
+            Dim found As Boolean
+            Dim area As RectangleF
             For page As Integer = Math.Max(StartPage, 1) To EndPage
-                For Each t As KeyValuePair(Of String, RectangleF) In Doc.PageTexts(page - 1).OrderBy(Function(p) p.Value.Top)
+                ' the topmost match on the page
+                For Each t As KeyValuePair(Of String, RectangleF) In Doc.PageTexts(page - 1)
                     If (page > StartPage OrElse t.Value.Top >= CDbl(StartY)) AndAlso t.Key.IndexOf(Text, comparison) >= 0 Then
-                        X1 = t.Value.Left
-                        Y1 = t.Value.Top
-                        X2 = t.Value.Right
-                        Y2 = t.Value.Bottom
-                        Return page
+                        If Not found OrElse t.Value.Top < area.Top Then area = t.Value
+                        found = True
                     End If
                 Next
+                If found Then
+                    X1 = area.Left
+                    Y1 = area.Top
+                    X2 = area.Right
+                    Y2 = area.Bottom
+                    Return page
+                End If
             Next
             Return -1
         End Get

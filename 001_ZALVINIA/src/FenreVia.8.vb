@@ -502,8 +502,21 @@ Partial Public Class FenreVia
         Get
             If Page = 0 Then Page = PreviewPage
             Dim area As RectangleF = RectangleF.FromLTRB(CSng(Left), CSng(Top), CSng(Right), CSng(Bottom))
-            Dim texts = From t In Doc.PageTexts(Page - 1) Where t.Value.IntersectsWith(area) Order By t.Value.Top, t.Value.Left Select t.Key
-            Return String.Join(vbCrLf, texts)
+            Dim texts As New List(Of String)
+            Dim areas As New List(Of RectangleF)
+            Dim i As Integer
+            For Each t As KeyValuePair(Of String, RectangleF) In Doc.PageTexts(Page - 1)
+                If t.Value.IntersectsWith(area) Then
+                    ' insert after the texts above it and those left of it on its line
+                    i = areas.Count
+                    Do While i > 0 AndAlso (areas(i - 1).Top > t.Value.Top OrElse (areas(i - 1).Top = t.Value.Top AndAlso areas(i - 1).Left > t.Value.Left))
+                        i = i - 1
+                    Loop
+                    texts.Insert(i, t.Key)
+                    areas.Insert(i, t.Value)
+                End If
+            Next
+            Return String.Join(vbCrLf, texts.ToArray())
         End Get
     End Property
 
