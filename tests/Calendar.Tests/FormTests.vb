@@ -77,6 +77,7 @@ Public Class FormTests
             Dim written As String = File.ReadAllText(html)
             Assert.Contains("Calendar for " & Format(Today.AddMonths(-1), "MMMM yyyy"), written)
             Assert.Matches(">\s*" & Date.DaysInMonth(Today.AddMonths(-1).Year, Today.AddMonths(-1).Month) & "\s*</td>", written)
+            Assert.Contains("<td colspan=""7"">Calendar for", written)
             frm.Close()
         End Using
     End Sub
@@ -191,6 +192,8 @@ Public Class FormTests
                     Assert.Contains(title, text)
                 Next
                 Assert.Equal(titles(b - 1).Length > 3, vp.PageCount >= 4)
+                ' only the Tags sample has an outline
+                Assert.Equal(b = 3, vp.Controls.OfType(Of C1.Win.C1PrintPreview.C1PrintPreview)().First().NavigationBar.Visible)
             Next
         End Using
     End Sub
