@@ -255,7 +255,7 @@ namespace C1.Win.C1FlexGrid
             return visible;
         }
 
-        /// <summary>Column widths; with ExtendLastCol the last column fills up to the given width.</summary>
+        /// <summary>Column widths; with ExtendLastCol the last column fills up to the given width (on screen the client width left of the scroll bar).</summary>
         int[] ColumnWidths(int fill)
         {
             int[] widths = cols.List.Select(c => c.Width >= 0 ? c.Width : DefaultColWidth).ToArray();
@@ -355,7 +355,7 @@ namespace C1.Win.C1FlexGrid
             if (!redraw) return;
             var depths = new List<int>();
             List<int> visible = VisibleRows(depths);
-            int[] widths = ColumnWidths(ClientSize.Width);
+            int[] widths = ColumnWidths(DisplayRectangle.Width);
             var size = new Size(ColumnWidths(0).Sum(), visible.Count * Rows.DefaultSize);
             if (AutoScrollMinSize != size) AutoScrollMinSize = size;
             e.Graphics.TranslateTransform(AutoScrollPosition.X, AutoScrollPosition.Y);
@@ -369,7 +369,7 @@ namespace C1.Win.C1FlexGrid
             cell = Rectangle.Empty;
             var depths = new List<int>();
             List<int> visible = VisibleRows(depths);
-            int[] widths = ColumnWidths(ClientSize.Width);
+            int[] widths = ColumnWidths(DisplayRectangle.Width);
             int x = p.X - AutoScrollPosition.X, y = p.Y - AutoScrollPosition.Y, i = y / Rows.DefaultSize;
             if (y < 0 || i >= visible.Count) return;
             for (int c = 0, left = 0; c < widths.Length; left += widths[c], c++)
@@ -394,9 +394,12 @@ namespace C1.Win.C1FlexGrid
             base.OnMouseMove(e);
         }
 
+        /// <summary>The pointer leaves the grid, or enters its editor, which keeps it on the edited cell.</summary>
         protected override void OnMouseLeave(EventArgs e)
         {
-            MouseRow = MouseCol = -1;
+            bool onEditor = editor != null && editor.Bounds.Contains(PointToClient(MousePosition));
+            MouseRow = onEditor ? editRow : -1;
+            MouseCol = onEditor ? editCol : -1;
             base.OnMouseLeave(e);
         }
 
@@ -459,7 +462,7 @@ namespace C1.Win.C1FlexGrid
             if (args.Cancel) return;
             var depths = new List<int>();
             int i = VisibleRows(depths).IndexOf(Row);
-            int[] widths = ColumnWidths(ClientSize.Width);
+            int[] widths = ColumnWidths(DisplayRectangle.Width);
             editRow = Row;
             editCol = col;
             object value = this[Row, col];
@@ -473,6 +476,7 @@ namespace C1.Win.C1FlexGrid
                 if (k.KeyCode == Keys.Enter || k.KeyCode == Keys.Escape) { k.Handled = true; EndEdit(k.KeyCode == Keys.Enter); }
             };
             editor.LostFocus += (s, a) => EndEdit(true);
+            editor.MouseLeave += (s, a) => MouseRow = MouseCol = -1;
             Controls.Add(editor);
             editor.Focus();
         }

@@ -133,6 +133,9 @@ Public Class GridSampleTests
                 Send(fg, "OnMouseDown", Mouse(cellX, cellY))
                 Send(fg, "OnDoubleClick", EventArgs.Empty)
                 Dim editor = CType(fg.Controls(0), TextBox)
+                ' The editor opens under the pointer, which so leaves the grid for it.
+                Cursor.Position = fg.PointToScreen(New Point(cellX, cellY))
+                Send(fg, "OnMouseLeave", EventArgs.Empty)
                 editor.Text = value
                 Send(editor, "OnKeyDown", New KeyEventArgs(Keys.Enter))
                 Assert.Equal(CDec(value), fg(r, 3))
