@@ -14,7 +14,7 @@ using System.Windows.Forms;
 
 namespace C1.Win.C1FlexGrid
 {
-    public class C1FlexGrid : ScrollableControl, ISupportInitialize
+    public class C1FlexGrid : ScrollableControl, ISupportInitialize, C1.C1PrintDocument.IPrintableGrid
     {
         const int DefaultColWidth = 64, Indent = 14;
         readonly RowCollection rows;
@@ -27,7 +27,7 @@ namespace C1.Win.C1FlexGrid
         // State of the print job under way.
         PrintGridFlags printFlags;
         string printHeader, printFooter;
-        int printPage, printPageCount;
+        int printPage, printPageCount, printBottom;
 
         public C1FlexGrid()
         {
@@ -544,9 +544,42 @@ namespace C1.Win.C1FlexGrid
             g.ScaleTransform(scale, scale);
             DrawCells(g, pageRows, pageDepths, widths, false);
             g.Restore(state);
+            printBottom = bounds.Top + headerHeight + (int)Math.Ceiling(pageRows.Count * Rows.DefaultSize * scale) + 1;
             DrawParts(g, printHeader, headerFont, new Rectangle(bounds.Left, bounds.Top, bounds.Width, headerHeight));
             DrawParts(g, printFooter, footerFont, new Rectangle(bounds.Left, bounds.Bottom - footerHeight, bounds.Width, footerHeight));
             e.HasMorePages = printPage < printPageCount;
+        }
+
+        /// <summary>Draws the grid into a document as PrintGrid prints it fit to the width, in pages of the
+        /// given height (points), each one an image on a document page of its own.</summary>
+        C1.C1PrintDocument.MeasureInfo C1.C1PrintDocument.IPrintableGrid.Render(C1.C1PrintDocument.C1PrintDocument doc, float width, float height)
+        {
+            const int dpi = 200;
+            printFlags = PrintGridFlags.FitToPage;
+            printHeader = printFooter = null;
+            printPage = 0;
+            var bounds = new Rectangle(0, 0, (int)(width * 100 / 72), (int)(height * 100 / 72));
+            C1.C1PrintDocument.MeasureInfo info;
+            bool more;
+            do
+            {
+                if (printPage > 0) doc.NewPage();
+                var page = new Bitmap(bounds.Width * dpi / 100, bounds.Height * dpi / 100);
+                // At 72 dpi, as on Mono's print surface, text keeps its size in points beside the lines.
+                page.SetResolution(72, 72);
+                using (Graphics g = Graphics.FromImage(page))
+                {
+                    g.ScaleTransform(dpi / 72f, dpi / 72f);
+                    var e = new PrintPageEventArgs(g, bounds, bounds, null);
+                    PrintPage(this, e);
+                    more = e.HasMorePages;
+                }
+                Bitmap drawn = page.Clone(new Rectangle(0, 0, page.Width, Math.Min(page.Height, printBottom * dpi / 100)), page.PixelFormat);
+                drawn.SetResolution(dpi, dpi);
+                page.Dispose();
+                info = doc.RenderBlock(new C1.C1PrintDocument.RenderImage(doc) { Image = drawn });
+            } while (more);
+            return info;
         }
 
         void DrawParts(Graphics g, string text, Font font, Rectangle rect)

@@ -501,6 +501,7 @@ namespace C1.C1PrintDocument
 
         public MeasureInfo RenderBlockC1Printable(object grid, object width = null, object height = null, object printInfo = null, C1DocStyle style = null)
         {
+            if (grid is IPrintableGrid) return ((IPrintableGrid)grid).Render(this, Or(ToPoints(width, ColumnW), ColumnW), Or(ToPoints(height, BodyH), BodyH));
             RenderTable table = ControlPrinter.Table(this, grid, printInfo as ControlPrinters.DataGridPrintInfo, style);
             float w = ToPoints(width, ColumnW);
             if (!float.IsNaN(w)) table.WidthUnit = new Unit(w, UnitTypeEnum.Points);

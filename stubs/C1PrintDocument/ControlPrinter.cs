@@ -1,20 +1,29 @@
 // Stand-in for the C1.C1PrintDocument library (not available here): images of controls, and grids
 // turned into tables. A control is drawn with its children at their offsets (under Mono
 // DrawToBitmap paints no children). Grids: a WinForms DataGrid prints its data source's rows, a
-// DataGridView its visible columns and rows, anything else is read by reflection through
-// Rows.Count, Cols.Count and the indexer Item(row, col).
+// DataGridView its visible columns and rows; a grid with a print of its own (IPrintableGrid) draws
+// itself as that print does.
 using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Drawing;
 using System.Linq;
-using System.Reflection;
+using System.Runtime.CompilerServices;
 using System.Windows.Forms;
 using C1.C1PrintDocument.ControlPrinters;
 
+[assembly: InternalsVisibleTo("C1.Win.C1FlexGrid")]
+[assembly: InternalsVisibleTo("C1.Win.C1TrueDBGrid")]
+
 namespace C1.C1PrintDocument
 {
+    /// <summary>A grid that renders itself into a document through its own print, in the given width and height (points) a page.</summary>
+    internal interface IPrintableGrid
+    {
+        MeasureInfo Render(C1PrintDocument doc, float width, float height);
+    }
+
     internal static class ControlPrinter
     {
         public static Bitmap Image(Control control)
@@ -80,7 +89,6 @@ namespace C1.C1PrintDocument
             List<List<string>> rows = new List<List<string>>();
             if (grid is DataGrid) ReadDataGrid((DataGrid)grid, headers, rows);
             else if (grid is DataGridView) ReadDataGridView((DataGridView)grid, headers, rows);
-            else ReadByReflection(grid, headers, rows);
 
             RenderTable table = new RenderTable(doc);
             if (style != null)
@@ -150,27 +158,6 @@ namespace C1.C1PrintDocument
             {
                 if (row.IsNewRow) continue;
                 rows.Add(columns.Select(c => Text(row.Cells[c.Index].FormattedValue)).ToList());
-            }
-        }
-
-        static object Get(object o, string name)
-        {
-            PropertyInfo p = o.GetType().GetProperty(name, BindingFlags.Public | BindingFlags.Instance);
-            return p == null ? null : p.GetValue(o, null);
-        }
-
-        static void ReadByReflection(object grid, List<string> headers, List<List<string>> rows)
-        {
-            if (grid == null) return;
-            int rowCount = Convert.ToInt32(Get(Get(grid, "Rows"), "Count"));
-            int colCount = Convert.ToInt32(Get(Get(grid, "Cols"), "Count"));
-            PropertyInfo item = grid.GetType().GetProperty("Item", new[] { typeof(int), typeof(int) });
-            if (item == null) return;
-            for (int r = 0; r < rowCount; r++)
-            {
-                List<string> row = new List<string>();
-                for (int c = 0; c < colCount; c++) row.Add(Text(item.GetValue(grid, new object[] { r, c })));
-                rows.Add(row);
             }
         }
     }

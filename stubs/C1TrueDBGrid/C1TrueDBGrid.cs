@@ -84,7 +84,7 @@ namespace C1.Win.C1TrueDBGrid
     }
 
     /// <summary>A data-bound grid that shows the records of its DataSource in one of several views.</summary>
-    public class C1TrueDBGrid : DataGridView
+    public class C1TrueDBGrid : DataGridView, C1.C1PrintDocument.IPrintableGrid
     {
         private object dataSource;
         private DataViewEnum dataView = DataViewEnum.Normal;
@@ -143,6 +143,12 @@ namespace C1.Win.C1TrueDBGrid
         public SplitCollection Splits { get { return splits; } }
 
         public PrintInfo PrintInfo { get { return printInfo; } }
+
+        /// <summary>Drawn into a document as its PrintInfo prints it, at the given width.</summary>
+        C1.C1PrintDocument.MeasureInfo C1.C1PrintDocument.IPrintableGrid.Render(C1.C1PrintDocument.C1PrintDocument doc, float width, float height)
+        {
+            return printInfo.Render(doc, width);
+        }
 
         private DataView Records()
         {

@@ -101,7 +101,15 @@ namespace C1.Win.C1TrueDBGrid
             Band(doc.PageHeader, PageHeader, PageHeaderHeight, PageHeaderStyle);
             Band(doc.PageFooter, PageFooter, PageFooterHeight, null);
             doc.StartDoc();
-            float bodyW = doc.BodyAreaSize.Width, used = 0;
+            Render(doc, doc.BodyAreaSize.Width);
+            doc.EndDoc();
+            return doc;
+        }
+
+        /// <summary>The grid's tables at the given width (points), each run of columns from a new page.</summary>
+        internal MeasureInfo Render(C1PrintDocument.C1PrintDocument doc, float bodyW)
+        {
+            float used = 0;
             List<List<DataGridViewColumn>> runs = new List<List<DataGridViewColumn>> { new List<DataGridViewColumn>() };
             foreach (DataGridViewColumn column in grid.Columns.Cast<DataGridViewColumn>().Where(c => c.Visible).OrderBy(c => c.DisplayIndex))
             {
@@ -114,13 +122,13 @@ namespace C1.Win.C1TrueDBGrid
                 runs[runs.Count - 1].Add(column);
                 used += Points(column.Width);
             }
+            MeasureInfo info = null;
             for (int i = 0; i < runs.Count; i++)
             {
                 if (i > 0) doc.NewPage();
-                doc.RenderBlock(Table(doc, runs[i], bodyW));
+                info = doc.RenderBlock(Table(doc, runs[i], bodyW));
             }
-            doc.EndDoc();
-            return doc;
+            return info;
         }
 
         /// <summary>Whether a column that crosses the page edge is cut there.</summary>
@@ -173,7 +181,7 @@ namespace C1.Win.C1TrueDBGrid
                 if (sum > bodyW && Clipped) { if (last) widths[c] -= sum - bodyW; }
                 else if (sum > bodyW || FillAreaWidth == FillEmptyEnum.ExtendAll) widths[c] *= bodyW / sum;
                 else if (FillAreaWidth == FillEmptyEnum.ExtendLast && last) widths[c] += bodyW - sum;
-                table.Columns[c].Width = widths[c];
+                table.Columns[c].Width = doc.FromPoints(widths[c]);
             }
             Color headerBack = grid.ColumnHeadersDefaultCellStyle.BackColor;
             table.Header.StyleTableCell.BackColor = UseGridColors && !headerBack.IsEmpty ? headerBack : Color.Gainsboro;
@@ -198,8 +206,8 @@ namespace C1.Win.C1TrueDBGrid
                         table.Body.Cell(r, c).RenderText.Text = Fit(g, text, font, widths[c] - 4, maxH - 4, wrap);
                     }
                     TableRow printed = table.Body.Rows[r++];
-                    if (VarRowHeight == RowHeightEnum.FixedHeight) printed.Height = Points(row.Height);
-                    else if (VarRowHeight == RowHeightEnum.RestrictedHeight && MaxRowHeight > 0 && textH > MaxRowHeight) printed.Height = MaxRowHeight;
+                    if (VarRowHeight == RowHeightEnum.FixedHeight) printed.Height = doc.FromPoints(Points(row.Height));
+                    else if (VarRowHeight == RowHeightEnum.RestrictedHeight && MaxRowHeight > 0 && textH > MaxRowHeight) printed.Height = doc.FromPoints(MaxRowHeight);
                     if (UseGridColors && !row.DefaultCellStyle.BackColor.IsEmpty) printed.StyleTableCell.BackColor = row.DefaultCellStyle.BackColor;
                     if (row.DefaultCellStyle.Font != null) printed.StyleTableCell.Font = row.DefaultCellStyle.Font;
                 }

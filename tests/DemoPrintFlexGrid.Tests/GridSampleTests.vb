@@ -196,30 +196,36 @@ Public Class GridSampleTests
         End Using
     End Sub
 
+    ''' <summary>Clicks the button, and while the modal preview shows reads its page count and first page, then closes it.</summary>
+    Private Shared Function Preview(button As Button, ByRef pageCount As Integer) As Bitmap
+        Dim first As Bitmap = Nothing, count As Integer = 0
+        Dim timer As New Timer With {.Interval = 200}
+        AddHandler timer.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms
+                                       Dim pp = TryCast(f, frmPreview)
+                                       If pp Is Nothing Then Continue For
+                                       timer.Stop()
+                                       Dim pv = Find(Of C1.Win.C1PrintPreview.C1PrintPreview)(pp, "C1PrintPreview1")
+                                       count = pv.PageCount
+                                       first = New Bitmap(pv.Pages(0).PageImage)
+                                       pp.Close()
+                                       Exit For
+                                   Next
+                               End Sub
+        timer.Start()
+        button.PerformClick()
+        timer.Dispose()
+        pageCount = count
+        Return first
+    End Function
+
     <Fact>
     Public Sub ShowGridPreviewsGridPagesWithBands()
         Using main As New MainFrm
             main.Show()
             Dim frm = Open(main, Function() New frmSubtotals)
             Dim pageCount As Integer = 0
-            Dim first As Bitmap = Nothing
-            ' Reads the preview's first page while the modal window shows, then closes it.
-            Dim timer As New Timer With {.Interval = 200}
-            AddHandler timer.Tick, Sub()
-                                       For Each f As Form In Application.OpenForms
-                                           Dim pp = TryCast(f, frmPreview)
-                                           If pp Is Nothing Then Continue For
-                                           timer.Stop()
-                                           Dim preview = Find(Of C1.Win.C1PrintPreview.C1PrintPreview)(pp, "C1PrintPreview1")
-                                           pageCount = preview.PageCount
-                                           first = New Bitmap(preview.Pages(0).PageImage)
-                                           pp.Close()
-                                           Exit For
-                                       Next
-                                   End Sub
-            timer.Start()
-            Find(Of Button)(frm, "Button2").PerformClick()
-            timer.Dispose()
+            Dim first As Bitmap = Preview(Find(Of Button)(frm, "Button2"), pageCount)
 
             Assert.True(pageCount >= 2)
             ' Letter paper with 1 inch margins at 96 dpi; header and footer 20 mm high.
@@ -228,14 +234,18 @@ Public Class GridSampleTests
             Assert.Equal(Color.Honeydew.ToArgb(), first.GetPixel(left + 8, top + 60).ToArgb())
             Assert.Equal(Color.AliceBlue.ToArgb(), first.GetPixel(bandRight - 20, top + 300).ToArgb())
             Assert.Equal(Color.PapayaWhip.ToArgb(), first.GetPixel(left + 8, footerTop + 30).ToArgb())
-            ' The grid's text is drawn in the coral of ShowGrid's style.
-            Dim coral As Integer = 0
+            ' The grid is drawn as it prints itself: its subtotal rows keep their dark red style.
+            Dim darkRed As Integer = 0
             For y As Integer = top + 150 To footerTop - 10 Step 2
                 For x As Integer = left To bandRight - 120 Step 2
-                    If first.GetPixel(x, y).ToArgb() = Color.Coral.ToArgb() Then coral += 1
+                    If first.GetPixel(x, y).ToArgb() = Color.DarkRed.ToArgb() Then darkRed += 1
                 Next
             Next
-            Assert.True(coral > 500, "coral pixels: " & coral)
+            Assert.True(darkRed > 500, "dark red pixels: " & darkRed)
+            ' Collapsed to the product totals, the rows left fit one page.
+            Find(Of Button)(frm, "btnLevel1").PerformClick()
+            Preview(Find(Of Button)(frm, "Button2"), pageCount)
+            Assert.Equal(1, pageCount)
         End Using
     End Sub
 
