@@ -150,6 +150,8 @@ namespace C1.C1PrintDocument
         internal readonly List<TableCell> Cells = new List<TableCell>();
         internal TableRow(C1PrintDocument doc) : base(doc) { CanSplit = false; }
         public bool CanSplit { get; set; }
+        /// <summary>A header row that a reprinted header leaves out on later pages.</summary>
+        internal bool Once;
     }
 
     public class TableColumn : DocumentElement

@@ -180,21 +180,26 @@ namespace C1.C1PrintDocument
             bool any = false;
             float firstH = _rows.Take(_headerRows + 1).Sum(r => r.Height);
             if (top > 0 && top + firstH > bodyH && !(_rows.Count > _headerRows && _rows[_headerRows].Element.CanSplit)) y = top = breakPage();
+            // a footer band that reprints closes each page, so the body rows leave room for it
+            int foot = _rows.Count - _table.Footer.Rows.Count;
+            float footH = _table.Footer.Reprint ? _rows.Skip(foot).Sum(r => r.Height) : 0;
             for (int i = 0; i < _rows.Count; i++)
             {
                 Piece piece = Whole(i);
                 bool fresh = false;
-                while (i >= _headerRows && y + piece.Height > bodyH)
+                float room = i < foot ? bodyH - footH : bodyH;
+                while (i >= _headerRows && y + piece.Height > room)
                 {
-                    Piece[] split = Split(piece, bodyH - y);
+                    Piece[] split = Split(piece, room - y);
                     bool bodyOnPage = part.Any(p => p.Row >= _headerRows);
                     // a row that cannot split and does not fit a new page is placed whole
                     if (split == null && (fresh || (!bodyOnPage && top <= 0))) break;
                     if (split != null) { part.Add(split[0]); bodyOnPage = true; piece = split[1]; }
+                    if (bodyOnPage && footH > 0 && i < foot) for (int f = foot; f < _rows.Count; f++) part.Add(Whole(f));
                     if (bodyOnPage) { Emit(doc, part, left, top, origin); part.Clear(); }
                     y = top = breakPage();
                     if (bodyOnPage && _table.Header.Reprint)
-                        for (int h = 0; h < _headerRows; h++) part.Add(Whole(h));
+                        for (int h = 0; h < _headerRows; h++) if (!_rows[h].Element.Once) part.Add(Whole(h));
                     y += part.Sum(p => p.Height);
                     fresh = true;
                 }

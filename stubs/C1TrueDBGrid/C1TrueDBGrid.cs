@@ -150,7 +150,7 @@ namespace C1.Win.C1TrueDBGrid
             return printInfo.Render(doc, width);
         }
 
-        private DataView Records()
+        internal DataView Records()
         {
             DataTable table = dataSource as DataTable;
             return table != null ? table.DefaultView : dataSource as DataView;

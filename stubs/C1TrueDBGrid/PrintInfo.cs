@@ -168,7 +168,6 @@ namespace C1.Win.C1TrueDBGrid
         {
             RenderTable table = new RenderTable(doc);
             table.Style.Font = grid.Font;
-            table.Header.Reprint = RepeatColumnHeaders;
             bool wrap = WrapText == WrapTextEnum.Wrap
                 || WrapText == WrapTextEnum.GridSetting && grid.DefaultCellStyle.WrapMode == DataGridViewTriState.True;
             table.StyleTableCell.WordWrap = wrap;
@@ -184,14 +183,27 @@ namespace C1.Win.C1TrueDBGrid
                 table.Columns[c].Width = doc.FromPoints(widths[c]);
             }
             Color headerBack = grid.ColumnHeadersDefaultCellStyle.BackColor;
-            table.Header.StyleTableCell.BackColor = UseGridColors && !headerBack.IsEmpty ? headerBack : Color.Gainsboro;
-            table.Header.StyleTableCell.Font = new Font(grid.Font, FontStyle.Bold);
+            table.Header.StyleTableCell.BackColor = table.Footer.StyleTableCell.BackColor = UseGridColors && !headerBack.IsEmpty ? headerBack : Color.Gainsboro;
+            table.Header.StyleTableCell.Font = table.Footer.StyleTableCell.Font = new Font(grid.Font, FontStyle.Bold);
+            // The grid header (its caption: the records' table name), the split header (its first and last
+            // column) and the column headers, each repeated on later pages as set; the column footers (the
+            // stand-in's columns show their heading there too) close the last page, or each page when repeated.
+            System.Data.DataView records = ((C1TrueDBGrid)grid).Records();
+            table.Header.Cell(0, 0).RenderText.Text = records == null ? "" : records.Table.TableName;
+            if (columns.Count > 0)
+                table.Header.Cell(1, 0).RenderText.Text = columns[0].HeaderText + (columns.Count > 1 ? " \u2013 " + columns.Last().HeaderText : "");
+            table.Header.Cell(0, 0).SpanColumns = table.Header.Cell(1, 0).SpanColumns = Math.Max(1, columns.Count);
+            table.Header.Rows[0].Once = !RepeatGridHeader;
+            table.Header.Rows[1].Once = !RepeatSplitHeaders;
+            table.Footer.Reprint = RepeatColumnFooters;
             using (Bitmap bitmap = new Bitmap(1, 1))
             using (Graphics g = Graphics.FromImage(bitmap))
             {
                 g.PageUnit = GraphicsUnit.Point;
                 for (int c = 0; c < columns.Count; c++)
-                    table.Header.Cell(0, c).RenderText.Text = Fit(g, columns[c].HeaderText, table.Header.StyleTableCell.Font, widths[c] - 4, float.MaxValue, wrap);
+                    table.Header.Cell(2, c).RenderText.Text = table.Footer.Cell(0, c).RenderText.Text =
+                        Fit(g, columns[c].HeaderText, table.Header.StyleTableCell.Font, widths[c] - 4, float.MaxValue, wrap);
+                if (columns.Count > 0) table.Header.Rows[2].Once = !RepeatColumnHeaders;
                 int r = 0;
                 foreach (DataGridViewRow row in grid.Rows)
                 {

@@ -253,4 +253,32 @@ Public Class GridSampleTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SplitsRepeatOptionsRepeatGridSplitAndColumnPartsOnEachPage()
+        Using main As New MainFrm
+            main.Show()
+            Dim frm = Open(main, Function() New frmSplits)
+            Find(Of C1TrueDBGrid)(frm, "C1TrueDBGrid1").DataSource = Orders(80)
+            Const columns As String = "<tr><td>OrderID</td><td>ShipName</td><td>Freight</td></tr>"
+            ' The grid's own preview (Button1), and ShowGrid's document (Button2), which prints the grid as it does.
+            For Each button As String In {"Button1", "Button2"}
+                For Each repeat As Boolean In {True, False}
+                    For Each name As String In {"chkColHeader", "chkColFooter", "chkGridHeader", "chkSplitHeader"}
+                        Find(Of CheckBox)(frm, name).Checked = repeat
+                    Next
+                    Dim texts = PageTexts(Preview(Find(Of Button)(frm, button), New List(Of Bitmap)))
+                    Assert.True(texts.Length >= 2)
+                    For p As Integer = 0 To texts.Length - 1
+                        Dim first As Boolean = repeat OrElse p = 0, last As Boolean = repeat OrElse p = texts.Length - 1
+                        ' The grid header (the table's name) and the split header (its first and last column) top the page.
+                        Assert.Equal(first, texts(p).Contains("<td>Orders</td>"))
+                        Assert.Equal(first, texts(p).Contains("<td>OrderID "))
+                        ' The column headers above the rows, the column footers below them.
+                        Assert.Equal(If(first, 1, 0) + If(last, 1, 0), texts(p).Split({columns}, StringSplitOptions.None).Length - 1)
+                    Next
+                Next
+            Next
+        End Using
+    End Sub
+
 End Class
