@@ -14,7 +14,7 @@ using System.Windows.Forms;
 
 namespace C1.Win.C1FlexGrid
 {
-    public class C1FlexGrid : ScrollableControl, ISupportInitialize
+    public class C1FlexGrid : ScrollableControl, ISupportInitialize, C1.C1PrintDocument.IPrintableGrid
     {
         const int DefaultColWidth = 64, Indent = 14;
         readonly RowCollection rows;
@@ -27,7 +27,7 @@ namespace C1.Win.C1FlexGrid
         // State of the print job under way.
         PrintGridFlags printFlags;
         string printHeader, printFooter;
-        int printPage, printPageCount;
+        int printPage, printPageCount, printBottom;
 
         public C1FlexGrid()
         {
@@ -255,7 +255,7 @@ namespace C1.Win.C1FlexGrid
             return visible;
         }
 
-        /// <summary>Column widths; with ExtendLastCol the last column fills up to the given width.</summary>
+        /// <summary>Column widths; with ExtendLastCol the last column fills up to the given width (on screen the client width left of the scroll bar).</summary>
         int[] ColumnWidths(int fill)
         {
             int[] widths = cols.List.Select(c => c.Width >= 0 ? c.Width : DefaultColWidth).ToArray();
@@ -355,7 +355,7 @@ namespace C1.Win.C1FlexGrid
             if (!redraw) return;
             var depths = new List<int>();
             List<int> visible = VisibleRows(depths);
-            int[] widths = ColumnWidths(ClientSize.Width);
+            int[] widths = ColumnWidths(DisplayRectangle.Width);
             var size = new Size(ColumnWidths(0).Sum(), visible.Count * Rows.DefaultSize);
             if (AutoScrollMinSize != size) AutoScrollMinSize = size;
             e.Graphics.TranslateTransform(AutoScrollPosition.X, AutoScrollPosition.Y);
@@ -369,7 +369,7 @@ namespace C1.Win.C1FlexGrid
             cell = Rectangle.Empty;
             var depths = new List<int>();
             List<int> visible = VisibleRows(depths);
-            int[] widths = ColumnWidths(ClientSize.Width);
+            int[] widths = ColumnWidths(DisplayRectangle.Width);
             int x = p.X - AutoScrollPosition.X, y = p.Y - AutoScrollPosition.Y, i = y / Rows.DefaultSize;
             if (y < 0 || i >= visible.Count) return;
             for (int c = 0, left = 0; c < widths.Length; left += widths[c], c++)
@@ -394,9 +394,12 @@ namespace C1.Win.C1FlexGrid
             base.OnMouseMove(e);
         }
 
+        /// <summary>The pointer leaves the grid, or enters its editor, which keeps it on the edited cell.</summary>
         protected override void OnMouseLeave(EventArgs e)
         {
-            MouseRow = MouseCol = -1;
+            bool onEditor = editor != null && editor.Bounds.Contains(PointToClient(MousePosition));
+            MouseRow = onEditor ? editRow : -1;
+            MouseCol = onEditor ? editCol : -1;
             base.OnMouseLeave(e);
         }
 
@@ -459,7 +462,7 @@ namespace C1.Win.C1FlexGrid
             if (args.Cancel) return;
             var depths = new List<int>();
             int i = VisibleRows(depths).IndexOf(Row);
-            int[] widths = ColumnWidths(ClientSize.Width);
+            int[] widths = ColumnWidths(DisplayRectangle.Width);
             editRow = Row;
             editCol = col;
             object value = this[Row, col];
@@ -473,6 +476,7 @@ namespace C1.Win.C1FlexGrid
                 if (k.KeyCode == Keys.Enter || k.KeyCode == Keys.Escape) { k.Handled = true; EndEdit(k.KeyCode == Keys.Enter); }
             };
             editor.LostFocus += (s, a) => EndEdit(true);
+            editor.MouseLeave += (s, a) => MouseRow = MouseCol = -1;
             Controls.Add(editor);
             editor.Focus();
         }
@@ -540,9 +544,42 @@ namespace C1.Win.C1FlexGrid
             g.ScaleTransform(scale, scale);
             DrawCells(g, pageRows, pageDepths, widths, false);
             g.Restore(state);
+            printBottom = bounds.Top + headerHeight + (int)Math.Ceiling(pageRows.Count * Rows.DefaultSize * scale) + 1;
             DrawParts(g, printHeader, headerFont, new Rectangle(bounds.Left, bounds.Top, bounds.Width, headerHeight));
             DrawParts(g, printFooter, footerFont, new Rectangle(bounds.Left, bounds.Bottom - footerHeight, bounds.Width, footerHeight));
             e.HasMorePages = printPage < printPageCount;
+        }
+
+        /// <summary>Draws the grid into a document as PrintGrid prints it fit to the width, in pages of the
+        /// given height (points), each one an image on a document page of its own.</summary>
+        C1.C1PrintDocument.MeasureInfo C1.C1PrintDocument.IPrintableGrid.Render(C1.C1PrintDocument.C1PrintDocument doc, float width, float height)
+        {
+            const int dpi = 200;
+            printFlags = PrintGridFlags.FitToPage;
+            printHeader = printFooter = null;
+            printPage = 0;
+            var bounds = new Rectangle(0, 0, (int)(width * 100 / 72), (int)(height * 100 / 72));
+            C1.C1PrintDocument.MeasureInfo info;
+            bool more;
+            do
+            {
+                if (printPage > 0) doc.NewPage();
+                var page = new Bitmap(bounds.Width * dpi / 100, bounds.Height * dpi / 100);
+                // At 72 dpi, as on Mono's print surface, text keeps its size in points beside the lines.
+                page.SetResolution(72, 72);
+                using (Graphics g = Graphics.FromImage(page))
+                {
+                    g.ScaleTransform(dpi / 72f, dpi / 72f);
+                    var e = new PrintPageEventArgs(g, bounds, bounds, null);
+                    PrintPage(this, e);
+                    more = e.HasMorePages;
+                }
+                Bitmap drawn = page.Clone(new Rectangle(0, 0, page.Width, Math.Min(page.Height, printBottom * dpi / 100)), page.PixelFormat);
+                drawn.SetResolution(dpi, dpi);
+                page.Dispose();
+                info = doc.RenderBlock(new C1.C1PrintDocument.RenderImage(doc) { Image = drawn });
+            } while (more);
+            return info;
         }
 
         void DrawParts(Graphics g, string text, Font font, Rectangle rect)

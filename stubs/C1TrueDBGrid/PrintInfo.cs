@@ -101,7 +101,15 @@ namespace C1.Win.C1TrueDBGrid
             Band(doc.PageHeader, PageHeader, PageHeaderHeight, PageHeaderStyle);
             Band(doc.PageFooter, PageFooter, PageFooterHeight, null);
             doc.StartDoc();
-            float bodyW = doc.BodyAreaSize.Width, used = 0;
+            Render(doc, doc.BodyAreaSize.Width);
+            doc.EndDoc();
+            return doc;
+        }
+
+        /// <summary>The grid's tables at the given width (points), each run of columns from a new page.</summary>
+        internal MeasureInfo Render(C1PrintDocument.C1PrintDocument doc, float bodyW)
+        {
+            float used = 0;
             List<List<DataGridViewColumn>> runs = new List<List<DataGridViewColumn>> { new List<DataGridViewColumn>() };
             foreach (DataGridViewColumn column in grid.Columns.Cast<DataGridViewColumn>().Where(c => c.Visible).OrderBy(c => c.DisplayIndex))
             {
@@ -114,13 +122,13 @@ namespace C1.Win.C1TrueDBGrid
                 runs[runs.Count - 1].Add(column);
                 used += Points(column.Width);
             }
+            MeasureInfo info = null;
             for (int i = 0; i < runs.Count; i++)
             {
                 if (i > 0) doc.NewPage();
-                doc.RenderBlock(Table(doc, runs[i], bodyW));
+                info = doc.RenderBlock(Table(doc, runs[i], bodyW));
             }
-            doc.EndDoc();
-            return doc;
+            return info;
         }
 
         /// <summary>Whether a column that crosses the page edge is cut there.</summary>
@@ -160,7 +168,6 @@ namespace C1.Win.C1TrueDBGrid
         {
             RenderTable table = new RenderTable(doc);
             table.Style.Font = grid.Font;
-            table.Header.Reprint = RepeatColumnHeaders;
             bool wrap = WrapText == WrapTextEnum.Wrap
                 || WrapText == WrapTextEnum.GridSetting && grid.DefaultCellStyle.WrapMode == DataGridViewTriState.True;
             table.StyleTableCell.WordWrap = wrap;
@@ -173,17 +180,30 @@ namespace C1.Win.C1TrueDBGrid
                 if (sum > bodyW && Clipped) { if (last) widths[c] -= sum - bodyW; }
                 else if (sum > bodyW || FillAreaWidth == FillEmptyEnum.ExtendAll) widths[c] *= bodyW / sum;
                 else if (FillAreaWidth == FillEmptyEnum.ExtendLast && last) widths[c] += bodyW - sum;
-                table.Columns[c].Width = widths[c];
+                table.Columns[c].Width = doc.FromPoints(widths[c]);
             }
             Color headerBack = grid.ColumnHeadersDefaultCellStyle.BackColor;
-            table.Header.StyleTableCell.BackColor = UseGridColors && !headerBack.IsEmpty ? headerBack : Color.Gainsboro;
-            table.Header.StyleTableCell.Font = new Font(grid.Font, FontStyle.Bold);
+            table.Header.StyleTableCell.BackColor = table.Footer.StyleTableCell.BackColor = UseGridColors && !headerBack.IsEmpty ? headerBack : Color.Gainsboro;
+            table.Header.StyleTableCell.Font = table.Footer.StyleTableCell.Font = new Font(grid.Font, FontStyle.Bold);
+            // The grid header (its caption: the records' table name), the split header (its first and last
+            // column) and the column headers, each repeated on later pages as set; the column footers (the
+            // stand-in's columns show their heading there too) close the last page, or each page when repeated.
+            System.Data.DataView records = ((C1TrueDBGrid)grid).Records();
+            table.Header.Cell(0, 0).RenderText.Text = records == null ? "" : records.Table.TableName;
+            if (columns.Count > 0)
+                table.Header.Cell(1, 0).RenderText.Text = columns[0].HeaderText + (columns.Count > 1 ? " \u2013 " + columns.Last().HeaderText : "");
+            table.Header.Cell(0, 0).SpanColumns = table.Header.Cell(1, 0).SpanColumns = Math.Max(1, columns.Count);
+            table.Header.Rows[0].Once = !RepeatGridHeader;
+            table.Header.Rows[1].Once = !RepeatSplitHeaders;
+            table.Footer.Reprint = RepeatColumnFooters;
             using (Bitmap bitmap = new Bitmap(1, 1))
             using (Graphics g = Graphics.FromImage(bitmap))
             {
                 g.PageUnit = GraphicsUnit.Point;
                 for (int c = 0; c < columns.Count; c++)
-                    table.Header.Cell(0, c).RenderText.Text = Fit(g, columns[c].HeaderText, table.Header.StyleTableCell.Font, widths[c] - 4, float.MaxValue, wrap);
+                    table.Header.Cell(2, c).RenderText.Text = table.Footer.Cell(0, c).RenderText.Text =
+                        Fit(g, columns[c].HeaderText, table.Header.StyleTableCell.Font, widths[c] - 4, float.MaxValue, wrap);
+                if (columns.Count > 0) table.Header.Rows[2].Once = !RepeatColumnHeaders;
                 int r = 0;
                 foreach (DataGridViewRow row in grid.Rows)
                 {
@@ -198,8 +218,8 @@ namespace C1.Win.C1TrueDBGrid
                         table.Body.Cell(r, c).RenderText.Text = Fit(g, text, font, widths[c] - 4, maxH - 4, wrap);
                     }
                     TableRow printed = table.Body.Rows[r++];
-                    if (VarRowHeight == RowHeightEnum.FixedHeight) printed.Height = Points(row.Height);
-                    else if (VarRowHeight == RowHeightEnum.RestrictedHeight && MaxRowHeight > 0 && textH > MaxRowHeight) printed.Height = MaxRowHeight;
+                    if (VarRowHeight == RowHeightEnum.FixedHeight) printed.Height = doc.FromPoints(Points(row.Height));
+                    else if (VarRowHeight == RowHeightEnum.RestrictedHeight && MaxRowHeight > 0 && textH > MaxRowHeight) printed.Height = doc.FromPoints(MaxRowHeight);
                     if (UseGridColors && !row.DefaultCellStyle.BackColor.IsEmpty) printed.StyleTableCell.BackColor = row.DefaultCellStyle.BackColor;
                     if (row.DefaultCellStyle.Font != null) printed.StyleTableCell.Font = row.DefaultCellStyle.Font;
                 }
