@@ -271,8 +271,8 @@ Public Class GridSampleTests
                     For p As Integer = 0 To texts.Length - 1
                         Dim first As Boolean = repeat OrElse p = 0, last As Boolean = repeat OrElse p = texts.Length - 1
                         ' The grid header (the table's name) and the split header (its first and last column) top the page.
-                        Assert.Equal(first, texts(p).Contains("<td>Orders</td>"))
-                        Assert.Equal(first, texts(p).Contains("<td>OrderID "))
+                        Assert.Equal(first, texts(p).Contains(">Orders</td>"))
+                        Assert.Equal(first, texts(p).Contains(">OrderID "))
                         ' The column headers above the rows, the column footers below them.
                         Assert.Equal(If(first, 1, 0) + If(last, 1, 0), texts(p).Split({columns}, StringSplitOptions.None).Length - 1)
                     Next
