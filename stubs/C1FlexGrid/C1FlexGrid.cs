@@ -341,7 +341,7 @@ namespace C1.Win.C1FlexGrid
                             && Type.GetTypeCode(value.GetType()) >= TypeCode.SByte && Type.GetTypeCode(value.GetType()) <= TypeCode.Decimal;
                         text.Inflate(-2, 0);
                         using (var format = new StringFormat { Alignment = right ? StringAlignment.Far : StringAlignment.Near, LineAlignment = StringAlignment.Center,
-                            Trimming = StringTrimming.EllipsisCharacter, FormatFlags = StringFormatFlags.NoClip | (normal.WordWrap ? 0 : StringFormatFlags.NoWrap) })
+                            Trimming = StringTrimming.EllipsisCharacter, FormatFlags = StringFormatFlags.LineLimit | (normal.WordWrap ? 0 : StringFormatFlags.NoWrap) })
                         using (var brush = new SolidBrush(fore))
                             g.DrawString(GetText(r, c), CellFont(r, c), brush, text, format);
                     }
@@ -355,9 +355,9 @@ namespace C1.Win.C1FlexGrid
             if (!redraw) return;
             var depths = new List<int>();
             List<int> visible = VisibleRows(depths);
-            int[] widths = ColumnWidths(DisplayRectangle.Width);
             var size = new Size(ColumnWidths(0).Sum(), visible.Count * Rows.DefaultSize);
             if (AutoScrollMinSize != size) AutoScrollMinSize = size;
+            int[] widths = ColumnWidths(DisplayRectangle.Width);
             e.Graphics.TranslateTransform(AutoScrollPosition.X, AutoScrollPosition.Y);
             DrawCells(e.Graphics, visible, depths, widths, true);
         }

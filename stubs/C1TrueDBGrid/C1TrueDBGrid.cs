@@ -218,7 +218,7 @@ namespace C1.Win.C1TrueDBGrid
                         int count = 0;
                         while (r + count < sorted.Count && Equals(key, sorted[r + count][ordinal])) count++;
                         DataGridViewRow header = Rows[Rows.Add(key + " (" + count + ")")];
-                        header.Tag = header.Cells[0].Value;
+                        header.Tag = groupColumn + ": " + header.Cells[0].Value;
                         header.DefaultCellStyle.BackColor = SystemColors.ControlLight;
                         header.DefaultCellStyle.Font = new Font(Font, FontStyle.Bold);
                     }
@@ -285,7 +285,7 @@ namespace C1.Win.C1TrueDBGrid
             Rectangle bounds = GetCellDisplayRectangle(0, e.RowIndex, false);
             bounds = Rectangle.FromLTRB(bounds.Left, bounds.Top, e.RowBounds.Right - 1, bounds.Bottom - 1);
             using (Brush back = new SolidBrush(row.DefaultCellStyle.BackColor)) e.Graphics.FillRectangle(back, bounds);
-            TextRenderer.DrawText(e.Graphics, groupColumn + ": " + row.Tag, row.DefaultCellStyle.Font, bounds, ForeColor, TextFormatFlags.VerticalCenter);
+            TextRenderer.DrawText(e.Graphics, (string)row.Tag, row.DefaultCellStyle.Font, bounds, ForeColor, TextFormatFlags.VerticalCenter);
         }
 
         protected override void OnColumnHeaderMouseClick(DataGridViewCellMouseEventArgs e)

@@ -211,12 +211,16 @@ namespace C1.Win.C1TrueDBGrid
                     Font font = row.DefaultCellStyle.Font ?? grid.Font;
                     float textH = 0, maxH = VarRowHeight == RowHeightEnum.FixedHeight ? Points(row.Height)
                         : VarRowHeight == RowHeightEnum.RestrictedHeight && MaxRowHeight > 0 ? MaxRowHeight : float.MaxValue;
-                    for (int c = 0; c < columns.Count; c++)
+                    // a group's heading spans the row, as on screen
+                    bool heading = row.Tag is string && columns.Count > 0;
+                    for (int c = 0; c < (heading ? 1 : columns.Count); c++)
                     {
-                        string text = Convert.ToString(row.Cells[columns[c].Index].FormattedValue);
-                        textH = Math.Max(textH, g.MeasureString(text, font, wrap ? (int)widths[c] : int.MaxValue).Height + 4);
-                        table.Body.Cell(r, c).RenderText.Text = Fit(g, text, font, widths[c] - 4, maxH - 4, wrap);
+                        string text = heading ? (string)row.Tag : Convert.ToString(row.Cells[columns[c].Index].FormattedValue);
+                        float width = heading ? widths.Sum() : widths[c];
+                        textH = Math.Max(textH, g.MeasureString(text, font, wrap ? (int)width : int.MaxValue).Height + 4);
+                        table.Body.Cell(r, c).RenderText.Text = Fit(g, text, font, width - 4, maxH - 4, wrap);
                     }
+                    if (heading) table.Body.Cell(r, 0).SpanColumns = columns.Count;
                     TableRow printed = table.Body.Rows[r++];
                     if (VarRowHeight == RowHeightEnum.FixedHeight) printed.Height = doc.FromPoints(Points(row.Height));
                     else if (VarRowHeight == RowHeightEnum.RestrictedHeight && MaxRowHeight > 0 && textH > MaxRowHeight) printed.Height = doc.FromPoints(MaxRowHeight);

@@ -228,6 +228,29 @@ Public Class GridSampleTests
     End Sub
 
     <Fact>
+    Public Sub OutlineGroupHeadingsPrintWholeAcrossTheRow()
+        Using main As New MainFrm
+            main.Show()
+            Dim frm = Open(main, Function() New frmOutlook)
+            Dim grid = Find(Of C1TrueDBGrid)(frm, "C1TrueDBGrid1")
+            Dim orders5 = Orders(5)
+            orders5.Columns.Add("ShipCountry", GetType(String), "IIF(OrderID < 20002, 'Austria', 'Switzerland')")
+            grid.DataSource = orders5
+            grid.DataView = DataViewEnum.GroupBy
+            ' ShipCountry's heading dragged up onto the group area.
+            Dim heading As Rectangle = grid.GetCellDisplayRectangle(3, -1, False)
+            Dim handler = Function(name As String) GetType(C1TrueDBGrid).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance)
+            handler("OnMouseDown").Invoke(grid, {New MouseEventArgs(MouseButtons.Left, 1, heading.X + 3, heading.Bottom - 3, 0)})
+            handler("OnMouseUp").Invoke(grid, {New MouseEventArgs(MouseButtons.Left, 1, 3, 3, 0)})
+            For Each button As String In {"Button1", "Button2"}
+                Dim texts = PageTexts(Preview(Find(Of Button)(frm, button), New List(Of Bitmap)))
+                Assert.Contains("<td colspan=""4"">ShipCountry: Austria (2)</td>", texts(0))
+                Assert.Contains("<td colspan=""4"">ShipCountry: Switzerland (3)</td>", texts(0))
+            Next
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SplitsPreviewFollowsTheChosenPageBreak()
         Using main As New MainFrm
             main.Show()
