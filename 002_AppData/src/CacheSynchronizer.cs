@@ -325,7 +325,7 @@ namespace App.Data
                             if (diagram.DiagramBinding != null)
                             {
                                 ArrayList fkeys = new ArrayList();
-                                this.m_table.CollectRequired(fkeys, true);
+                                diagram.CollectRequired(fkeys, true);
                                 ChildRelation matchedFKey = null;
                                 foreach (ChildRelation key in fkeys)
                                 {
