@@ -560,14 +560,14 @@ namespace App.Data.SchemaObjects
 			}
 		}
 		/// <summary>
-		/// This returns 0 in VirtualUnlimited and VirtualAutomatic modes. It returns the stored
-		/// VirtualSegmentCount only in any other mode.
+		/// This returns 0 in VirtualUnlimited mode. It returns the stored
+		/// VirtualSegmentCount in any other mode.
 		/// </summary>
 		internal int EffectiveSegmentCount
 		{
 			get
 			{
-				if (this.accessMode == DataAccessModeEnum.VirtualUnlimited || this.accessMode == DataAccessModeEnum.VirtualAutomatic)
+				if (this.accessMode == DataAccessModeEnum.VirtualUnlimited)
 					return 0;
 				else
 					return virtualSegmentCount;
