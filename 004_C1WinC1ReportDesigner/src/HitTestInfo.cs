@@ -89,6 +89,8 @@ namespace C1.Win.C1ReportDesigner
 			// save default values
 			_pt.X = x;
 			_pt.Y = y;
+			_sec = -1;
+			_fld = -1;
 
 			// no report (shouldn't happen in designer) -> no hits
 			if (_owner._report == null)
