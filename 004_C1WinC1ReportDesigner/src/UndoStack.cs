@@ -118,13 +118,21 @@ namespace C1.Win.C1ReportDesigner
 				return false;
 
 			// if this is first redo after an undo, don't go too far!
+			bool wasRedoing = _redoing;
 			if (!_redoing)
 				_ptr++;
 			_redoing = true;
 
 			// make sure we can do the redo
 			if (!this.CanRedo)
+			{
+				if (!wasRedoing)
+				{
+					_ptr--;
+					_redoing = false;
+				}
 				return false;
+			}
 
 			// perform the redo and adjust pointer for next time
 			bool ret = RestoreState(_ptr + 1);

@@ -285,6 +285,9 @@ namespace C1WinC1ReportDesigner.Tests
 		public void UndoAndRedoRestoreFieldPositions()
 		{
 			Assert.False(_designer.UndoStack.CanUndo);
+			// undo and redo before any change leave the history as it was
+			Assert.False(_designer.UndoStack.Undo());
+			Assert.False(_designer.UndoStack.Redo());
 			_designer.Drag(187, 197, 227, 197);
 			_designer.Drag(187 + 36, 197, 187 + 36, 197 + 48);
 			Assert.Equal((SectionTypeEnum)6, F("B").Section);
