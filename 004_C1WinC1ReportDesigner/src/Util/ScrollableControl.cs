@@ -89,6 +89,7 @@ namespace C1.Win.C1ReportDesigner.Util
 				_scrollBars = value;
 				_sbHorz = (_scrollBars == System.Windows.Forms.ScrollBars.Horizontal || _scrollBars == System.Windows.Forms.ScrollBars.Both);
 				_sbVert = (_scrollBars == System.Windows.Forms.ScrollBars.Vertical || _scrollBars == System.Windows.Forms.ScrollBars.Both);
+				_clientSize = new System.Drawing.Size(-1, -1);
 				ScrollSize = _scrollSize;
 				Invalidate();
 			}
@@ -424,6 +425,7 @@ namespace C1.Win.C1ReportDesigner.Util
 				// Size and position changed while redraw was off are applied now.
 				if (_redraw)
 				{
+					_clientSize = new System.Drawing.Size(-1, -1);
 					ScrollSize = _scrollSize;
 					ScrollPosition = _scrollPos;
 					Invalidate();
