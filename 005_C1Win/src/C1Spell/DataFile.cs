@@ -484,6 +484,7 @@ namespace C1.Win.C1Spell
 			if( m_reader == null)
 				throw new	Exception("StreamReader is not initialized.");
 
+			m_reader.DiscardBufferedData();
 			return	m_reader.BaseStream.Seek(0, SeekOrigin.Begin);
 		}
 		public	long	SeekTextEnd()
@@ -492,6 +493,7 @@ namespace C1.Win.C1Spell
 			if( m_reader == null)
 				throw new	Exception("StreamReader is not initialized.");
 
+			m_reader.DiscardBufferedData();
 			return	m_reader.BaseStream.Seek( 0, SeekOrigin.End);
 		}
 		public long 	SeekText(long position)
@@ -503,6 +505,7 @@ namespace C1.Win.C1Spell
 			if( m_reader == null)
 				throw new	Exception("StreamReader is not initialized.");
 
+			m_reader.DiscardBufferedData();
 			return	m_reader.BaseStream.Seek(position, SeekOrigin.Begin );		
 		
 		}
@@ -524,8 +527,9 @@ namespace C1.Win.C1Spell
 			if( m_reader == null)
 				throw new	Exception("StreamReader is not initialized.");
 
-			// Seeking the base stream does not clear the StreamReader buffer, so after earlier
-			// reads ReadLine may return buffered text instead of the first line.
+			// Seeking the base stream does not clear the StreamReader buffer, so the buffer is
+			// discarded before reading the first line.
+			m_reader.DiscardBufferedData();
 			m_reader.BaseStream.Seek(0, SeekOrigin.Begin);
 			return	m_reader.ReadLine();	
 		}
@@ -652,16 +656,16 @@ namespace C1.Win.C1Spell
 			}
 		}
 		/// <summary>
-		/// Closes readers before writers, so a writer's Flush on close runs after the stream is
-		/// closed and may throw if data is still buffered.
+		/// Closes writers before readers, so a writer's Flush on close runs while the stream is
+		/// still open.
 		/// </summary>
 		public void Close2()
 		{		
 			// current open close all stream
-			CloseTextReader();
-			CloseBinaryReader();
 			CloseTextWriter();
 			CloseBinaryWriter();
+			CloseTextReader();
+			CloseBinaryReader();
 			
 			//	current close file stream
 			if( m_stream != null)
