@@ -144,6 +144,11 @@ namespace C1.Win.C1Spell
 		{
 			int middle;
 			int left = 0, right = count;
+			if (count == 0)
+			{
+				resultIndex = 0;
+				return false;
+			}
 			while (true)
 			{
 				middle = (left + right) / 2;
@@ -173,7 +178,7 @@ namespace C1.Win.C1Spell
 		{
 			// Relies on WordItem's comparison. A negative result means the entry is absent, and it
 			// is the bitwise complement of the insertion point.
-			return Array.BinarySearch(entries, index);
+			return entries == null ? ~0 : Array.BinarySearch(entries, index);
 		}
 
 		public int IndexOfWord(string strWord)
