@@ -309,8 +309,9 @@ namespace C1.Win.C1Thesaurus
 						break;
 				}
 
-				// Raises if Synonyms is empty, because index 0 does not exist.
-				m_combSyn.SelectedIndex	= 0;
+				// Selects the first synonym when the list has any.
+				if( m_combSyn.Items.Count > 0 )
+					m_combSyn.SelectedIndex	= 0;
 			}
 
 			m_combSyn.Focus();
