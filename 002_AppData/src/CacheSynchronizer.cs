@@ -533,7 +533,7 @@ namespace App.Data
                         for (int i = 0; i < foreignKeyArray.Count; i++)
                         {
                             ChildRelation foreignKey = (ChildRelation)foreignKeyArray[i];
-                            if ((object)((RowsetReference)foreignKey).dvr == (object)this.m_table)
+                            if ((object)((RowsetReference)foreignKey).OwnerRowset == (object)this.m_table)
                                 diagramRow.StorageRow[((RowsetReference)foreignKey).Index] = foreignRows[i];
                         }
                         diagramRow.StorageRow.AcceptChanges();

@@ -137,29 +137,29 @@ namespace App.Data
 	}
 
 	/// <summary>
-	/// A child relation whose owner rowset dvr stores, in its column Index, the position of the
+	/// A child relation whose owner rowset (OwnerRowset) stores, in its column Index, the position of the
 	/// row of ChildRowset that each of its rows refers to.
 	/// </summary>
 	internal class RowsetReference : ChildRelation
 	{
 		/// <summary>The owner rowset, whose rows hold the references.</summary>
-		internal Rowset dvr;
+		internal Rowset OwnerRowset;
 		/// <summary>The ordinal of the owner's storage column that holds the referenced positions.</summary>
 		internal int Index;
 
 		internal RowsetReference(Rowset ownerRowset, Rowset referencedRowset, int index) : base(referencedRowset)
 		{
-			dvr = ownerRowset;
+			OwnerRowset = ownerRowset;
 			Index = index;
 			ownerRowset.ChildLinks.Add(this);
 		}
 
 		internal override int GetChildIndex(int rowIndex)
 		{
-			if (rowIndex < 0 || rowIndex >= dvr.Items.Count)
+			if (rowIndex < 0 || rowIndex >= OwnerRowset.Items.Count)
 				return -1;
 			// A new row whose referenced new row was cancelled first refers past the end of ChildRowset.
-			int index = ReadIndex(((DataItem)dvr.Items[rowIndex]).StorageRow, Index);
+			int index = ReadIndex(((DataItem)OwnerRowset.Items[rowIndex]).StorageRow, Index);
 			return index < childRowset.Items.Count ? index : -1;
 		}
 
@@ -175,11 +175,11 @@ namespace App.Data
 		internal override ChangeRequest TranslateChange(ChangeRequest request)
 		{
 			if (request.bpv == null)
-				return new ChangeRequest(dvr, null, ChangeSource.Related, ListChangedType.Reset, request.bpy, request.bpz, request.bqa, request.bqb);
-			for (int i = 0; i < dvr.Items.Count; i++)
+				return new ChangeRequest(OwnerRowset, null, ChangeSource.Related, ListChangedType.Reset, request.bpy, request.bpz, request.bqa, request.bqb);
+			for (int i = 0; i < OwnerRowset.Items.Count; i++)
 			{
 				if (GetChildIndex(i) == request.bpv.RowIndex)
-					return new ChangeRequest(dvr, (DataItem)dvr.Items[i], ChangeSource.Related, request.bpx, request.bpy, request.bpz, request.bqa, request.bqb);
+					return new ChangeRequest(OwnerRowset, (DataItem)OwnerRowset.Items[i], ChangeSource.Related, request.bpx, request.bpy, request.bpz, request.bqa, request.bqb);
 			}
 			return null;
 		}
@@ -201,7 +201,7 @@ namespace App.Data
 		{
 			if (item.Rowset != childRowset)
 				return false;
-			for (int i = 0; i < dvr.Items.Count; i++)
+			for (int i = 0; i < OwnerRowset.Items.Count; i++)
 			{
 				if (GetChildIndex(i) == item.RowIndex)
 					return true;
@@ -226,7 +226,7 @@ namespace App.Data
 		/// <summary>The view rowset.</summary>
 		internal SimpleTableView ViewRowset
 		{
-			get { return (SimpleTableView)dvr; }
+			get { return (SimpleTableView)OwnerRowset; }
 		}
 
 		/// <summary>The simple rowset behind the view.</summary>
@@ -258,7 +258,7 @@ namespace App.Data
 		{
 			if (simpleIndex == -1)
 				return -1;
-			for (int i = 0; i < dvr.Items.Count; i++)
+			for (int i = 0; i < OwnerRowset.Items.Count; i++)
 			{
 				if (GetChildIndex(i) == simpleIndex)
 					return i;

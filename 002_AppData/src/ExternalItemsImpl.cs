@@ -27,7 +27,7 @@ namespace App.Data {
         /// recurses into child nodes with the referenced row as their child row.
         /// </summary>
         internal override void PropagateValues(int rowIndex, StorageRow childRow) {
-            StorageRow ownerRow = dvr.GetDataRow(rowIndex);
+            StorageRow ownerRow = OwnerRowset.GetDataRow(rowIndex);
             SimpleTable2 referencedTable = (SimpleTable2)(object)ChildRowset;
             int referencedIndex = (int)ownerRow[Index];
             DataItem referencedItem = (DataItem)referencedTable.Items[referencedIndex];
@@ -59,7 +59,7 @@ namespace App.Data {
         /// owner is repointed to it and the new row is dropped; otherwise the new row is committed.
         /// </summary>
         internal override void ResolveChildRow(int rowIndex, StorageRow childRow) {
-            DataItem ownerItem = (DataItem)dvr.Items[rowIndex];
+            DataItem ownerItem = (DataItem)OwnerRowset.Items[rowIndex];
             StorageRow ownerRow = ownerItem.StorageRow;
             SimpleTable2 referencedTable = (SimpleTable2)(object)ChildRowset;
             int referencedIndex = (int)ownerRow[Index];
@@ -153,7 +153,7 @@ namespace App.Data {
                         // At the top level any failure is reported as a data operation error on
                         // the owner row; nested nodes rethrow it unchanged.
                         if (chx() == null)
-                            throw new InvalidDataOperationException(ErrorMessages.bwq, dvr.DataTable, (DataField)null, ownerItem.UserRow);
+                            throw new InvalidDataOperationException(ErrorMessages.bwq, OwnerRowset.DataTable, (DataField)null, ownerItem.UserRow);
                         throw;
                     }
                     // Removing the duplicate moves each later row down one position, so stored
@@ -169,7 +169,7 @@ namespace App.Data {
                             ownerRow[node.Index] = (int)ownerRow[node.Index] - 1;
                     }
                     if (valuesCopied)
-                        referencedTable.RaiseListChanged(System.ComponentModel.ListChangedType.ItemChanged, existingIndex, ChangeSource.Related, dvr, (DataItem)dvr.Items[rowIndex], null, this);
+                        referencedTable.RaiseListChanged(System.ComponentModel.ListChangedType.ItemChanged, existingIndex, ChangeSource.Related, OwnerRowset, (DataItem)OwnerRowset.Items[rowIndex], null, this);
                 }
                 referencedItem.EndAddNew();
             }
@@ -193,7 +193,7 @@ namespace App.Data {
             if (request.bpv == null || (request.bpx != System.ComponentModel.ListChangedType.ItemChanged && request.bpx != System.ComponentModel.ListChangedType.ItemDeleted || chx() != null)) {
                 return base.TranslateChange(request);
             }
-            CompositeTableRowset compositeRowset = (CompositeTableRowset)(object)dvr;
+            CompositeTableRowset compositeRowset = (CompositeTableRowset)(object)OwnerRowset;
             CompositeTableView view = compositeRowset.View;
             ChildRelationInfo relationInfo = request.bqa == null ? null : (object)request.bqa as ChildRelationInfo;
             ChildRelationInfo parentInfo = relationInfo == null ? null : (object)relationInfo.SourceColumn as ChildRelationInfo;
@@ -213,7 +213,7 @@ namespace App.Data {
         }
         internal void ReloadParentRow(Rowset rowset, int rowIndex, bool first, bool second) {
             SimpleTable2 referencedTable = (SimpleTable2)(object)ChildRowset;
-            StorageRow ownerRow = dvr.GetDataRow(rowIndex);
+            StorageRow ownerRow = OwnerRowset.GetDataRow(rowIndex);
             int referencedIndex = (int)ownerRow[Index];
             referencedTable.RemoveChild(rowset, referencedIndex, first, second);
         }
@@ -233,7 +233,7 @@ namespace App.Data {
         internal override void __n5371e1a064f3cfff62decbc1(int rowIndex) {
             // An index of -1 means every owner row is refreshed.
             if (rowIndex == -1) {
-                for (int i = 0; i < dvr.Items.Count; i++)
+                for (int i = 0; i < OwnerRowset.Items.Count; i++)
                     ComputeTimestamp(i);
                 return;
             }
@@ -252,12 +252,12 @@ namespace App.Data {
             long sourceTimestamp = chs.ComputeTimestamp(rowIndex);
             if (sourceTimestamp > timestamp)
                 timestamp = sourceTimestamp;
-            long storedTimestamp = dvr.GetInt64Value(rowIndex, timestampOrdinal);
+            long storedTimestamp = OwnerRowset.GetInt64Value(rowIndex, timestampOrdinal);
             // The value -2 marks a cleared cache and never counts as a match, so cleared rows are
             // always recomputed.
             if (storedTimestamp != -2 && storedTimestamp == timestamp)
                 return timestamp;
-            StorageRow ownerRow = dvr.GetDataRow(rowIndex);
+            StorageRow ownerRow = OwnerRowset.GetDataRow(rowIndex);
             int oldIndex = (int)ownerRow[Index];
             int newIndex = -1;
             int sourceIndex = chs.GetChildIndex(rowIndex);
@@ -277,7 +277,7 @@ namespace App.Data {
                 if (parentRow != null)
                     newIndex = parentRow.StorageIndex;
             }
-            StorageRow targetRow = dvr.GetDataRow(rowIndex);
+            StorageRow targetRow = OwnerRowset.GetDataRow(rowIndex);
             targetRow[Index] = newIndex;
             targetRow[timestampOrdinal] = timestamp;
             // While the owner row is being edited, the edit moves from the old referenced row to
@@ -304,11 +304,11 @@ namespace App.Data {
                 item.StorageRow[timestampOrdinal] = -2L;
                 return true;
             }
-            foreach (DataItem ownerItem in dvr.Items) {
+            foreach (DataItem ownerItem in OwnerRowset.Items) {
                 ownerItem.StorageRow[Index] = -1;
                 ownerItem.StorageRow[timestampOrdinal] = -2L;
             }
-            return dvr.Items.Count != 0;
+            return OwnerRowset.Items.Count != 0;
         }
         internal override void ResetRowKeys(StorageRow row) {
             row[Index] = -1;

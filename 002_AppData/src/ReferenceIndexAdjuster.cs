@@ -25,7 +25,7 @@ namespace App.Data
 
 			//allocate enough memory for locating
 			Rowset parent = rowsetRef.ChildRowset;
-			Rowset referencing = rowsetRef.dvr;
+			Rowset referencing = rowsetRef.OwnerRowset;
 			int parentItemCount = parent.Items.Count;
 			int referencingItemCount = referencing.Items.Count;
 			referencingRows = new ArrayList();
@@ -100,7 +100,7 @@ namespace App.Data
 					for(int k = 0; k < children.Count; k++)
 					{
 						int childIndex = (int)children[k];
-						StorageRow childRow = reference.dvr.GetDataRow(childIndex);
+						StorageRow childRow = reference.OwnerRowset.GetDataRow(childIndex);
 
 						// delete child rows if necessary (cascade delete in this scenario)
 						bool deleteRow = false;
@@ -108,7 +108,7 @@ namespace App.Data
 						{
 							// Cascade deletion happens only for plain table views or parent
 							// relation nodes; other referencing rows get -1.
-							if(reference.dvr is SimpleTableView)
+							if(reference.OwnerRowset is SimpleTableView)
 								deleteRow = true;
 							else if(reference is ParentRelationNode)
 								deleteRow = true;
@@ -116,14 +116,14 @@ namespace App.Data
 
 						if(deleteRow)
 						{
-							RowEventSink sink = reference.dvr.Session.GetCurrentThreadContext();
+							RowEventSink sink = reference.OwnerRowset.Session.GetCurrentThreadContext();
 							// The thread's event sink brackets the delete; the finally block
 							// always runs Resume after a Suspend.
 							if(sink != null) {
-								sink.Suspend(reference.dvr);
+								sink.Suspend(reference.OwnerRowset);
 							}
 							try {
-								Notification.RecordUndo((DataItem)reference.dvr.Items[childIndex], -2, childRow.RowState == DataRowState.Modified ? childRow.ItemArray : null);
+								Notification.RecordUndo((DataItem)reference.OwnerRowset.Items[childIndex], -2, childRow.RowState == DataRowState.Modified ? childRow.ItemArray : null);
 								childRow.Delete();
 							}
 							finally {
@@ -171,7 +171,7 @@ namespace App.Data
 			{
 				// Deleted child rows are compacted in turn without further cascades, because
 				// withReferencingRowsets is false.
-				DeletedRowsRemover remover = new DeletedRowsRemover(reference.dvr, source, false);
+				DeletedRowsRemover remover = new DeletedRowsRemover(reference.OwnerRowset, source, false);
 				remover.RemoveDeleted();
 			}
 		}

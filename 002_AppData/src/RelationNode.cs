@@ -4,7 +4,7 @@ using System.Collections;
 namespace App.Data
 {
 	/// <summary>
-	/// One node of the relation tree of a composite rowset: the owner rowset dvr stores in its
+	/// One node of the relation tree of a composite rowset: the owner rowset (OwnerRowset) stores in its
 	/// column Index the position of its row in ChildRowset, the two being joined by the
 	/// DataRelation chu. Child nodes (cht) join further tables to ChildRowset.
 	/// </summary>
@@ -106,7 +106,7 @@ namespace App.Data
 		/// <summary>Collects the owner rows that refer to the given row of ChildRowset.</summary>
 		internal void __n00f0c31c59c96600c5f26bf8(ArrayList candidates, int tableIndex)
 		{
-			for (int i = 0; i < dvr.Items.Count; i++)
+			for (int i = 0; i < OwnerRowset.Items.Count; i++)
 			{
 				if (GetChildIndex(i) == tableIndex)
 					candidates.Add(i);

@@ -817,9 +817,9 @@ namespace App.Data
 			foreach (ChildRelation link in editLinks)
 			{
 				RowsetReference reference = link as RowsetReference;
-				for (int i = 0; reference != null && i < reference.dvr.Items.Count; i++)
+				for (int i = 0; reference != null && i < reference.OwnerRowset.Items.Count; i++)
 				{
-					StorageRow row = reference.dvr.GetDataRow(i);
+					StorageRow row = reference.OwnerRowset.GetDataRow(i);
 					if ((int)row[reference.Index] < index)
 						continue;
 					bool editing = row.HasVersion(System.Data.DataRowVersion.Proposed);
