@@ -219,10 +219,10 @@ namespace App.Data
 			{
 				int parentIndex = parentNode == null ? -1 : (int)row[parentNode];
 				ArrayList related = new ArrayList();
-				if (parentIndex != -1 && first.chu != null)
+				if (parentIndex != -1 && first.StorageRelation != null)
 				{
 					StorageRow parentRow = parentNode.ChildRowset.GetDataRow(parentIndex);
-					related.AddRange(RelationRows.Related(first.chu, parentRow, first.chu.ParentTable != parentRow.Table));
+					related.AddRange(RelationRows.Related(first.StorageRelation, parentRow, first.StorageRelation.ParentTable != parentRow.Table));
 				}
 				bool matched = false;
 				foreach (Hashtable part in fetched)

@@ -77,7 +77,7 @@ namespace App.Data
 			else
 			{
 				ParentRelationNode node = new ParentRelationNode(this, table, tableView, view.AddAutoRefColumn(IntType), relation, name);
-				parent.chv(node);
+				parent.AddChild(node);
 
 				table.AddEditLink(node);
 
@@ -100,7 +100,7 @@ namespace App.Data
 			// A dual relation adds two reference columns to the view, one of IntType and one of
 			// LongType, unlike a parent relation, which adds only one.
 			TimestampRelationNode node = new TimestampRelationNode(this, table, tableView, view.AddAutoRefColumn(IntType), view.AddAutoRefColumn(LongType), relation, name);
-			parent.chv(node);
+			parent.AddChild(node);
 
 			table.AddEditLink(node);
 
@@ -135,7 +135,7 @@ namespace App.Data
 			// When no relation node is given, the field is looked up from the root relation using
 			// the storage field.
 			if(node == null)
-				node = rootRelation.chw(storageField.duy);
+				node = rootRelation.FindNodeFor(storageField.duy);
 
 			ChildRelationInfo info = new ChildRelationInfo(field, node, storageField.No);
 			Columns.AddColumn(info);
@@ -167,7 +167,7 @@ namespace App.Data
 			ParentRelationNode leaf = LeafRelation();
 			// The loop stops before the leaf node itself, so only earlier nodes are compared with
 			// the leaf's rowset.
-			for(ParentRelationNode node = rootRelation; node != null && node.chx() != null; node = node.chx())
+			for(ParentRelationNode node = rootRelation; node != null && node.NextNode() != null; node = node.NextNode())
 				if(node.ChildRowset == leaf.ChildRowset)
 					leafRowsetRepeated = true;
 		}
@@ -241,7 +241,7 @@ namespace App.Data
 			
 			// Columns are gathered in chain order, so the root table's columns come first;
 			// FindRowIndex depends on that order.
-			for(ParentRelationNode node = rootRelation; node != null; node = node.chx())
+			for(ParentRelationNode node = rootRelation; node != null; node = node.NextNode())
 			{
 				node.ChildRowset.PrepareRows();
 				FieldDefinition[] sourceColumns = node.ChildRowset.ColumnArray;
@@ -299,7 +299,7 @@ namespace App.Data
 			ArrayList candidates = new ArrayList();
 			// A single root row can match several joined rows, so every candidate is collected and
 			// checked.
-			rootRelation.__n00f0c31c59c96600c5f26bf8(candidates, tableIndex);
+			rootRelation.CollectReferringRows(candidates, tableIndex);
 			if(candidates.Count == 0)
 				return -1;
 
@@ -415,7 +415,7 @@ namespace App.Data
 		internal ParentRelationNode LeafRelation()
 		{
 			ParentRelationNode leaf = null;
-			for(ParentRelationNode node = rootRelation; node != null; node = node.chx())
+			for(ParentRelationNode node = rootRelation; node != null; node = node.NextNode())
 				leaf = node;
 
 			return leaf;
@@ -432,9 +432,9 @@ namespace App.Data
 			if(node.ChildRowset == target)
 				return node;
 
-			for(int k = 0; k < node.dwa; k++)
+			for(int k = 0; k < node.ChildCount; k++)
 			{
-				RelationNode child = node.chz(k);
+				RelationNode child = node.GetChild(k);
 				RelationNode found = FindRelationIn(child, target);
 				if(found != null)
 					return found;
@@ -467,7 +467,7 @@ namespace App.Data
 					return false;
 
 				// Adding and deleting are allowed only as far as the leaf relation permits.
-				return LeafRelation().dvv;
+				return LeafRelation().AllowAddDelete;
 			}
 		}
 
@@ -482,7 +482,7 @@ namespace App.Data
 				if(leafRowsetRepeated)
 					return false;
 
-				return LeafRelation().dvv;
+				return LeafRelation().AllowAddDelete;
 			}
 		}
 	}

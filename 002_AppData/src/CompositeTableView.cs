@@ -100,7 +100,7 @@ namespace App.Data
 			ArrayList keyColumns = new ArrayList();
 			// One reference column per chain node forms the primary key, so each combination of
 			// joined rows can appear only once.
-			for(ParentRelationNode node = CompositeTable.RootRelation; node != null; node = node.chx())
+			for(ParentRelationNode node = CompositeTable.RootRelation; node != null; node = node.NextNode())
 				keyColumns.Add(storage.Columns[node.Index]);
 
 			if(keyColumns.Count != 0)

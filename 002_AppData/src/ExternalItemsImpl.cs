@@ -7,7 +7,7 @@ namespace App.Data {
         internal ParentRelationNode(Rowset ownerRowset, Rowset referencedRowset, App.Data.SchemaObjects.TableView entity,
                     int rowNoOrdinal, System.Data.DataRelation referencedRelation, string refName) :
             base(ownerRowset, referencedRowset, entity, rowNoOrdinal, referencedRelation) {
-            dvt = refName;
+            RelationName = refName;
         }
         /// <summary>
         /// Always true, whatever the row.
@@ -36,10 +36,10 @@ namespace App.Data {
                 // The relation can point either way: when the referenced storage is the parent
                 // table, values flow from the child columns into the parent columns, otherwise the
                 // reverse.
-                bool isParentTable = chu.ParentTable == ChildRowset.Storage;
-                for (int i = 0; i < chu.ParentColumns.Length; i++) {
-                    System.Data.DataColumn sourceColumn = isParentTable ? chu.ChildColumns[i] : chu.ParentColumns[i];
-                    System.Data.DataColumn targetColumn = isParentTable ? chu.ParentColumns[i] : chu.ChildColumns[i];
+                bool isParentTable = StorageRelation.ParentTable == ChildRowset.Storage;
+                for (int i = 0; i < StorageRelation.ParentColumns.Length; i++) {
+                    System.Data.DataColumn sourceColumn = isParentTable ? StorageRelation.ChildColumns[i] : StorageRelation.ParentColumns[i];
+                    System.Data.DataColumn targetColumn = isParentTable ? StorageRelation.ParentColumns[i] : StorageRelation.ChildColumns[i];
                     // A non-empty source value overwrites the target. Only when the source is
                     // empty does the target's value flow back, so a value set on either side is
                     // never lost.
@@ -49,8 +49,8 @@ namespace App.Data {
                         childRow[sourceColumn] = referencedRow[targetColumn];
                 }
             }
-            for (int i = 0; i < cht.Count; i++) {
-                RelationNode childNode = (RelationNode)cht[i];
+            for (int i = 0; i < Children.Count; i++) {
+                RelationNode childNode = (RelationNode)Children[i];
                 childNode.PropagateValues(rowIndex, referencedRow);
             }
         }
@@ -69,12 +69,12 @@ namespace App.Data {
             // down to child nodes.
             if (referencedItem.IsAddNewFinished) {
                 if (childRow != null) {
-                    bool isParentTable = chu.ParentTable == ChildRowset.Storage;
-                    for (int i = 0; i < chu.ParentColumns.Length; i++) {
+                    bool isParentTable = StorageRelation.ParentTable == ChildRowset.Storage;
+                    for (int i = 0; i < StorageRelation.ParentColumns.Length; i++) {
                         if (isParentTable)
-                            referencedRow[chu.ParentColumns[i]] = childRow[chu.ChildColumns[i]];
+                            referencedRow[StorageRelation.ParentColumns[i]] = childRow[StorageRelation.ChildColumns[i]];
                         else
-                            referencedRow[chu.ChildColumns[i]] = childRow[chu.ParentColumns[i]];
+                            referencedRow[StorageRelation.ChildColumns[i]] = childRow[StorageRelation.ParentColumns[i]];
                     }
                     // Key columns were just written, so the table version is synced before the key
                     // lookup below.
@@ -91,9 +91,9 @@ namespace App.Data {
                     existingRow = existingItem.StorageRow;
                     // A row with the same key is reused only if every child column also matches;
                     // one differing column makes it count as new.
-                    if (chu != null) {
-                        for (int i = 0; i < chu.ChildColumns.Length; i++) {
-                            System.Data.DataColumn column = chu.ChildColumns[i];
+                    if (StorageRelation != null) {
+                        for (int i = 0; i < StorageRelation.ChildColumns.Length; i++) {
+                            System.Data.DataColumn column = StorageRelation.ChildColumns[i];
                             if (!existingRow[column].Equals(referencedRow[column]))
                                 existingIndex = -1;
                         }
@@ -102,7 +102,7 @@ namespace App.Data {
                 if (existingIndex == -1) {
                     // Committing a new row needs add-new to be allowed; otherwise the operation is
                     // refused instead of silently adding a row.
-                    if (!dvv)
+                    if (!AllowAddDelete)
                         throw new DisabledOperationException(referencedTable.DataTable, OperationEnum.AddNew);
                     referencedTable.CommitRow(referencedIndex);
                 } else {
@@ -128,7 +128,7 @@ namespace App.Data {
                         bool editFailed = false;
                         // Only the top node of the chain ends the owner's pending edit; nested
                         // nodes leave that to it.
-                        if (chx() == null) {
+                        if (NextNode() == null) {
                             try {
                                 if (ownerRow.HasVersion(System.Data.DataRowVersion.Proposed)) {
                                     editEnded = true;
@@ -152,7 +152,7 @@ namespace App.Data {
                     } catch (System.Exception) {
                         // At the top level any failure is reported as a data operation error on
                         // the owner row; nested nodes rethrow it unchanged.
-                        if (chx() == null)
+                        if (NextNode() == null)
                             throw new InvalidDataOperationException(ErrorMessages.bwq, OwnerRowset.DataTable, (DataField)null, ownerItem.UserRow);
                         throw;
                     }
@@ -164,7 +164,7 @@ namespace App.Data {
                         referencedTable.SetRowIndex(i, i - 1);
                     // Other nodes further up the chain that use the same referenced rowset store
                     // indexes into it too, so their stored index is also lowered by one.
-                    for (ParentRelationNode node = chx(); node != null; node = node.chx()) {
+                    for (ParentRelationNode node = NextNode(); node != null; node = node.NextNode()) {
                         if (node.ChildRowset == ChildRowset)
                             ownerRow[node.Index] = (int)ownerRow[node.Index] - 1;
                     }
@@ -173,8 +173,8 @@ namespace App.Data {
                 }
                 referencedItem.EndAddNew();
             }
-            for (int i = 0; i < cht.Count; i++) {
-                RelationNode childNode = (RelationNode)cht[i];
+            for (int i = 0; i < Children.Count; i++) {
+                RelationNode childNode = (RelationNode)Children[i];
                 childNode.ResolveChildRow(rowIndex, referencedRow);
             }
         }
@@ -182,7 +182,7 @@ namespace App.Data {
             if (notification is AddNewAction) {
                 // An add-new notice counts as top-level only for the node at the head of the
                 // chain.
-                return chx() == null;
+                return NextNode() == null;
             }
             return base.IsTopLevelFor(notification);
         }
@@ -190,7 +190,7 @@ namespace App.Data {
             // Only item-changed and item-deleted notices with a row, arriving at the top-level
             // node, are mapped onto the composite view here; everything else uses the base
             // handling.
-            if (request.bpv == null || (request.bpx != System.ComponentModel.ListChangedType.ItemChanged && request.bpx != System.ComponentModel.ListChangedType.ItemDeleted || chx() != null)) {
+            if (request.bpv == null || (request.bpx != System.ComponentModel.ListChangedType.ItemChanged && request.bpx != System.ComponentModel.ListChangedType.ItemDeleted || NextNode() != null)) {
                 return base.TranslateChange(request);
             }
             CompositeTableRowset compositeRowset = (CompositeTableRowset)(object)OwnerRowset;
@@ -204,7 +204,7 @@ namespace App.Data {
                     return new ChangeRequest(view, request.bpz, ChangeSource.Related, request.bpx, request.bpy, request.bpz, request.bqa, request.bqb);
                 }
             }
-            int viewIndex = __n7b4e2c4953969294d33eb9cd(request.bpv.RowIndex);
+            int viewIndex = FindReferringRow(request.bpv.RowIndex);
             // A row that is not in the view yields no notice at all.
             if (viewIndex == -1) {
                 return null;
@@ -228,7 +228,7 @@ namespace App.Data {
                     int rowNoOrdinal, int timestampOrdinal, System.Data.DataRelation referencedRelation, string refName) :
             base(ownerRowset, referencedRowset, entity, rowNoOrdinal, referencedRelation) {
             this.timestampOrdinal = timestampOrdinal;
-            dvt = refName;
+            RelationName = refName;
         }
         internal override void __n5371e1a064f3cfff62decbc1(int rowIndex) {
             // An index of -1 means every owner row is refreshed.
@@ -249,7 +249,7 @@ namespace App.Data {
         /// </summary>
         internal override long ComputeTimestamp(int rowIndex) {
             long timestamp = ChildRowset.ChangeStamp;
-            long sourceTimestamp = chs.ComputeTimestamp(rowIndex);
+            long sourceTimestamp = ParentNode.ComputeTimestamp(rowIndex);
             if (sourceTimestamp > timestamp)
                 timestamp = sourceTimestamp;
             long storedTimestamp = OwnerRowset.GetInt64Value(rowIndex, timestampOrdinal);
@@ -260,11 +260,11 @@ namespace App.Data {
             StorageRow ownerRow = OwnerRowset.GetDataRow(rowIndex);
             int oldIndex = (int)ownerRow[Index];
             int newIndex = -1;
-            int sourceIndex = chs.GetChildIndex(rowIndex);
+            int sourceIndex = ParentNode.GetChildIndex(rowIndex);
             if (sourceIndex != -1) {
-                DataItem sourceItem = (DataItem)chs.ChildRowset.Items[sourceIndex];
+                DataItem sourceItem = (DataItem)ParentNode.ChildRowset.Items[sourceIndex];
                 StorageRow sourceRow = sourceItem.StorageRow;
-                System.Data.DataRow[] parentRows = sourceRow.GetParentRows(chu);
+                System.Data.DataRow[] parentRows = sourceRow.GetParentRows(StorageRelation);
                 StorageRow parentRow = null;
                 // Only the first live parent row is used; when there are none, the stored index
                 // becomes -1.
@@ -321,18 +321,18 @@ namespace App.Data {
             ResetRowKeys(row);
         }
         internal override void PropagateValues(int rowIndex, StorageRow childRow) {
-            DataItem referencedItem = chm(rowIndex);
+            DataItem referencedItem = GetReferencedItem(rowIndex);
             if (referencedItem == null)
                 return;
-            for (int i = 0; i < cht.Count; i++) {
-                RelationNode childNode = (RelationNode)cht[i];
+            for (int i = 0; i < Children.Count; i++) {
+                RelationNode childNode = (RelationNode)Children[i];
                 childNode.PropagateValues(rowIndex, referencedItem.StorageRow);
             }
         }
         internal override void ResolveChildRow(int rowIndex, StorageRow childRow) {
-            DataItem referencedItem = chm(rowIndex);
-            for (int i = 0; i < cht.Count; i++) {
-                RelationNode childNode = (RelationNode)cht[i];
+            DataItem referencedItem = GetReferencedItem(rowIndex);
+            for (int i = 0; i < Children.Count; i++) {
+                RelationNode childNode = (RelationNode)Children[i];
                 childNode.ResolveChildRow(rowIndex, referencedItem == null ? null : referencedItem.StorageRow);
             }
         }

@@ -6,20 +6,20 @@ namespace App.Data
 	/// <summary>
 	/// One node of the relation tree of a composite rowset: the owner rowset (OwnerRowset) stores in its
 	/// column Index the position of its row in ChildRowset, the two being joined by the
-	/// DataRelation chu. Child nodes (cht) join further tables to ChildRowset.
+	/// DataRelation (StorageRelation). Child nodes (Children) join further tables to ChildRowset.
 	/// </summary>
 	internal class RelationNode : RowsetReference
 	{
 		/// <summary>The relation between the storage tables of the owner and of ChildRowset.</summary>
-		internal System.Data.DataRelation chu;
+		internal System.Data.DataRelation StorageRelation;
 		/// <summary>The child nodes.</summary>
-		internal ArrayList cht = new ArrayList();
+		internal ArrayList Children = new ArrayList();
 		/// <summary>The node whose referenced rows this node starts from.</summary>
-		internal RelationNode chs;
+		internal RelationNode ParentNode;
 		/// <summary>The name of the relation.</summary>
-		internal string dvt;
-		/// <summary>Whether new rows may be added to ChildRowset through this node.</summary>
-		internal bool dvv = true;
+		internal string RelationName;
+		/// <summary>Whether rows may be added to or deleted from ChildRowset through this node.</summary>
+		internal bool AllowAddDelete = true;
 		protected App.Data.SchemaObjects.TableView entity;
 		private ParentRelationNode nextNode;
 
@@ -28,57 +28,57 @@ namespace App.Data
 			: base(ownerRowset, referencedRowset, rowNoOrdinal)
 		{
 			this.entity = entity;
-			chu = referencedRelation;
+			StorageRelation = referencedRelation;
 		}
 
 		/// <summary>
 		/// Adds a child node; a parent relation node also goes to the end of the chain of parent
 		/// relation nodes that starts at the root of the tree.
 		/// </summary>
-		internal void chv(RelationNode node)
+		internal void AddChild(RelationNode node)
 		{
-			cht.Add(node);
-			node.chs = this;
+			Children.Add(node);
+			node.ParentNode = this;
 			ParentRelationNode chained = node as ParentRelationNode;
 			if (chained == null)
 				return;
 			RelationNode tail = this;
-			while (tail.chs != null)
-				tail = tail.chs;
+			while (tail.ParentNode != null)
+				tail = tail.ParentNode;
 			while (tail.nextNode != null)
 				tail = tail.nextNode;
 			tail.nextNode = chained;
 		}
 
 		/// <summary>The child node at the index.</summary>
-		internal RelationNode chz(int index)
+		internal RelationNode GetChild(int index)
 		{
-			return (RelationNode)cht[index];
+			return (RelationNode)Children[index];
 		}
 
 		/// <summary>The number of child nodes.</summary>
-		internal int dwa
+		internal int ChildCount
 		{
-			get { return cht.Count; }
+			get { return Children.Count; }
 		}
 
 		/// <summary>
 		/// The next parent relation node down the chain from the root, or null at the leaf, whose
 		/// table rows stand one to one for the rows of the composite.
 		/// </summary>
-		internal ParentRelationNode chx()
+		internal ParentRelationNode NextNode()
 		{
 			return nextNode;
 		}
 
 		/// <summary>The node of this subtree that references the rowset, or null.</summary>
-		internal RelationNode chw(Rowset rowset)
+		internal RelationNode FindNodeFor(Rowset rowset)
 		{
 			if (ChildRowset == rowset)
 				return this;
-			foreach (RelationNode child in cht)
+			foreach (RelationNode child in Children)
 			{
-				RelationNode found = child.chw(rowset);
+				RelationNode found = child.FindNodeFor(rowset);
 				if (found != null)
 					return found;
 			}
@@ -86,7 +86,7 @@ namespace App.Data
 		}
 
 		/// <summary>The referenced item of the owner's row, or null.</summary>
-		internal DataItem chm(int rowIndex)
+		internal DataItem GetReferencedItem(int rowIndex)
 		{
 			return FindSlaveItem(rowIndex);
 		}
@@ -104,7 +104,7 @@ namespace App.Data
 		}
 
 		/// <summary>Collects the owner rows that refer to the given row of ChildRowset.</summary>
-		internal void __n00f0c31c59c96600c5f26bf8(ArrayList candidates, int tableIndex)
+		internal void CollectReferringRows(ArrayList candidates, int tableIndex)
 		{
 			for (int i = 0; i < OwnerRowset.Items.Count; i++)
 			{
@@ -114,10 +114,10 @@ namespace App.Data
 		}
 
 		/// <summary>The index of the first owner row (a row of the composite and of its view) that refers to the given row of ChildRowset, or -1.</summary>
-		internal int __n7b4e2c4953969294d33eb9cd(int rowIndex)
+		internal int FindReferringRow(int rowIndex)
 		{
 			ArrayList candidates = new ArrayList();
-			__n00f0c31c59c96600c5f26bf8(candidates, rowIndex);
+			CollectReferringRows(candidates, rowIndex);
 			return candidates.Count == 0 ? -1 : (int)candidates[0];
 		}
 
@@ -141,16 +141,16 @@ namespace App.Data
 		/// <summary>Passes the key values of a new owner row on to the child nodes, from the referenced row.</summary>
 		internal virtual void PropagateValues(int rowIndex, StorageRow childRow)
 		{
-			DataItem referencedItem = chm(rowIndex);
-			foreach (RelationNode node in cht)
+			DataItem referencedItem = GetReferencedItem(rowIndex);
+			foreach (RelationNode node in Children)
 				node.PropagateValues(rowIndex, referencedItem == null ? null : referencedItem.StorageRow);
 		}
 
 		/// <summary>Passes the commit of a new owner row on to the child nodes, with the referenced row.</summary>
 		internal virtual void ResolveChildRow(int rowIndex, StorageRow childRow)
 		{
-			DataItem referencedItem = chm(rowIndex);
-			foreach (RelationNode node in cht)
+			DataItem referencedItem = GetReferencedItem(rowIndex);
+			foreach (RelationNode node in Children)
 				node.ResolveChildRow(rowIndex, referencedItem == null ? null : referencedItem.StorageRow);
 		}
 	}
