@@ -131,7 +131,7 @@ namespace App.Data
 		}
 
 		/// <summary>Brings the cached child index of one owner row, or of all rows for -1, up to date; the base caches none.</summary>
-		internal virtual void __n5371e1a064f3cfff62decbc1(int rowIndex)
+		internal virtual void RefreshCachedIndex(int rowIndex)
 		{
 		}
 	}

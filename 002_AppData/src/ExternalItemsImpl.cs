@@ -230,7 +230,7 @@ namespace App.Data {
             this.timestampOrdinal = timestampOrdinal;
             RelationName = refName;
         }
-        internal override void __n5371e1a064f3cfff62decbc1(int rowIndex) {
+        internal override void RefreshCachedIndex(int rowIndex) {
             // An index of -1 means every owner row is refreshed.
             if (rowIndex == -1) {
                 for (int i = 0; i < OwnerRowset.Items.Count; i++)
