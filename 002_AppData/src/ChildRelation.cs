@@ -174,12 +174,12 @@ namespace App.Data
 		/// <summary>A change of a row of ChildRowset becomes a change of the first owner row referring to it; a change of the whole list, a reload.</summary>
 		internal override ChangeRequest TranslateChange(ChangeRequest request)
 		{
-			if (request.bpv == null)
-				return new ChangeRequest(OwnerRowset, null, ChangeSource.Related, ListChangedType.Reset, request.bpy, request.bpz, request.bqa, request.bqb);
+			if (request.Item == null)
+				return new ChangeRequest(OwnerRowset, null, ChangeSource.Related, ListChangedType.Reset, request.OriginRowset, request.OriginItem, request.Field, request.Relation);
 			for (int i = 0; i < OwnerRowset.Items.Count; i++)
 			{
-				if (GetChildIndex(i) == request.bpv.RowIndex)
-					return new ChangeRequest(OwnerRowset, (DataItem)OwnerRowset.Items[i], ChangeSource.Related, request.bpx, request.bpy, request.bpz, request.bqa, request.bqb);
+				if (GetChildIndex(i) == request.Item.RowIndex)
+					return new ChangeRequest(OwnerRowset, (DataItem)OwnerRowset.Items[i], ChangeSource.Related, request.Type, request.OriginRowset, request.OriginItem, request.Field, request.Relation);
 			}
 			return null;
 		}

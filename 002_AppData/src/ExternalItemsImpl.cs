@@ -190,26 +190,26 @@ namespace App.Data {
             // Only item-changed and item-deleted notices with a row, arriving at the top-level
             // node, are mapped onto the composite view here; everything else uses the base
             // handling.
-            if (request.bpv == null || (request.bpx != System.ComponentModel.ListChangedType.ItemChanged && request.bpx != System.ComponentModel.ListChangedType.ItemDeleted || NextNode() != null)) {
+            if (request.Item == null || (request.Type != System.ComponentModel.ListChangedType.ItemChanged && request.Type != System.ComponentModel.ListChangedType.ItemDeleted || NextNode() != null)) {
                 return base.TranslateChange(request);
             }
             CompositeTableRowset compositeRowset = (CompositeTableRowset)(object)OwnerRowset;
             CompositeTableView view = compositeRowset.View;
-            ChildRelationInfo relationInfo = request.bqa == null ? null : (object)request.bqa as ChildRelationInfo;
+            ChildRelationInfo relationInfo = request.Field == null ? null : (object)request.Field as ChildRelationInfo;
             ChildRelationInfo parentInfo = relationInfo == null ? null : (object)relationInfo.SourceColumn as ChildRelationInfo;
-            if ((object)view == (object)request.bpy && request.bpz != null) {
+            if ((object)view == (object)request.OriginRowset && request.OriginItem != null) {
                 // A notice that started in this node or its parent relation is re-raised on the
                 // same view item rather than looked up by row index.
-                if ((object)request.bqb == (object)this || parentInfo != null && (object)parentInfo.dvo == (object)ChildRowset) {
-                    return new ChangeRequest(view, request.bpz, ChangeSource.Related, request.bpx, request.bpy, request.bpz, request.bqa, request.bqb);
+                if ((object)request.Relation == (object)this || parentInfo != null && (object)parentInfo.dvo == (object)ChildRowset) {
+                    return new ChangeRequest(view, request.OriginItem, ChangeSource.Related, request.Type, request.OriginRowset, request.OriginItem, request.Field, request.Relation);
                 }
             }
-            int viewIndex = FindReferringRow(request.bpv.RowIndex);
+            int viewIndex = FindReferringRow(request.Item.RowIndex);
             // A row that is not in the view yields no notice at all.
             if (viewIndex == -1) {
                 return null;
             }
-            return new ChangeRequest(view, (DataItem)view.Items[viewIndex], ChangeSource.Related, request.bpx, request.bpy, request.bpz, request.bqa, request.bqb);
+            return new ChangeRequest(view, (DataItem)view.Items[viewIndex], ChangeSource.Related, request.Type, request.OriginRowset, request.OriginItem, request.Field, request.Relation);
         }
         internal void ReloadParentRow(Rowset rowset, int rowIndex, bool first, bool second) {
             SimpleTable2 referencedTable = (SimpleTable2)(object)ChildRowset;

@@ -112,15 +112,15 @@ namespace App.Data
 		{
 			foreach (ChangeRequest done in raised)
 			{
-				if (done.bpu == request.bpu && done.bpv == request.bpv && done.bpx == request.bpx)
+				if (done.Rowset == request.Rowset && done.Item == request.Item && done.Type == request.Type)
 					return;
 			}
 			raised.Add(request);
-			int index = request.bpv == null ? -1 : request.bpu.Items.IndexOf(request.bpv);
+			int index = request.Item == null ? -1 : request.Rowset.Items.IndexOf(request.Item);
 			// A notice about an item that has left the list since tells the list to reload.
-			ListChangedType type = request.bpv != null && index == -1 ? ListChangedType.Reset : request.bpx;
-			request.bpu.RaiseListChangedCore(type, index, request.bpw, request.bpy, request.bpz, request.bqa, request.bqb, false);
-			foreach (ChildRelation link in request.bpu.EditLinks)
+			ListChangedType type = request.Item != null && index == -1 ? ListChangedType.Reset : request.Type;
+			request.Rowset.RaiseListChangedCore(type, index, request.Source, request.OriginRowset, request.OriginItem, request.Field, request.Relation, false);
+			foreach (ChildRelation link in request.Rowset.EditLinks)
 			{
 				ChangeRequest translated = link.TranslateChange(request);
 				if (translated != null)

@@ -70,31 +70,31 @@ namespace App.Data
 	}
 
 	/// <summary>
-	/// A list change notice waiting in a RowEventSink: raised on rowset bpu for item bpv, coming
-	/// from source bpw, of type bpx, caused in rowset bpy on item bpz, field bqa, through link bqb.
+	/// A list change notice waiting in a RowEventSink: raised on Rowset for Item, coming from
+	/// Source, of Type, caused in OriginRowset on OriginItem, Field, through the link Relation.
 	/// </summary>
 	internal class ChangeRequest
 	{
-		internal Rowset bpu;
-		internal DataItem bpv;
-		internal ChangeSource bpw;
-		internal ListChangedType bpx;
-		internal Rowset bpy;
-		internal DataItem bpz;
-		internal FieldDefinition bqa;
-		internal ChildRelation bqb;
+		internal Rowset Rowset;
+		internal DataItem Item;
+		internal ChangeSource Source;
+		internal ListChangedType Type;
+		internal Rowset OriginRowset;
+		internal DataItem OriginItem;
+		internal FieldDefinition Field;
+		internal ChildRelation Relation;
 
 		internal ChangeRequest(Rowset rowset, DataItem item, ChangeSource source, ListChangedType type,
 			Rowset originRowset, DataItem originItem, FieldDefinition field, ChildRelation relation)
 		{
-			bpu = rowset;
-			bpv = item;
-			bpw = source;
-			bpx = type;
-			bpy = originRowset;
-			bpz = originItem;
-			bqa = field;
-			bqb = relation;
+			Rowset = rowset;
+			Item = item;
+			Source = source;
+			Type = type;
+			OriginRowset = originRowset;
+			OriginItem = originItem;
+			Field = field;
+			Relation = relation;
 		}
 	}
 }
