@@ -90,12 +90,12 @@ namespace App.Data
 		/// </summary>
 		private static void Finish(RowsetSession session, RowEventSink sink, bool done)
 		{
-			if (sink.dqe != null && sink.dqe.dra != 0)
+			if (sink.UndoLog != null && sink.UndoLog.dra != 0)
 			{
 				if (!done)
-					new UndoAction(session, sink.dqe, ActionPhase.All).TG();
+					new UndoAction(session, sink.UndoLog, ActionPhase.All).TG();
 				else if (session.IsBatching)
-					session.RecordUndo(sink.dqe);
+					session.RecordUndo(sink.UndoLog);
 			}
 			ArrayList raised = new ArrayList();
 			while (sink.Queue.Count != 0)
@@ -144,9 +144,9 @@ namespace App.Data
 				}
 				return;
 			}
-			if (sink.dqe == null)
-				sink.dqe = new UndoLog();
-			sink.dqe.Add(item, field, oldValue);
+			if (sink.UndoLog == null)
+				sink.UndoLog = new UndoLog();
+			sink.UndoLog.Add(item, field, oldValue);
 		}
 
 		/// <summary>Tells the rowset and its item (null for the whole rowset) of the change to field (-1 for the whole row).</summary>

@@ -8,16 +8,16 @@ namespace App.Data
 	/// <summary>
 	/// The event state of one thread inside a rowset session: the list change notices queued
 	/// while a change runs, the rowsets whose notices are held back, the thread's action flags
-	/// (dqf) and the undo entries of its current change (dqe).
+	/// (Flags) and the undo entries of its current change (UndoLog).
 	/// </summary>
 	internal class RowEventSink
 	{
 		/// <summary>The thread this sink belongs to.</summary>
-		internal Thread dqc = Thread.CurrentThread;
+		internal Thread OwnerThread = Thread.CurrentThread;
 		/// <summary>The undo entries recorded by the thread's current change, or null.</summary>
-		internal UndoLog dqe;
+		internal UndoLog UndoLog;
 		/// <summary>The action flags of the thread.</summary>
-		internal ActionFlags dqf = ActionFlags.None;
+		internal ActionFlags Flags = ActionFlags.None;
 		private Queue queue = new Queue();
 		private Stack suspended = new Stack();
 		private ArrayList deletedIn = new ArrayList();

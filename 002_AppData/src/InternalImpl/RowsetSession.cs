@@ -203,7 +203,7 @@ namespace App.Data.InternalImpl {
             foreach (RowEventSink context in threadContexts) {
                 // A thread with no registered context reads None as its state, and writes are
                 // ignored.
-                if ((object)context.dqc == (object)thread)
+                if ((object)context.OwnerThread == (object)thread)
                     return context;
             }
             return null;
@@ -213,13 +213,13 @@ namespace App.Data.InternalImpl {
                 RowEventSink context = GetCurrentThreadContext();
                 if (context == null)
                     return ActionFlags.None;
-                return context.dqf;
+                return context.Flags;
             }
             set {
                 RowEventSink context = GetCurrentThreadContext();
                 if (context == null)
                     return;
-                context.dqf = value;
+                context.Flags = value;
             }
         }
         internal void PushState(ActionFlags state) {
@@ -267,9 +267,9 @@ namespace App.Data.InternalImpl {
                     isBatching = value;
                     if (batchEnded && undoLog.dra != 0) {
                         RowEventSink context = GetCurrentThreadContext();
-                        if (context != null && context.dqe != null) {
-                            RecordUndo(context.dqe);
-                            context.dqe = null;
+                        if (context != null && context.UndoLog != null) {
+                            RecordUndo(context.UndoLog);
+                            context.UndoLog = null;
                         }
                         UndoAction action = new UndoAction(this, undoLog, ActionPhase.Commit);
                         undoLog.U1();
