@@ -90,10 +90,10 @@ namespace App.Data
 		/// </summary>
 		private static void Finish(RowsetSession session, RowEventSink sink, bool done)
 		{
-			if (sink.UndoLog != null && sink.UndoLog.dra != 0)
+			if (sink.UndoLog != null && sink.UndoLog.Count != 0)
 			{
 				if (!done)
-					new UndoAction(session, sink.UndoLog, ActionPhase.All).TG();
+					new UndoAction(session, sink.UndoLog, ActionPhase.All).Run();
 				else if (session.IsBatching)
 					session.RecordUndo(sink.UndoLog);
 			}

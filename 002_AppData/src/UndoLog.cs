@@ -24,7 +24,7 @@ namespace App.Data
 		}
 
 		/// <summary>The number of entries.</summary>
-		internal int dra
+		internal int Count
 		{
 			get { return entries.Count; }
 		}
@@ -45,13 +45,13 @@ namespace App.Data
 		}
 
 		/// <summary>Appends the entries of another log.</summary>
-		internal void U0(UndoLog log)
+		internal void Append(UndoLog log)
 		{
 			entries.AddRange(log.entries);
 		}
 
 		/// <summary>Removes every entry.</summary>
-		internal void U1()
+		internal void Clear()
 		{
 			entries.Clear();
 		}
@@ -77,7 +77,7 @@ namespace App.Data
 		}
 
 		/// <summary>Runs the action.</summary>
-		internal void TG()
+		internal void Run()
 		{
 			if (phase != ActionPhase.Commit)
 			{

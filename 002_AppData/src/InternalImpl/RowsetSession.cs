@@ -236,7 +236,7 @@ namespace App.Data.InternalImpl {
             CurrentState = (ActionFlags)stateStack.Pop();
         }
         internal void RecordUndo(UndoLog log) {
-            undoLog.U0(log);
+            undoLog.Append(log);
         }
         [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Never)]
         public System.Collections.IList IRowsets {
@@ -265,15 +265,15 @@ namespace App.Data.InternalImpl {
                     // the log is cleared before the commit action runs.
                     bool batchEnded = isBatching && !value;
                     isBatching = value;
-                    if (batchEnded && undoLog.dra != 0) {
+                    if (batchEnded && undoLog.Count != 0) {
                         RowEventSink context = GetCurrentThreadContext();
                         if (context != null && context.UndoLog != null) {
                             RecordUndo(context.UndoLog);
                             context.UndoLog = null;
                         }
                         UndoAction action = new UndoAction(this, undoLog, ActionPhase.Commit);
-                        undoLog.U1();
-                        action.TG();
+                        undoLog.Clear();
+                        action.Run();
                     }
                 } finally {
                     Unlock();
