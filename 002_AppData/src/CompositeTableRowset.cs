@@ -135,7 +135,7 @@ namespace App.Data
 			// When no relation node is given, the field is looked up from the root relation using
 			// the storage field.
 			if(node == null)
-				node = rootRelation.FindNodeFor(storageField.duy);
+				node = rootRelation.FindNodeFor(storageField.Rowset);
 
 			ChildRelationInfo info = new ChildRelationInfo(field, node, storageField.No);
 			Columns.AddColumn(info);
@@ -366,10 +366,10 @@ namespace App.Data
 					{
 						int field = info.SourceColumn.No;
 
-						int index = item == null ? -1 : info.chb(item.RowIndex);
-						DataItem related = index == -1 ? null : (DataItem)info.dvo.Items[index];
+						int index = item == null ? -1 : info.GetSourceIndex(item.RowIndex);
+						DataItem related = index == -1 ? null : (DataItem)info.SourceRowset.Items[index];
 
-						notification.Propagate(info.dvo, related, field, phase, true, false);
+						notification.Propagate(info.SourceRowset, related, field, phase, true, false);
 					}
 				}
 			}

@@ -292,10 +292,10 @@ namespace App.Data
 						{
 							int field = source.SourceColumn.No;
 
-							int index = item == null ? -1 : source.chb(item.RowIndex);
-							DataItem related = index == -1 ? null : (DataItem)source.dvo.Items[index];
+							int index = item == null ? -1 : source.GetSourceIndex(item.RowIndex);
+							DataItem related = index == -1 ? null : (DataItem)source.SourceRowset.Items[index];
 
-							notification.Propagate(source.dvo, related, field, phase, true, false);
+							notification.Propagate(source.SourceRowset, related, field, phase, true, false);
 						}
 					}
 				}

@@ -167,7 +167,7 @@ namespace App.Data
 			{
 				DataItem source = linked.Link.FindSlaveItem(item.RowIndex);
 				if (source != null)
-					broken = BrokenField(linked.dvo, source, linked.SourceColumn.No, value);
+					broken = BrokenField(linked.SourceRowset, source, linked.SourceColumn.No, value);
 			}
 			return broken;
 		}

@@ -23,7 +23,7 @@ namespace App.Data
 		/// <summary>The table the field belongs to.</summary>
 		public C1DataTable DataTable
 		{
-			get { return fieldDef.duy.DataTable; }
+			get { return fieldDef.Rowset.DataTable; }
 		}
 
 		/// <summary>The position of the field in its table.</summary>

@@ -200,7 +200,7 @@ namespace App.Data {
             if ((object)view == (object)request.OriginRowset && request.OriginItem != null) {
                 // A notice that started in this node or its parent relation is re-raised on the
                 // same view item rather than looked up by row index.
-                if ((object)request.Relation == (object)this || parentInfo != null && (object)parentInfo.dvo == (object)ChildRowset) {
+                if ((object)request.Relation == (object)this || parentInfo != null && (object)parentInfo.SourceRowset == (object)ChildRowset) {
                     return new ChangeRequest(view, request.OriginItem, ChangeSource.Related, request.Type, request.OriginRowset, request.OriginItem, request.Field, request.Relation);
                 }
             }

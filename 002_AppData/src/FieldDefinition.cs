@@ -34,7 +34,7 @@ namespace App.Data
 		}
 
 		/// <summary>The rowset the column is attached to.</summary>
-		internal Rowset duy
+		internal Rowset Rowset
 		{
 			get { return rowset; }
 		}
@@ -199,19 +199,19 @@ namespace App.Data
 		}
 
 		/// <summary>The rowset that holds the values.</summary>
-		internal Rowset dvo
+		internal Rowset SourceRowset
 		{
 			get { return link.ChildRowset; }
 		}
 
-		/// <summary>The column of the rowset <see cref="dvo"/> that holds the values.</summary>
+		/// <summary>The column of the rowset <see cref="SourceRowset"/> that holds the values.</summary>
 		internal FieldDefinition SourceColumn
 		{
-			get { return dvo.Columns[sourceNo]; }
+			get { return SourceRowset.Columns[sourceNo]; }
 		}
 
-		/// <summary>The index in <see cref="dvo"/> of the row behind the given row of this rowset.</summary>
-		internal int chb(int rowIndex)
+		/// <summary>The index in <see cref="SourceRowset"/> of the row behind the given row of this rowset.</summary>
+		internal int GetSourceIndex(int rowIndex)
 		{
 			return link.GetChildIndex(rowIndex);
 		}

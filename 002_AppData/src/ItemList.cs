@@ -154,7 +154,7 @@ namespace App.Data
 
 		public override bool IsReadOnly
 		{
-			get { return column.ReadOnly || column.duy.ReadOnly; }
+			get { return column.ReadOnly || column.Rowset.ReadOnly; }
 		}
 
 		public override object GetValue(object component)
