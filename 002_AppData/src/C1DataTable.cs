@@ -121,7 +121,7 @@ namespace App.Data
 			//-------------------------
 			AggregateExpression aggregate = new AggregateExpression(expression, type);
 			AggregateEvaluator evaluator = new AggregateEvaluator(aggregate, rowset);
-			evaluator.UC();
+			evaluator.Prepare();
 
 			// filter logic
 			//-------------------------
@@ -132,11 +132,11 @@ namespace App.Data
 			{
 				AggregateExpression filterExpression = new AggregateExpression(filter, typeof(bool));
 				filterEvaluator = new AggregateEvaluator(filterExpression, rowset);
-				filterEvaluator.UC();
+				filterEvaluator.Prepare();
 			}
 
 			// execute the command
-			object result = evaluator.UF(filterEvaluator);
+			object result = evaluator.Compute(filterEvaluator);
 
 			// done
 			return result;

@@ -54,9 +54,9 @@ namespace App.Data
 			{
 				try
 				{
-					expressions[i].UC();
+					expressions[i].Prepare();
 					if (conditions[i] != null)
-						conditions[i].UC();
+						conditions[i].Prepare();
 				}
 				catch (Exception e)
 				{
@@ -352,7 +352,7 @@ namespace App.Data
 		}
 
 		/// <summary>Prepares the evaluation: compiles the expression; throws if it does not fit the rowset.</summary>
-		internal void UC()
+		internal void Prepare()
 		{
 			if (table != null)
 				return;
@@ -367,9 +367,9 @@ namespace App.Data
 		}
 
 		/// <summary>Evaluates the expression over the rows the filter accepts (all rows when it is null).</summary>
-		internal object UF(AggregateEvaluator filter)
+		internal object Compute(AggregateEvaluator filter)
 		{
-			UC();
+			Prepare();
 			System.Data.DataTable rows = table.Clone();
 			rows.Columns.Remove(ResultColumn);
 			foreach (DataItem item in rowset.Items)
@@ -386,7 +386,7 @@ namespace App.Data
 		/// <summary>The value of the expression in the item, its field (when not -1) taking the value given.</summary>
 		internal object Evaluate(DataItem item, int fieldNo, object value)
 		{
-			UC();
+			Prepare();
 			try
 			{
 				DataRow row = table.Rows.Add(Values(item, fieldNo, value));
