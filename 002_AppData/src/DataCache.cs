@@ -69,7 +69,7 @@ namespace App.Data
 		}
 
 		/// <summary>Drops the cached rows.</summary>
-		internal void RU()
+		internal void Clear()
 		{
 			m_filter = null;
 			m_offset = 0;

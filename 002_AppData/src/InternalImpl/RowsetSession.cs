@@ -131,7 +131,7 @@ namespace App.Data.InternalImpl {
                 foreach (Rowset rowset in rowsets) {
                     rowset.Clear();
                     if (rowset.DiagramBinding != null)
-                        rowset.DiagramBinding.RU();
+                        rowset.DiagramBinding.Clear();
                 }
             } finally {
                 EnforceConstraints = enforceConstraints;
@@ -140,7 +140,7 @@ namespace App.Data.InternalImpl {
         internal void ResetViews() {
             foreach (Rowset rowset in rowsets) {
                 if (rowset.DiagramBinding != null)
-                    rowset.DiagramBinding.RU();
+                    rowset.DiagramBinding.Clear();
             }
         }
         /// <summary>
