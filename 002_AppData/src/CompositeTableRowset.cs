@@ -406,7 +406,7 @@ namespace App.Data
 		internal void RemoveStorageRow(int index)
 		{
 			// Keeps the index aligned with the view, which removes its item at the same position.
-			Items.VS(index);
+			Items.RemoveSilently(index);
 		}
 
 		/// <summary>

@@ -160,7 +160,7 @@ namespace App.Data
 		internal override void RemoveStorageAt(int index)
 		{
 			// pass message to composite rowset
-			Items.VS(index);
+			Items.RemoveSilently(index);
 			CompositeTable.RemoveStorageRow(index);
 		}
 

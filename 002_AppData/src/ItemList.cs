@@ -59,7 +59,7 @@ namespace App.Data
 		/// <summary>
 		/// Removes the item at the index without a notice; the rowset raises its own.
 		/// </summary>
-		internal void VS(int index)
+		internal void RemoveSilently(int index)
 		{
 			list.RemoveAt(index);
 		}
