@@ -361,7 +361,7 @@ namespace App.Data
 				{
 					// When the notice names fields, only those mapped through a relation are
 					// forwarded, with the field number of the source table.
-					ChildRelationInfo info = notification.TO(k) as ChildRelationInfo;
+					ChildRelationInfo info = notification.GetField(k) as ChildRelationInfo;
 					if(info != null)
 					{
 						int field = info.SourceColumn.No;
@@ -380,7 +380,7 @@ namespace App.Data
 				// field -1.
 				foreach(ChildRelation link in childLinks)
 				{
-					if(link is RelationNode && notification.TP(link))
+					if(link is RelationNode && notification.PassesThrough(link))
 					{
 						int index = item == null ? -1 : link.GetChildIndex(item.RowIndex);
 						DataItem related = index == -1 ? null : (DataItem)link.ChildRowset.Items[index];

@@ -283,7 +283,7 @@ namespace App.Data
 			{
 				for(int k = 0; k < notification.FieldCount; k++)
 				{
-					ChildRelationInfo info = notification.TO(k) as ChildRelationInfo;
+					ChildRelationInfo info = notification.GetField(k) as ChildRelationInfo;
 					if(info != null)
 					{
 						// get referencing rowset x field number
@@ -305,7 +305,7 @@ namespace App.Data
 			{
 				foreach(ChildRelation link in rootNode.ChildRowset.ChildLinks)
 				{
-					if(link is RelationNode && notification.TP(link))
+					if(link is RelationNode && notification.PassesThrough(link))
 					{
 						int index = item == null ? -1 : link.GetChildIndex(item.RowIndex);
 						DataItem related = index == -1 ? null : (DataItem)link.ChildRowset.Items[index];

@@ -161,13 +161,13 @@ namespace App.Data
 		}
 
 		/// <summary>The field at the index among the fields the change names.</summary>
-		internal virtual FieldDefinition TO(int index)
+		internal virtual FieldDefinition GetField(int index)
 		{
 			throw new ArgumentOutOfRangeException("index");
 		}
 
 		/// <summary>Whether the change is passed on through the link.</summary>
-		internal virtual bool TP(ChildRelation link)
+		internal virtual bool PassesThrough(ChildRelation link)
 		{
 			return link.IsTopLevelFor(this);
 		}
@@ -225,7 +225,7 @@ namespace App.Data
 			get { return 1; }
 		}
 
-		internal override FieldDefinition TO(int k)
+		internal override FieldDefinition GetField(int k)
 		{
 			if (k != 0)
 				throw new ArgumentOutOfRangeException("k");
