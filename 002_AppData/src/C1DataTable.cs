@@ -237,7 +237,7 @@ namespace App.Data
 			foreach(BaseDataTableSource control in sources)
 			{
 				// Bound sources hear of the add before the editing logic does.
-				control.yw(this);
+				control.OnPreAddNew(this);
 			}
 
 			// notify the editing logic

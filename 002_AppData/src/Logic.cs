@@ -202,7 +202,7 @@ namespace App.Data
 	public abstract class BaseDataTableSource
 	{
 		/// <summary>Called before a new row is added to the table.</summary>
-		internal virtual void yw(C1DataTable table) {}
+		internal virtual void OnPreAddNew(C1DataTable table) {}
 		internal virtual void NotifyAddNew() {}
 		internal virtual void UpdateRowCount() {}
 		internal virtual void OnPostAddNew(C1DataRow row, C1DataRow parentRow) {}
