@@ -29,7 +29,7 @@ namespace App.Data
 		public event System.Threading.ThreadExceptionEventHandler Error;
 
 		/// <summary>The list change notices the data set's rowsets raise (the NotificationMode of its sessions).</summary>
-		internal ListChangedFlags djc = ListChangedFlags.AdoNet;
+		internal ListChangedFlags NotificationMode = ListChangedFlags.AdoNet;
 
 		public C1DataSet() {}
 

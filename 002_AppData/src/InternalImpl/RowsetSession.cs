@@ -36,7 +36,7 @@ namespace App.Data.InternalImpl {
             // After the rowsets are switched, the notification mode is taken again from the owning
             // data set.
             if (dataSet != null)
-                notificationMode = dataSet.djc;
+                notificationMode = dataSet.NotificationMode;
         }
         internal void ReleaseRowsets() {
             foreach (Rowset rowset in rowsets)
