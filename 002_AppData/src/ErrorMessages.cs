@@ -21,7 +21,7 @@ namespace App.Data
 		internal static readonly string ParentRowNotCommitted = T.Translate("The parent row has not been committed yet.");
 		internal static readonly string OperationDisabled = T.Translate("The operation {0} is not allowed in this table.");
 		/// <summary>A composite row could not be matched with the rows of its constituent tables.</summary>
-		internal static readonly string bwq = T.Translate("The row cannot be merged with an existing row of a constituent table.");
+		internal static readonly string CannotMergeRow = T.Translate("The row cannot be merged with an existing row of a constituent table.");
 
 		// Keys
 		internal static readonly string NoKeyForView = T.Translate("The table view has no primary key.");

@@ -153,7 +153,7 @@ namespace App.Data {
                         // At the top level any failure is reported as a data operation error on
                         // the owner row; nested nodes rethrow it unchanged.
                         if (NextNode() == null)
-                            throw new InvalidDataOperationException(ErrorMessages.bwq, OwnerRowset.DataTable, (DataField)null, ownerItem.UserRow);
+                            throw new InvalidDataOperationException(ErrorMessages.CannotMergeRow, OwnerRowset.DataTable, (DataField)null, ownerItem.UserRow);
                         throw;
                     }
                     // Removing the duplicate moves each later row down one position, so stored
