@@ -20,7 +20,7 @@ namespace App.Data
 		StorageRow m_sr;
         bool m_detached;
         bool m_beginEdit;
-        bool m_addNewFinished;
+        bool m_addNewDeferred;
 		bool m_suspended;
         ArrayList m_fieldErrors;
 		ArrayList m_userChanges;
@@ -872,7 +872,7 @@ namespace App.Data
 				}
 			}
 			m_detached=false;
-			m_addNewFinished=false;
+			m_addNewDeferred=false;
 		}
 
 		internal void CheckSuspended()
@@ -960,7 +960,7 @@ namespace App.Data
 		/// </summary>
 		internal void TryCommitNew()
 		{
-			if (!m_suspended && m_detached && !m_addNewFinished && m_rowset.AutoEndAddNew)
+			if (!m_suspended && m_detached && !m_addNewDeferred && m_rowset.AutoEndAddNew)
 			{
 				object[] values = m_rowset.GetValues(m_no);
 				// A row with no values is never complete.
@@ -1145,10 +1145,10 @@ namespace App.Data
             }
         }
 
-		internal bool IsAddNewFinished
+		internal bool IsAddNewDeferred
 		{
-			get { return m_addNewFinished; }
-			set { m_addNewFinished = value; }
+			get { return m_addNewDeferred; }
+			set { m_addNewDeferred = value; }
 		}
 
 		/// <summary>

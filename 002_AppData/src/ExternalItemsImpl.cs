@@ -67,7 +67,7 @@ namespace App.Data {
             StorageRow referencedRow = referencedItem.StorageRow;
             // Rows whose add-new has already finished skip the merge and only pass the resolve
             // down to child nodes.
-            if (referencedItem.IsAddNewFinished) {
+            if (referencedItem.IsAddNewDeferred) {
                 if (childRow != null) {
                     bool isParentTable = StorageRelation.ParentTable == ChildRowset.Storage;
                     for (int i = 0; i < StorageRelation.ParentColumns.Length; i++) {

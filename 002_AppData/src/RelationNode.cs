@@ -128,7 +128,7 @@ namespace App.Data
 		internal override void AttachRow(StorageRow row)
 		{
 			DataItem item = childRowset.AddNewItem();
-			item.IsAddNewFinished = true;
+			item.IsAddNewDeferred = true;
 			row[Index] = item.RowIndex;
 		}
 
