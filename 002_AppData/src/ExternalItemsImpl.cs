@@ -65,8 +65,8 @@ namespace App.Data {
             int referencedIndex = (int)ownerRow[Index];
             DataItem referencedItem = (DataItem)referencedTable.Items[referencedIndex];
             StorageRow referencedRow = referencedItem.StorageRow;
-            // Rows whose add-new has already finished skip the merge and only pass the resolve
-            // down to child nodes.
+            // Only a row whose add-new was left to the owner's commit is merged or committed
+            // here; other rows only pass the resolve down to child nodes.
             if (referencedItem.IsAddNewDeferred) {
                 if (childRow != null) {
                     bool isParentTable = StorageRelation.ParentTable == ChildRowset.Storage;
