@@ -320,7 +320,7 @@ namespace App.Data
                     // overwritten by a new row.
                     foreach (Rowset diagram in this.m_cache.m_diagramSession.RowsetSession.Rowsets)
                     {
-                        if ((object)diagram != (object)this.m_table)
+                        if (diagram != this.m_table)
                         {
                             if (diagram.DiagramBinding != null)
                             {
@@ -329,7 +329,7 @@ namespace App.Data
                                 ChildRelation matchedFKey = null;
                                 foreach (ChildRelation key in fkeys)
                                 {
-                                    if ((object)key.ChildRowset == (object)table)
+                                    if (key.ChildRowset == table)
                                     {
                                         matchedFKey = key;
                                         break;
@@ -533,7 +533,7 @@ namespace App.Data
                         for (int i = 0; i < foreignKeyArray.Count; i++)
                         {
                             ChildRelation foreignKey = (ChildRelation)foreignKeyArray[i];
-                            if ((object)((RowsetReference)foreignKey).OwnerRowset == (object)this.m_table)
+                            if (((RowsetReference)foreignKey).OwnerRowset == this.m_table)
                                 diagramRow.StorageRow[((RowsetReference)foreignKey).Index] = foreignRows[i];
                         }
                         diagramRow.StorageRow.AcceptChanges();
@@ -563,7 +563,7 @@ namespace App.Data
         {
             // Edit depth is raised only on descendants that belong to a storage rowset, and never
             // on the starting row itself.
-            if (deep && (object)xtypeRow.Rowset.StorageRowset == (object)xtypeRow.Rowset)
+            if (deep && xtypeRow.Rowset.StorageRowset == xtypeRow.Rowset)
             {
                 xtypeRow.IncrementEditDepth();
             }

@@ -28,7 +28,7 @@ namespace App.Data {
         /// </summary>
         internal override void PropagateValues(int rowIndex, StorageRow childRow) {
             StorageRow ownerRow = OwnerRowset.GetDataRow(rowIndex);
-            SimpleTable2 referencedTable = (SimpleTable2)(object)ChildRowset;
+            SimpleTable2 referencedTable = (SimpleTable2)ChildRowset;
             int referencedIndex = (int)ownerRow[Index];
             DataItem referencedItem = (DataItem)referencedTable.Items[referencedIndex];
             StorageRow referencedRow = referencedItem.StorageRow;
@@ -61,7 +61,7 @@ namespace App.Data {
         internal override void ResolveChildRow(int rowIndex, StorageRow childRow) {
             DataItem ownerItem = (DataItem)OwnerRowset.Items[rowIndex];
             StorageRow ownerRow = ownerItem.StorageRow;
-            SimpleTable2 referencedTable = (SimpleTable2)(object)ChildRowset;
+            SimpleTable2 referencedTable = (SimpleTable2)ChildRowset;
             int referencedIndex = (int)ownerRow[Index];
             DataItem referencedItem = (DataItem)referencedTable.Items[referencedIndex];
             StorageRow referencedRow = referencedItem.StorageRow;
@@ -193,14 +193,14 @@ namespace App.Data {
             if (request.Item == null || (request.Type != System.ComponentModel.ListChangedType.ItemChanged && request.Type != System.ComponentModel.ListChangedType.ItemDeleted || NextNode() != null)) {
                 return base.TranslateChange(request);
             }
-            CompositeTableRowset compositeRowset = (CompositeTableRowset)(object)OwnerRowset;
+            CompositeTableRowset compositeRowset = (CompositeTableRowset)OwnerRowset;
             CompositeTableView view = compositeRowset.View;
-            ChildRelationInfo relationInfo = request.Field == null ? null : (object)request.Field as ChildRelationInfo;
-            ChildRelationInfo parentInfo = relationInfo == null ? null : (object)relationInfo.SourceColumn as ChildRelationInfo;
-            if ((object)view == (object)request.OriginRowset && request.OriginItem != null) {
+            ChildRelationInfo relationInfo = request.Field == null ? null : request.Field as ChildRelationInfo;
+            ChildRelationInfo parentInfo = relationInfo == null ? null : relationInfo.SourceColumn as ChildRelationInfo;
+            if (view == request.OriginRowset && request.OriginItem != null) {
                 // A notice that started in this node or its parent relation is re-raised on the
                 // same view item rather than looked up by row index.
-                if ((object)request.Relation == (object)this || parentInfo != null && (object)parentInfo.SourceRowset == (object)ChildRowset) {
+                if (request.Relation == this || parentInfo != null && parentInfo.SourceRowset == ChildRowset) {
                     return new ChangeRequest(view, request.OriginItem, ChangeSource.Related, request.Type, request.OriginRowset, request.OriginItem, request.Field, request.Relation);
                 }
             }
@@ -212,7 +212,7 @@ namespace App.Data {
             return new ChangeRequest(view, (DataItem)view.Items[viewIndex], ChangeSource.Related, request.Type, request.OriginRowset, request.OriginItem, request.Field, request.Relation);
         }
         internal void ReloadParentRow(Rowset rowset, int rowIndex, bool first, bool second) {
-            SimpleTable2 referencedTable = (SimpleTable2)(object)ChildRowset;
+            SimpleTable2 referencedTable = (SimpleTable2)ChildRowset;
             StorageRow ownerRow = OwnerRowset.GetDataRow(rowIndex);
             int referencedIndex = (int)ownerRow[Index];
             referencedTable.RemoveChild(rowset, referencedIndex, first, second);

@@ -1256,7 +1256,7 @@ namespace App.Data
 					field = (App.Data.FieldDefinition)enumerator.Current;
 					if (field is App.Data.ColumnField)
 					{
-						App.Data.ColumnField columnField = (App.Data.ColumnField)(object)field;
+						App.Data.ColumnField columnField = (App.Data.ColumnField)field;
 						System.Data.DataColumn dataColumn = storage.Columns[columnField.StorageColumn];
 						dataColumn.Unique = columnField.IsUnique;
 

@@ -203,7 +203,7 @@ namespace App.Data.InternalImpl {
             foreach (RowEventSink context in threadContexts) {
                 // A thread with no registered context reads None as its state, and writes are
                 // ignored.
-                if ((object)context.OwnerThread == (object)thread)
+                if (context.OwnerThread == thread)
                     return context;
             }
             return null;

@@ -1047,7 +1047,7 @@ namespace App.Data.SchemaObjects
 			C1.Util.Xml.Serialization.Serializer s = new C1.Util.Xml.Serialization.Serializer();
 			
 			System.Xml.XmlTextWriter xmlTextWriter;
-			s.Serialize(ms, (object) this, null, out xmlTextWriter);//serialized
+			s.Serialize(ms, this, null, out xmlTextWriter);//serialized
 			
 			Type t = this.GetType();
 			// The stream is rewound so deserialization reads the XML that was just written.
