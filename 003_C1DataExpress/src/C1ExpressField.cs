@@ -138,7 +138,7 @@ namespace C1.Data.Express
 			if (newRefField.TableField is CompositeTableField)
 			{
 				TableViewField atField = ((CompositeTableField)newRefField.TableField).TableViewField;
-				_dbTableName = ((BaseTable)atField.TableView).Name;
+				_dbTableName = atField.TableView.Name;
 				_dbFieldName = atField.TableField.Name;
 			}
 			else if( newRefField.TableField != null )

@@ -29,14 +29,13 @@ namespace C1.Data.Express
 		}
 
 		/// <summary>
-		/// Assumes the table view is a BaseTable; any other TableView type makes the cast throw
-		/// InvalidCastException.
+		/// The name of the table view whose SQL is generated.
 		/// </summary>
 		public string TableName
 		{
 			get
 			{
-				return ((BaseTable)TableView).Name;
+				return TableView.Name;
 			}
 		}
 

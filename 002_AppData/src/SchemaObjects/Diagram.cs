@@ -624,7 +624,7 @@ namespace App.Data.SchemaObjects
 		/// <param name="index">The zero-based index in the array at which copying begins.</param>
 		public void CopyTo(TableView[] array, int index)
 		{
-			((System.Collections.ICollection)List).CopyTo(array, index);
+			List.CopyTo(array, index);
 		}
 		//--------------------------------------------------------------------
 		/// <summary>
@@ -778,7 +778,7 @@ namespace App.Data.SchemaObjects
 		/// <param name="index">The zero-based index in the array at which copying begins.</param>
 		public void CopyTo(ViewRelation[] array, int index)
 		{
-			((System.Collections.ICollection)List).CopyTo(array, index);
+			List.CopyTo(array, index);
 		}
 		//--------------------------------------------------------------------
 		/// <summary>

@@ -252,7 +252,7 @@ namespace App.Data.SchemaObjects
 				
 				// A name the OleDb type table does not know is stored as -1, which reads back as
 				// "Variant".
-				_mNativeDbType = (OleDbFieldType == null) ? (int)-1 : (int)((System.Data.OleDb.OleDbType)OleDbFieldType);
+				_mNativeDbType = (OleDbFieldType == null) ? -1 : (int)((System.Data.OleDb.OleDbType)OleDbFieldType);
 			}
 		}
 

@@ -46,7 +46,7 @@ namespace App.Data.SchemaObjects
 		/// <param name="index">Zero-based index in <paramref name="array"/> at which copying begins.</param>
 		public void CopyTo(JoinCondition[] array, int index)
 		{
-			((ICollection)List).CopyTo(array, index);
+			List.CopyTo(array, index);
 		}
 
 		/// <summary>

@@ -101,7 +101,7 @@ namespace App.Data.SchemaObjects
 		// CopyTo
 		public void CopyTo(TableField[] array, int index)
 		{
-			((ICollection)List).CopyTo(array, index);
+			List.CopyTo(array, index);
 		}
  
 		// Insert a DbTableField or a CompositeTableField object into the collection

@@ -78,7 +78,7 @@ namespace App.Data.SchemaObjects
 		// CopyTo
 		public void CopyTo(TableViewField[] array, int index)
 		{
-			((ICollection)List).CopyTo(array, index);
+			List.CopyTo(array, index);
 		}
  
 		// insert a TableViewField object to the collection
