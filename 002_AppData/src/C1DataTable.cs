@@ -136,10 +136,7 @@ namespace App.Data
 			}
 
 			// execute the command
-			object result = evaluator.Compute(filterEvaluator);
-
-			// done
-			return result;
+			return evaluator.Compute(filterEvaluator);
 		}
 
 		/// <summary>

@@ -1243,7 +1243,7 @@ namespace App.Data
 			{
 				string name = (string)refNames[i];
 				System.Type type = (System.Type)refTypes[i];
-				System.Data.DataColumn column = storage.Columns.Add(name, type);
+				storage.Columns.Add(name, type);
 			}
 
 			//bidning or effective binding DataTable types could be different, so we need to set the key after the snapshot columns were set up

@@ -73,8 +73,6 @@ namespace App.Data.SchemaObjects
 		/// <internalonly/>
 		protected override void OnRemoveComplete(int index, object value)
 		{
-			JoinCondition join = (JoinCondition)value;
-
 			// References to a removed condition are cleared after it leaves the list.
 			SchemaManager.ResetJoinConditionRefs((JoinCondition)value);
 		}
