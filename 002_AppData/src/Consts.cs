@@ -97,25 +97,25 @@ namespace App.Data
 
 		/// <summary>
 		/// Exact matches are checked before the range test, so codes equal to one of the listed
-		/// values are mapped first even if they are at or above SchemaKindCode2Start. Any other
+		/// values are mapped first even if they are at or above FirstWarningCode. Any other
 		/// code at or above that start maps to SchemaKind2, and everything below falls to
 		/// SchemaKind1.
 		/// </summary>
 		internal static int MapSchemaKind(int code)
 		{
-			if(code == CheckCodes.SchemaKindCode0)
+			if(code == CheckCodes.VerifyingCode)
 				return SchemaKind0;
-			if(code == CheckCodes.SchemaKindCode7)
+			if(code == CheckCodes.TotalsCode)
 				return SchemaKind7;
-			if(code == CheckCodes.SchemaKindCode3)
+			if(code == CheckCodes.TableHeadingCode)
 				return SchemaKind3;
-			if(code == CheckCodes.SchemaKindCode4)
+			if(code == CheckCodes.DataSetHeadingCode)
 				return SchemaKind4;
-			if(code == CheckCodes.SchemaKindCode5)
+			if(code == CheckCodes.RelationHeadingCode)
 				return SchemaKind5;
-			if(code == CheckCodes.SchemaKindCode6)
+			if(code == CheckCodes.ConnectionHeadingCode)
 				return SchemaKind6;
-			if(code >= CheckCodes.SchemaKindCode2Start)
+			if(code >= CheckCodes.FirstWarningCode)
 				return SchemaKind2;
 			return SchemaKind1;
 		}

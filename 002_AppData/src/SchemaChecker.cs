@@ -46,7 +46,7 @@ namespace App.Data
 			codes.Clear();
 			arguments.Clear();
 			errorCount = warningCount = 0;
-			Add(CheckCodes.SchemaKindCode0, null);
+			Add(CheckCodes.VerifyingCode, null);
 
 			foreach (Table table in schema.Tables)
 			{
@@ -74,7 +74,7 @@ namespace App.Data
 					Error(19, null);
 				if (table.Fields.Count == 0)
 					Warning(60, null);
-				Flush(CheckCodes.SchemaKindCode3, 59, table.Name);
+				Flush(CheckCodes.TableHeadingCode, 59, table.Name);
 			}
 
 			foreach (DataSetDef dataSetDef in schema.DataSetDefs)
@@ -109,7 +109,7 @@ namespace App.Data
 					Error(34, null);
 				if (dataSetDef.TableViews.Count == 0)
 					Warning(63, null);
-				Flush(CheckCodes.SchemaKindCode4, 62, dataSetDef.Name);
+				Flush(CheckCodes.DataSetHeadingCode, 62, dataSetDef.Name);
 			}
 
 			foreach (Relation relation in schema.Relations)
@@ -138,7 +138,7 @@ namespace App.Data
 					if (simpleRelation.Joins.Count == 0)
 						Warning(66, null);
 				}
-				Flush(CheckCodes.SchemaKindCode5, 65, relation.Name);
+				Flush(CheckCodes.RelationHeadingCode, 65, relation.Name);
 			}
 
 			foreach (Connection connection in schema.Connections)
@@ -149,10 +149,10 @@ namespace App.Data
 					Error(57, null);
 				if (IsEmpty(connection.ConnectionString))
 					Warning(69, null);
-				Flush(CheckCodes.SchemaKindCode6, 68, connection.Name);
+				Flush(CheckCodes.ConnectionHeadingCode, 68, connection.Name);
 			}
 
-			Add(CheckCodes.SchemaKindCode7, new object[] { errorCount, warningCount });
+			Add(CheckCodes.TotalsCode, new object[] { errorCount, warningCount });
 			return errorCount == 0;
 		}
 
@@ -201,7 +201,7 @@ namespace App.Data
 
 	/// <summary>
 	/// The codes of the schema check messages: a code is the position of its text in
-	/// Consts.VerificationMessages. The SchemaKindCode values are the codes of the lines that
+	/// Consts.VerificationMessages. The named codes are those of the lines that
 	/// start each part of the report (Consts.MapSchemaKind).
 	/// </summary>
 	internal class CheckCodes
@@ -211,19 +211,19 @@ namespace App.Data
 		internal static readonly int[] MessageCodes = MakeCodes(72);
 
 		/// <summary>"Verifying..."</summary>
-		internal static readonly int SchemaKindCode0 = 0;
+		internal static readonly int VerifyingCode = 0;
 		/// <summary>The first warning: codes from here on are warnings.</summary>
-		internal static readonly int SchemaKindCode2Start = 59;
+		internal static readonly int FirstWarningCode = 59;
 		/// <summary>"Table: {0}"</summary>
-		internal static readonly int SchemaKindCode3 = 1;
+		internal static readonly int TableHeadingCode = 1;
 		/// <summary>"DataSet: {0}"</summary>
-		internal static readonly int SchemaKindCode4 = 28;
+		internal static readonly int DataSetHeadingCode = 28;
 		/// <summary>"Relation: {0}"</summary>
-		internal static readonly int SchemaKindCode5 = 43;
+		internal static readonly int RelationHeadingCode = 43;
 		/// <summary>"Connection: {0}"</summary>
-		internal static readonly int SchemaKindCode6 = 55;
+		internal static readonly int ConnectionHeadingCode = 55;
 		/// <summary>"Total {0} error(s), {1} warning(s)"</summary>
-		internal static readonly int SchemaKindCode7 = 71;
+		internal static readonly int TotalsCode = 71;
 
 		private static int[] MakeCodes(int count)
 		{
