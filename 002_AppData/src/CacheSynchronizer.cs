@@ -345,8 +345,8 @@ namespace App.Data
                                             // RowIndex indexes rowArray directly, so rowArray must
                                             // hold one entry for each item of the table, in the
                                             // same order.
-                                            MatchedRow rai = (MatchedRow)rowArray[rowsetItem.RowIndex];
-                                            rai.Matched = true;
+                                            MatchedRow matchedRow = (MatchedRow)rowArray[rowsetItem.RowIndex];
+                                            matchedRow.Matched = true;
                                         }
                                     }
                                 }
@@ -413,10 +413,10 @@ namespace App.Data
                             // free slots in ascending order and no slot is used twice.
                             for (int k = lastStoredRow + 1; k < rowArray.Count; k++)
                             {
-                                MatchedRow rai = (MatchedRow)rowArray[k];
-                                if (!rai.Matched)
+                                MatchedRow matchedRow = (MatchedRow)rowArray[k];
+                                if (!matchedRow.Matched)
                                 {
-                                    SimpleTableRow toRowObject = rai.tableRow;
+                                    SimpleTableRow toRowObject = matchedRow.tableRow;
                                     // A slot is reused only when it is not being edited, has no
                                     // changes and has no child rows in storage.
                                     if (toRowObject.EditDepth <= 0 && !toRowObject.HasChanges)
@@ -437,7 +437,7 @@ namespace App.Data
                                         {
                                             toRowObject.StorageRow.ItemArray = rowFrom.ItemArray;
                                             toRowObject.StorageRow.AcceptChanges();
-                                            rai.Matched = true;
+                                            matchedRow.Matched = true;
                                             lastStoredRow = k;
                                             position.targetIndex = k;
                                             filterMatch = true;
@@ -558,22 +558,22 @@ namespace App.Data
         /// <summary>
         /// 指定した行とその子行をたどり、格納行集合に属する子行の編集深度を上げる。
         /// </summary>
-        /// <param name="xtypeRow"></param>
-        private void undoDirtyRow(DataItem xtypeRow, bool deep)
+        /// <param name="row"></param>
+        private void undoDirtyRow(DataItem row, bool deep)
         {
             // Edit depth is raised only on descendants that belong to a storage rowset, and never
             // on the starting row itself.
-            if (deep && xtypeRow.Rowset.StorageRowset == xtypeRow.Rowset)
+            if (deep && row.Rowset.StorageRowset == row.Rowset)
             {
-                xtypeRow.IncrementEditDepth();
+                row.IncrementEditDepth();
             }
-            DataItem neighborhoodCatchupRow;
-            foreach (ChildRelation fkey in xtypeRow.Rowset.ChildLinks)
+            DataItem childRow;
+            foreach (ChildRelation fkey in row.Rowset.ChildLinks)
             {
-                neighborhoodCatchupRow = fkey.FindSlaveItem(xtypeRow.RowIndex);
-                if (neighborhoodCatchupRow != null)
+                childRow = fkey.FindSlaveItem(row.RowIndex);
+                if (childRow != null)
                 {
-                    undoDirtyRow(neighborhoodCatchupRow, true);
+                    undoDirtyRow(childRow, true);
                 }
             }
         }

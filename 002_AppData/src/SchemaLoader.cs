@@ -480,10 +480,10 @@ namespace App.Data
 			diagSession.AddDataTable(rt,vdt);
 
 			SchemaContext gen = new SchemaContext(diagSession,null,rt,vdt,null);
-			SchemaBuilder vUF = new SchemaBuilder(gen,null,null,null,0,0);
-			vUF.AddTableField(rt);
+			SchemaBuilder builder = new SchemaBuilder(gen,null,null,null,0,0);
+			builder.AddTableField(rt);
 			ArrayList primaryKeys = new ArrayList();
-			foreach(TableColumn pUnit in ((ColumnList) vUF.m_maps[0]).m_units)
+			foreach(TableColumn pUnit in ((ColumnList) builder.m_maps[0]).m_units)
 			{
 				ColumnField column = (ColumnField) vdt.AddField(pUnit.m_tableField);
 				diagSession.AddTableColumn((SimpleTable) pUnit.m_tableField.Table,pUnit.m_tableField,column);
@@ -501,16 +501,16 @@ namespace App.Data
 		/// </summary>
 		private string GetColumnsString(System.Data.DataColumn[] columns)
 		{
-			ArrayList ali = new ArrayList();
+			ArrayList columnNames = new ArrayList();
 			for(int i=0;i<columns.Length;i++)
 			{
 				System.Data.DataColumn c = columns[i];
-				ali.Add(c.Table.TableName+"."+c.ColumnName);
+				columnNames.Add(c.Table.TableName+"."+c.ColumnName);
 			}
-			ali.Sort();
+			columnNames.Sort();
 			string names = "";
-			for(int i=0;i<ali.Count;i++)
-				names += ali[i];
+			for(int i=0;i<columnNames.Count;i++)
+				names += columnNames[i];
 			return names;
 		}
 
@@ -680,17 +680,17 @@ namespace App.Data
 
 			foreach(TableViewField tvField in node.Fields)
 			{
-				FieldDefinition oUF;
+				FieldDefinition field;
 				if(tvField.TableField != null)
 				{
 					ColumnField column = diagSession.GetTableColumn(rt,tvField.TableField) as ColumnField;
-					oUF = gen.AddRelatedField(tvField,column);
+					field = gen.AddRelatedField(tvField,column);
 				}
 				else
 				{
-					oUF = gen.AddViewField(tvField);
+					field = gen.AddViewField(tvField);
 				}
-				diagSession.AddMapping(node,tvField,oUF);
+				diagSession.AddMapping(node,tvField,field);
 
 			}
 			gen.Bind(diagSession.RowsetSession,diagSession.InternalDataSet);

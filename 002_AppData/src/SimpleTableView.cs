@@ -23,16 +23,16 @@ namespace App.Data
 	/// <summary>
 	/// Explicitly connects underlying storage fields to the view
 	/// </summary>
-	internal FieldDefinition AddViewField(TableViewField te)
+	internal FieldDefinition AddViewField(TableViewField viewField)
 	{
-	  FieldDefinition field = new ColumnField(te, AddRefColumn(te.Name, te.Type));
+	  FieldDefinition field = new ColumnField(viewField, AddRefColumn(viewField.Name, viewField.Type));
 	  Columns.AddColumn(field);
 	  return field;
 	}
 
-	internal ChildRelationInfo AddRelatedField(TableViewField vf, ColumnField egObj)
+	internal ChildRelationInfo AddRelatedField(TableViewField vf, ColumnField column)
 	{
-	  ChildRelationInfo field = new ChildRelationInfo(vf, m_viewExtension, egObj.No);
+	  ChildRelationInfo field = new ChildRelationInfo(vf, m_viewExtension, column.No);
 	  Columns.AddColumn(field);
 	  return field;
 	}

@@ -121,9 +121,9 @@ namespace App.Data
 		/// <summary>
 		/// Explicitly connects underlying storage fields to the view
 		/// </summary>
-		internal FieldDefinition AddField(TableField te)
+		internal FieldDefinition AddField(TableField tableField)
 		{
-		  ColumnField field = new ColumnField(te, Columns.Count);
+		  ColumnField field = new ColumnField(tableField, Columns.Count);
 		  Columns.AddColumn(field);
 		  AddRefColumn(field.Name, field.DataType);
 		  return field;
@@ -132,12 +132,12 @@ namespace App.Data
 		/// <summary>
 		/// A null or empty array both leave the table without key fields.
 		/// </summary>
-		internal void SetKeyColumns(ColumnField[] egs)
+		internal void SetKeyColumns(ColumnField[] keyColumns)
 		{
-			if (egs == null || egs.Length == 0)
+			if (keyColumns == null || keyColumns.Length == 0)
 				m_pkFieldRefs = null;
 			else
-				m_pkFieldRefs = egs;
+				m_pkFieldRefs = keyColumns;
 		}
 
         [EditorBrowsable(EditorBrowsableState.Never)]
