@@ -899,7 +899,7 @@ namespace App.Data
 		{
 			if (m_childZombies==null)
 				m_childZombies = new ProxyRowRefList();
-			m_childZombies.Add2(d, this, no);
+			m_childZombies.AddFor(d, this, no);
 		}
 
 		internal void RemovePendingAddNew(BoundView d)

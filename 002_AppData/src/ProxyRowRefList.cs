@@ -12,7 +12,7 @@ namespace App.Data
 	/// </summary>
 	internal class ProxyRowRefList: ArrayList
 	{
-		internal void Add2(BoundView view, DataItem row, int rowNumber)
+		internal void AddFor(BoundView view, DataItem row, int rowNumber)
 		{
 			this.Add(new ProxyRowRef(view, row, rowNumber));
 		}
