@@ -340,7 +340,7 @@ namespace App.Data
 												Hookup((Rowset) item.Key,(DataFetcher) item.Value,conds,virtualFetchInfo);
 											}
 										}
-										catch (Exception exeception)
+										catch (Exception exception)
 										{
 											// If any hookup fails, every connection holding a
 											// transaction is rolled back. Rollback errors are
@@ -357,8 +357,8 @@ namespace App.Data
 													catch{}
 												}
 											}
-											ex = exeception;
-											throw exeception;
+											ex = exception;
+											throw exception;
 										}
 										try
 										{
@@ -376,7 +376,7 @@ namespace App.Data
 									}
 									finally
 									{
-										Exception exception2 = null;
+										Exception closeError = null;
 										// Every opened connection is closed even if an earlier
 										// Close throws. A close error is rethrown only when no
 										// fetch or commit error is already in flight, and then
@@ -387,14 +387,14 @@ namespace App.Data
 											{
 												((Connection) open[ix]).Close();
 											}
-											catch(Exception exception4)
+											catch(Exception exception)
 											{ 
-												if (exception2 == null) 
-													exception2 = exception4;
+												if (closeError == null) 
+													closeError = exception;
 											}
 										}
-										if ((ex == null) && (exception2 != null))
-												throw exception2;
+										if ((ex == null) && (closeError != null))
+												throw closeError;
 									}
 								}
 								finally
