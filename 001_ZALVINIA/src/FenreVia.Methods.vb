@@ -300,12 +300,12 @@ Partial Public Class FenreVia
         RaiseEvent BeforeHeader()
         ' The header and footer are assigned before Doc.StartDoc so that they apply from the first
         ' page. Each Before/After event pair brackets its own assignment.
-        CType(Doc.PageHeader, C1.C1PrintDocument.DocumentElementWithRO).RenderObject = _
+        Doc.PageHeader.RenderObject = _
             MakeHeader(m_headertext, True)
         RaiseEvent AfterHeader()
 
         RaiseEvent BeforeFooter()
-        CType(Doc.PageFooter, C1.C1PrintDocument.DocumentElementWithRO).RenderObject = _
+        Doc.PageFooter.RenderObject = _
             MakeHeader(m_footertext, False)
         RaiseEvent AfterFooter()
         _hasOutlineTag = False
@@ -561,7 +561,7 @@ Partial Public Class FenreVia
                                 ' only for this column.
                                 .AutoWidth = False
                                 .Columns(iCol).AutoWidth = False
-                                CType(.Columns(iCol), C1.C1PrintDocument.DocumentElement).WidthUnit.UnitValue = colWidth
+                                .Columns(iCol).WidthUnit.UnitValue = colWidth
                             End If
                             ' begin col:
                             colWidth = ""
@@ -602,7 +602,7 @@ Partial Public Class FenreVia
                 If colWidth <> "" Then
                     .AutoWidth = False
                     .Columns(iCol).AutoWidth = False
-                    CType(.Columns(iCol), C1.C1PrintDocument.DocumentElement).WidthUnit.UnitValue = colWidth
+                    .Columns(iCol).WidthUnit.UnitValue = colWidth
                 End If
             End If
 
@@ -632,7 +632,7 @@ Partial Public Class FenreVia
                         For Each val In header
                             Select Case val
                                 Case m_TableSepCol
-                                    CType(.Cell(row, col), C1.C1PrintDocument.DocumentElementWithRO).RenderText.Text = s
+                                    .Cell(row, col).RenderText.Text = s
                                     col = col + 1
                                     s = ""
                                 Case m_TableSepRow
@@ -640,7 +640,7 @@ Partial Public Class FenreVia
                                     s = s & val
                             End Select
                         Next
-                        CType(.Cell(row, col), C1.C1PrintDocument.DocumentElementWithRO).RenderText.Text = s
+                        .Cell(row, col).RenderText.Text = s
                     End With
                 End If
             End If
@@ -716,7 +716,7 @@ Partial Public Class FenreVia
                             ' done it:
                             crlf = False
                         End If
-                        CType(.Cell(initialRow, col), C1.C1PrintDocument.DocumentElementWithRO).RenderText.Text = s
+                        .Cell(initialRow, col).RenderText.Text = s
                         ' Each cell takes the current TextColor at fill time, so later changes to
                         ' TextColor do not affect cells already filled.
                         .Cell(initialRow, col).StyleTableCell.TextColor = Me.TextColor
@@ -725,14 +725,14 @@ Partial Public Class FenreVia
                     Case m_TableSepRow
                         crlf = True
                         ' finish this row:
-                        CType(.Cell(initialRow, col), C1.C1PrintDocument.DocumentElementWithRO).RenderText.Text = s
+                        .Cell(initialRow, col).RenderText.Text = s
                         .Cell(initialRow, col).StyleTableCell.TextColor = Me.TextColor
                         s = ""
                     Case Else
                         s = s & val
                 End Select
             Next
-            CType(.Cell(initialRow, col), C1.C1PrintDocument.DocumentElementWithRO).RenderText.Text = s
+            .Cell(initialRow, col).RenderText.Text = s
             .Cell(initialRow, col).StyleTableCell.TextColor = Me.TextColor
         End With
     End Sub
@@ -772,7 +772,7 @@ Partial Public Class FenreVia
                     ' ToString.
                     If Not (arr.GetValue(col, row - initialRow) Is Nothing) Then
                         s = arr.GetValue(col, row - initialRow).ToString
-                        CType(.Cell(row, col), C1.C1PrintDocument.DocumentElementWithRO).RenderText.Text = s
+                        .Cell(row, col).RenderText.Text = s
                     End If
                 Next
             Next

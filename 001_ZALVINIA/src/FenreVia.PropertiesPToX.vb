@@ -386,7 +386,7 @@ Partial Public Class FenreVia
         Get
             ' With no pages this returns 0 before the grid size is used.
             If DocPreview.PageCount = 0 Then Return 0
-            Dim i As Integer = CType(DocPreview.PreviewPane.Rows, Integer) * DocPreview.PreviewPane.Cols
+            Dim i As Integer = DocPreview.PreviewPane.Rows * DocPreview.PreviewPane.Cols
             ' The grid size is capped by the pages left from StartPage on. For example, a 2x2 grid
             ' holds 4, but with PageCount 10 and StartPage 9 only 10 - 9 + 1 = 2 pages are shown.
             i = Math.Min(i, DocPreview.PageCount - DocPreview.StartPage + 1)

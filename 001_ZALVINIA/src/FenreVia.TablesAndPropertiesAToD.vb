@@ -38,7 +38,7 @@ Partial Public Class FenreVia
             r1 = row1
         End If
         If row2 = -1 Then
-            r2 = CType(CurrentTableRO.Body, TableBand).Rows.Count
+            r2 = CurrentTableRO.Body.Rows.Count
         Else
             r2 = row2
         End If
