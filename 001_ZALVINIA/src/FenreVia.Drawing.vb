@@ -257,7 +257,7 @@ End Function
                ' Pairs with a zero or unset coordinate are dropped, so "0 5,7 8" yields only
                ' (7,8). X and Y are reset to -1 so that one pair's X cannot carry into the next
                ' pair.
-               If XVal > 0 And YVal > 0 Then res.Add(New UnitPoint(XVal, YVal, CType(9, UnitTypeEnum)))
+               If XVal > 0 And YVal > 0 Then res.Add(New UnitPoint(XVal, YVal, UnitTypeEnum.Twips))
                XVal = -1
                YVal = -1
             Case " "c
@@ -271,7 +271,7 @@ End Function
       ' This handles a final pair with no trailing comma, as in "30 40".
       If cur_sym > "" Then
          YVal = CType(cur_sym, Int32)
-         If XVal > 0 And YVal > 0 Then res.Add(New UnitPoint(XVal, YVal, CType(9, UnitTypeEnum)))
+         If XVal > 0 And YVal > 0 Then res.Add(New UnitPoint(XVal, YVal, UnitTypeEnum.Twips))
       End If
 
       Return res

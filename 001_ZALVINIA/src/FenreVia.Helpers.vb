@@ -510,9 +510,8 @@ Partial Public Class FenreVia
         Case FenreVia.PaperBinSettings.binUpper
           If p.Kind = Drawing.Printing.PaperSourceKind.Upper Then Return ps
         Case FenreVia.PaperBinSettings.binUser
-          ' binUser matches on the numeric kind value rather than on a named PaperSourceKind
-          ' member.
-          If CType(p.Kind, Int32) = &H101 Then Return ps
+          ' binUser matches a custom source, the kind that the PaperBin getter reads as binUser.
+          If p.Kind = Drawing.Printing.PaperSourceKind.Custom Then Return ps
 
       End Select
 

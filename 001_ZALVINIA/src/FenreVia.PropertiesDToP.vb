@@ -896,7 +896,7 @@ Partial Public Class FenreVia
             ' and only when the document has exactly two columns. It is worked out when PageBorder
             ' is assigned, so changing ColumnCount later does not update it until PageBorder is
             ' assigned again.
-            If Doc.ColumnCount = 2 And m_Borders >= 5 Then _bmiddle = True
+            If Doc.ColumnCount = 2 And m_Borders >= PageBorderSettings.pbColumns Then _bmiddle = True
             ' Only pbAll and pbBox add the left and right sides. The column settings never do.
             If m_Borders = PageBorderSettings.pbAll Or m_Borders = PageBorderSettings.pbBox Then
                 _bleft = True
