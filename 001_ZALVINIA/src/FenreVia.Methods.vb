@@ -208,7 +208,7 @@ Partial Public Class FenreVia
             Case FenreVia.DialogType.pdPageSetup
                 ' This case returns 0. The chosen page settings are copied to Doc so that later
                 ' layout uses them.
-                Dim retval As Boolean = DocPreview.PageSetup()
+                DocPreview.PageSetup()
                 Doc.PageSettings = DocPreview.PageSettings
 
             Case FenreVia.DialogType.pdPrint, FenreVia.DialogType.pdPrint

@@ -652,8 +652,7 @@ Partial Public Class FenreVia
         Get
             ' Measuring uses m_CurStyle, not Doc.Style, so the result follows the custom GDI style
             ' and can differ from how Text or Paragraph would render.
-            Dim info As MeasureInfo = Doc.MeasureDirectText(Text, Nothing, Nothing, m_CurStyle)
-            Return info.Height
+            Return Doc.MeasureDirectText(Text, Nothing, Nothing, m_CurStyle).Height
         End Get
     End Property
 
@@ -670,8 +669,7 @@ Partial Public Class FenreVia
     Public ReadOnly Property TextWidth(ByVal Text As String) As Double
         Get
             ' Like TextHeight, this measures with m_CurStyle rather than Doc.Style.
-            Dim info As MeasureInfo = Doc.MeasureDirectText(Text, Nothing, Nothing, m_CurStyle)
-            Return info.Width
+            Return Doc.MeasureDirectText(Text, Nothing, Nothing, m_CurStyle).Width
         End Get
     End Property
 

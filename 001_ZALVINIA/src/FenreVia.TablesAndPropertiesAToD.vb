@@ -173,11 +173,9 @@ Partial Public Class FenreVia
 
     Public Sub EndTable()
         CheckOpenState()
-        Dim ri As MeasureInfo
         ' The table must be rendered before it is cleared below. RefreshCoords then takes its
         ' position from the rendered result.
-        ri = Doc.RenderBlock(CurrentTableRO)
-        RefreshCoords(ri, False)
+        RefreshCoords(Doc.RenderBlock(CurrentTableRO), False)
         ' Clearing after rendering leaves CurrentTableRO empty for the next StartTable or
         ' CalcTable.
         ClearTable(CurrentTableRO, True)
