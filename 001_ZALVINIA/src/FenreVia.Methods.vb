@@ -27,7 +27,7 @@ Partial Public Class FenreVia
 #Region " Variables "
 
     ' interim variables:
-    Friend m_TablerBorder As FenreVia.TableBorderSettings
+    Friend m_TableBorder As FenreVia.TableBorderSettings
     ''' <summary>
     ''' A value of 0 in these table pen widths means unset; SetupTable then uses PenWidth instead.
     ''' </summary>
@@ -542,10 +542,10 @@ Partial Public Class FenreVia
                 .Columns(iCol).AutoWidth = True
                 ' and according to the border style
                 Dim drawContentVerticalLines As Boolean = False Or _
-                  m_TablerBorder = FenreVia.TableBorderSettings.tbBoxColumns Or _
-                  m_TablerBorder = FenreVia.TableBorderSettings.tbColTopBottom Or _
-                  m_TablerBorder = FenreVia.TableBorderSettings.tbColumns Or _
-                  m_TablerBorder = FenreVia.TableBorderSettings.tbAll
+                  m_TableBorder = FenreVia.TableBorderSettings.tbBoxColumns Or _
+                  m_TableBorder = FenreVia.TableBorderSettings.tbColTopBottom Or _
+                  m_TableBorder = FenreVia.TableBorderSettings.tbColumns Or _
+                  m_TableBorder = FenreVia.TableBorderSettings.tbAll
 
                 Dim carryVerticalLine As Boolean = False
                 ' Any character that is not a separator or an alignment code is collected as width

@@ -55,10 +55,10 @@ Partial Public Class FenreVia
 
         Dim c As TableCell
         Dim ri, ci As Integer
-        Dim newreg As RenderImage
-        Dim setal1 As AlignHorzEnum
-        Dim setal3 As AlignVertEnum
-        Dim t1 As C1DocStyle
+        Dim cellImage As RenderImage
+        Dim alignHorz As AlignHorzEnum
+        Dim alignVert As AlignVertEnum
+        Dim cellStyle As C1DocStyle
         Dim f As Font
         Dim style As FontStyle
 
@@ -74,11 +74,11 @@ Partial Public Class FenreVia
                         c.RenderText.Text = Value
                     Case TableCellSettings.tcAlign
                         ' One legacy alignment value is split into separate horizontal and
-                        ' vertical parts, written back through setal1 and setal3.
-                        TextAlignToC1Doc(CType(Value, TextAlignSettings), setal1, setal3)
-                        t1 = c.StyleTableCell
-                        t1.TextAlignHorz = setal1
-                        t1.TextAlignVert = setal3
+                        ' vertical parts, written back through alignHorz and alignVert.
+                        TextAlignToC1Doc(CType(Value, TextAlignSettings), alignHorz, alignVert)
+                        cellStyle = c.StyleTableCell
+                        cellStyle.TextAlignHorz = alignHorz
+                        cellStyle.TextAlignVert = alignVert
                     Case TableCellSettings.tcBackColor
                         c.Style.BackColor = Value
                     Case TableCellSettings.tcForeColor
@@ -88,23 +88,23 @@ Partial Public Class FenreVia
                         ' rather than sharing the caller's object.
                         c.StyleTableCell.Font = New Font(CType(Value, Font), CType(Value, Font).Style)
                     Case TableCellSettings.tcFontName
-                        t1 = c.StyleTableCell
-                        f = t1.Font
+                        cellStyle = c.StyleTableCell
+                        f = cellStyle.Font
                         ' Any exception from building the font is swallowed, so the cell keeps
                         ' its previous font.
                         Try
-                            t1.Font = New Font(Value.ToString, f.Size, f.Style, f.Unit, f.GdiCharSet)
+                            cellStyle.Font = New Font(Value.ToString, f.Size, f.Style, f.Unit, f.GdiCharSet)
                         Catch
                         End Try
                     Case TableCellSettings.tcFontSize
-                        t1 = c.StyleTableCell
-                        f = t1.Font
+                        cellStyle = c.StyleTableCell
+                        f = cellStyle.Font
                         ' Size, style, unit and character set are kept. The new size is read
                         ' in the font's own unit.
-                        t1.Font = New Font(f.FontFamily.Name, CType(Value, Single), f.Style, f.Unit, f.GdiCharSet)
+                        cellStyle.Font = New Font(f.FontFamily.Name, CType(Value, Single), f.Style, f.Unit, f.GdiCharSet)
                     Case TableCellSettings.tcFontBold
-                        t1 = c.StyleTableCell
-                        f = t1.Font
+                        cellStyle = c.StyleTableCell
+                        f = cellStyle.Font
                         ' The flag is toggled on a copy of the current style so the other
                         ' flags survive. For example, clearing Bold from Bold Or Italic leaves
                         ' Italic.
@@ -114,43 +114,43 @@ Partial Public Class FenreVia
                         Else
                             style = style And (Not FontStyle.Bold)
                         End If
-                        t1.Font = New Font(f, style)
+                        cellStyle.Font = New Font(f, style)
                     Case TableCellSettings.tcFontItalic
-                        t1 = c.StyleTableCell
-                        f = t1.Font
+                        cellStyle = c.StyleTableCell
+                        f = cellStyle.Font
                         style = f.Style
                         If CType(Value, Boolean) Then
                             style = style Or FontStyle.Italic
                         Else
                             style = style And (Not FontStyle.Italic)
                         End If
-                        t1.Font = New Font(f, style)
+                        cellStyle.Font = New Font(f, style)
                     Case TableCellSettings.tcFontUnderline
-                        t1 = c.StyleTableCell
-                        f = t1.Font
+                        cellStyle = c.StyleTableCell
+                        f = cellStyle.Font
                         style = f.Style
                         If CType(Value, Boolean) Then
                             style = style Or FontStyle.Underline
                         Else
                             style = style And (Not FontStyle.Underline)
                         End If
-                        t1.Font = New Font(f, style)
+                        cellStyle.Font = New Font(f, style)
                     Case TableCellSettings.tcFontStrikethru
-                        t1 = c.StyleTableCell
-                        f = t1.Font
+                        cellStyle = c.StyleTableCell
+                        f = cellStyle.Font
                         style = f.Style
                         If CType(Value, Boolean) Then
                             style = style Or FontStyle.Strikeout
                         Else
                             style = style And (Not FontStyle.Strikeout)
                         End If
-                        t1.Font = New Font(f, style)
+                        cellStyle.Font = New Font(f, style)
                     Case TableCellSettings.tcPicture
                         ' A new image object is built for each cell, so cells in the range do
                         ' not share one RenderImage.
-                        newreg = New RenderImage(Doc)
-                        newreg.Image = Value
-                        c.RenderObject = newreg
+                        cellImage = New RenderImage(Doc)
+                        cellImage.Image = Value
+                        c.RenderObject = cellImage
                     Case TableCellSettings.tcPictureAlign
                         c.StyleTableCell.ImageAlign = AlignToC1Doc(CType(Value, AlignSettings))
                     Case TableCellSettings.tcRowSpan
@@ -167,7 +167,7 @@ Partial Public Class FenreVia
     ''' </summary>
     Public Sub StartTable()
         ClearTable(CurrentTableRO, True)
-        SetupTable(CurrentTableRO, m_TablerBorder)
+        SetupTable(CurrentTableRO, m_TableBorder)
         m_TableStarted = True
     End Sub
 
@@ -226,10 +226,10 @@ Partial Public Class FenreVia
     CategoryAttribute("Table"), PropName("TableBorder"), Browsable(True)> _
     Public Property TableBorder() As TableBorderSettings
         Get
-            Return m_TablerBorder
+            Return m_TableBorder
         End Get
         Set(ByVal Value As TableBorderSettings)
-            m_TablerBorder = Value
+            m_TableBorder = Value
         End Set
     End Property
 

@@ -41,7 +41,7 @@ Partial Public Class FenreVia
         m_TablePenTB = New Unit(0, UnitTypeEnum.Twips)
         m_TableSepCol = "|"c
         m_TableSepRow = ";"c
-        m_TablerBorder = TableBorderSettings.tbAll
+        m_TableBorder = TableBorderSettings.tbAll
         m_top = "1440tw"
         m_bottom = "1440tw"
         m_left = "1440tw"
