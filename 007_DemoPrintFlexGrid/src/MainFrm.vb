@@ -16,7 +16,7 @@ Partial Public Class MainFrm
     End Sub
 
 #End Region
-#Region "weiÿ"
+#Region "Grid printing"
 
     ''' <summary>
     ''' Renders the grid into the shared doc between fixed text blocks, then shows it modally in a

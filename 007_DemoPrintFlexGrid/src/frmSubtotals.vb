@@ -16,7 +16,7 @@ Partial Public Class frmSubtotals
     End Sub
 
 #End Region
-#Region "weiÿ"
+#Region "Subtotals"
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'prepara grid
         fg.Tree.Column = 0
