@@ -17,7 +17,7 @@ Partial Public Class frmSubtotals
 
 #End Region
 #Region "Subtotals"
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmSubtotals_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'prepara grid
         fg.Tree.Column = 0
         fg.Tree.Style = TreeStyleFlags.Simple

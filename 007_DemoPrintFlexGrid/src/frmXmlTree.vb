@@ -14,7 +14,7 @@ Partial Public Class frmXmlTree
 
     End Sub
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmXmlTree_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Set up the columns for the Trees and Charts example
         With fg
             .Rows.Count = 1
@@ -92,7 +92,7 @@ Partial Public Class frmXmlTree
         If r.IsNode Then e.Cancel = True
     End Sub
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLoad.Click
+    Private Sub btnLoad_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLoad.Click
         ' load a sample xml file.
         Dim s As String = Application.ExecutablePath
         ' The executable path must contain a bin folder. If it does not, IndexOf returns -1 and
