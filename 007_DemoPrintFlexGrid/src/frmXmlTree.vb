@@ -25,7 +25,7 @@ Partial Public Class frmXmlTree
             .Item(0, 1) = "Text"
             .Tree.Column = 0
             .Tree.Style = TreeStyleFlags.Simple
-            CType(.Cols(0), C1.Win.C1FlexGrid.Column).AllowEditing = False
+            .Cols(0).AllowEditing = False
             .Styles.Normal.Border.Style = BorderStyleEnum.None
             .Styles.Normal.TextAlign = TextAlignEnum.LeftCenter
             .Styles.Normal.WordWrap = False
