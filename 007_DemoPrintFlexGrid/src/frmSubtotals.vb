@@ -90,8 +90,7 @@ Partial Public Class frmSubtotals
     Private Sub FillColumn(ByVal col As Integer, ByVal title As String, ByVal data As String)
         fg.Cols(col).Name = title
         fg(0, col) = title
-        Dim vals As String = data
-        Dim arr() As String = vals.Split("|"c)
+        Dim arr() As String = data.Split("|"c)
         Dim r As Integer, i As Integer
         ' Row 0 holds the titles, so data starts at row 1.
         For i = 1 To fg.Rows.Count - 1
