@@ -28,46 +28,46 @@ Partial Public Class frmCalend
         vp.StartTable()
 
         vp.AddTableArray("||||||", "Sun|Mon|Tue|Wed|Thu|Fri|Sat", arrDays)
-        vp.TableCell(CType(13, ZALVINIA.FenreVia.TableCellSettings)) = "0.8in"
-        vp.TableCell(CType(7, ZALVINIA.FenreVia.TableCellSettings)) = "0.8in"
+        vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcColWidth) = "0.8in"
+        vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcRowHeight) = "0.8in"
 
-        vp.TableCell(CType(19, ZALVINIA.FenreVia.TableCellSettings)) = CType(7, ZALVINIA.FenreVia.TextAlignSettings)
+        vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcAlign) = ZALVINIA.FenreVia.TextAlignSettings.taCenterMiddle
 
-        vp.TableCell(CType(23, ZALVINIA.FenreVia.TableCellSettings)) = "Times New Roman"
-        vp.TableCell(CType(24, ZALVINIA.FenreVia.TableCellSettings)) = 24
-        vp.TableCell(CType(26, ZALVINIA.FenreVia.TableCellSettings)) = True
+        vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcFontName) = "Times New Roman"
+        vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcFontSize) = 24
+        vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcFontItalic) = True
 
-        vp.TableCell(CType(20, ZALVINIA.FenreVia.TableCellSettings), , 1) = System.Drawing.ColorTranslator.FromOle(RGB(250, 100, 100))
+        vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcBackColor, , 1) = System.Drawing.ColorTranslator.FromOle(RGB(250, 100, 100))
 
 
         ' Column 0
-        vp.TableCell(CType(7, ZALVINIA.FenreVia.TableCellSettings), 0) = ".5in"
-        vp.TableCell(CType(25, ZALVINIA.FenreVia.TableCellSettings), 0) = True
-        vp.TableCell(CType(26, ZALVINIA.FenreVia.TableCellSettings), 0) = False
-        vp.TableCell(CType(20, ZALVINIA.FenreVia.TableCellSettings), 0) = System.Drawing.ColorTranslator.FromOle(RGB(100, 100, 250))
+        vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcRowHeight, 0) = ".5in"
+        vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcFontBold, 0) = True
+        vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcFontItalic, 0) = False
+        vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcBackColor, 0) = System.Drawing.ColorTranslator.FromOle(RGB(100, 100, 250))
 
         ' A negative j or i means no cell is highlighted; otherwise the highlighted cell sits
         ' one row and one column past those values.
         If j > -1 And i > -1 Then
-            vp.TableCell(CType(25, ZALVINIA.FenreVia.TableCellSettings), j + 1, i + 1) = True
-            vp.TableCell(CType(20, ZALVINIA.FenreVia.TableCellSettings), j + 1, i + 1) = System.Drawing.ColorTranslator.FromOle(RGB(200, 200, 200))
+            vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcFontBold, j + 1, i + 1) = True
+            vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcBackColor, j + 1, i + 1) = System.Drawing.ColorTranslator.FromOle(RGB(200, 200, 200))
         End If
 
         ' Add caption for new section
         Dim nRows As Short
 
         ' One row is appended after the day rows, and nRows addresses it for the caption.
-        nRows = vp.TableCell(CType(1, ZALVINIA.FenreVia.TableCellSettings)) + 1
-        vp.TableCell(CType(1, ZALVINIA.FenreVia.TableCellSettings)) = nRows
-        vp.TableCell(CType(18, ZALVINIA.FenreVia.TableCellSettings), nRows, 1) = "Calendar for " & Format(TheDate, "MMMM yyyy")
-        vp.TableCell(CType(17, ZALVINIA.FenreVia.TableCellSettings), nRows, 1) = 7
-        vp.TableCell(CType(7, ZALVINIA.FenreVia.TableCellSettings), nRows, _
-                     -1) = vp.TableCell(CType(7, ZALVINIA.FenreVia.TableCellSettings), 0)
-        vp.TableCell(CType(19, ZALVINIA.FenreVia.TableCellSettings), nRows) = CType(7, ZALVINIA.FenreVia.TextAlignSettings)
-        vp.TableCell(CType(20, ZALVINIA.FenreVia.TableCellSettings), _
+        nRows = vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcRows) + 1
+        vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcRows) = nRows
+        vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcText, nRows, 1) = "Calendar for " & Format(TheDate, "MMMM yyyy")
+        vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcColSpan, nRows, 1) = 7
+        vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcRowHeight, nRows, _
+                     -1) = vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcRowHeight, 0)
+        vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcAlign, nRows) = ZALVINIA.FenreVia.TextAlignSettings.taCenterMiddle
+        vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcBackColor, _
                      nRows) = System.Drawing.ColorTranslator.FromOle(RGB(100, 100, 250))  ' Match Column 0
-        vp.TableCell(CType(22, ZALVINIA.FenreVia.TableCellSettings), nRows, 1) = _
-                 vp.TableCell(CType(22, ZALVINIA.FenreVia.TableCellSettings), 0, 1)  ' Match font name
+        vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcFont, nRows, 1) = _
+                 vp.TableCell(ZALVINIA.FenreVia.TableCellSettings.tcFont, 0, 1)  ' Match font name
         vp.EndTable()
         vp.EndDoc()
     End Sub

@@ -101,7 +101,7 @@ Public Class frmDBAware
                 End Select
 
                 If rs.Fields(c).Type = ADODB.DataTypeEnum.adLongVarChar Then
-                    .TableCell(13, -1, c + 1) = "2.5in"
+                    .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcColWidth, -1, c + 1) = "2.5in"
                 Else
                     ' sColNames is reused here to hold the longest value in rows 0 to 100, or the
                     ' field name if that is longer. Its width is padded by 1.4.
@@ -111,18 +111,18 @@ Public Class frmDBAware
                         If Len(sColNames) < Len(avData(c, nrow)) Then sColNames = CStr(avData(c, nrow))
                     Next
                     If Len(rs.Fields(c).Name) > Len(sColNames) Then sColNames = rs.Fields(c).Name
-                    .TableCell(13, -1, c + 1) = .TextWidth(sColNames) * 1.4
+                    .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcColWidth, -1, c + 1) = .TextWidth(sColNames) * 1.4
                 End If
 
             Next
 
-            .TableCell(25, 0) = True
-            .TableCell(20, 0) = Color.Yellow
-            .TableCell(19, 0) = ZALVINIA.FenreVia.TextAlignSettings.taCenterTop
+            .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcFontBold, 0) = True
+            .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcBackColor, 0) = Color.Yellow
+            .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcAlign, 0) = ZALVINIA.FenreVia.TextAlignSettings.taCenterTop
 
             ' Re-scale to fit on the page
-            For i = 1 To .TableCell(2)
-                w = w + .TableCell(13, , i)
+            For i = 1 To .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcCols)
+                w = w + .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcColWidth, , i)
             Next
 
             .GetMargins()
@@ -131,14 +131,14 @@ Public Class frmDBAware
             ' example, 10000 wide over 8000 available gives a factor of 0.76.
             If w > .X2 - .X1 Then
                 w = (.X2 - .X1) / w * 0.95
-                For i = 1 To .TableCell(2)
-                    .TableCell(13, , i) = w * .TableCell(13, , i)
+                For i = 1 To .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcCols)
+                    .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcColWidth, , i) = w * .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcColWidth, , i)
                 Next
             End If
 
             If maxh > 0 Then
-                For nrow = 1 To .TableCell(1)
-                    If .TableCell(7, nrow) > maxh Then .TableCell(7, nrow) = maxh
+                For nrow = 1 To .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcRows)
+                    If .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcRowHeight, nrow) > maxh Then .TableCell(ZALVINIA.FenreVia.TableCellSettings.tcRowHeight, nrow) = maxh
                 Next
             End If
 

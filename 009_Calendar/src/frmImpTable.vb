@@ -12,7 +12,7 @@ Public Class frmImpTable
     Private Sub ImpTable_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The index is cast straight to TableBorderSettings below, so the list order must match
         ' the enum values; 7 is tbAll.
-        cmbBorders.SelectedIndex = 7
+        cmbBorders.SelectedIndex = ZALVINIA.FenreVia.TableBorderSettings.tbAll
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click

@@ -20,28 +20,28 @@ Public Class frmOutline
         Dim h1 As Integer, h2 As Integer, h3 As Integer
         Dim state As Integer
         With vp
-            .Orientation = CType(0, ZALVINIA.FenreVia.OrientationSettings)
-            .PageBorder = CType(1, ZALVINIA.FenreVia.PageBorderSettings)
+            .Orientation = ZALVINIA.FenreVia.OrientationSettings.orPortrait
+            .PageBorder = ZALVINIA.FenreVia.PageBorderSettings.pbBottom
             .Footer = "VSPrint7|Outline Sample|%d"
             .SpaceAfter = "8pt"
             .IndentLeft = "0.75in"
             ' Each style is added right after its settings, and each builds on the settings left
             ' before it, so reordering these lines changes the later styles.
-            .Styles.Add("Normal", CType(65535, ZALVINIA.FenreViaStyles.StyleFlagsSettings))
+            .Styles.Add("Normal", ZALVINIA.FenreViaStyles.StyleFlagsSettings.vpsAll)
             .SpaceBefore = "20pt"
             .IndentLeft = 0
             .FontBold = True
             ' With the designer's 12pt, Heading1 gets 24pt, and Heading2 and Heading3 get 19.2pt.
             .FontSize = 2 * .FontSize
-            .Styles.Add("Heading1", CType(65535, ZALVINIA.FenreViaStyles.StyleFlagsSettings))
+            .Styles.Add("Heading1", ZALVINIA.FenreViaStyles.StyleFlagsSettings.vpsAll)
             .IndentLeft = "0.25in"
             .FontSize = .FontSize * 0.8
             .FontUnderline = True
-            .Styles.Add("Heading2", CType(65535, ZALVINIA.FenreViaStyles.StyleFlagsSettings))
+            .Styles.Add("Heading2", ZALVINIA.FenreViaStyles.StyleFlagsSettings.vpsAll)
             .IndentLeft = "0.5in"
             ' Heading3 keeps Heading2's size but drops the underline.
             .FontUnderline = False
-            .Styles.Add("Heading3", CType(65535, ZALVINIA.FenreViaStyles.StyleFlagsSettings))
+            .Styles.Add("Heading3", ZALVINIA.FenreViaStyles.StyleFlagsSettings.vpsAll)
             .Styles.Apply("Normal")
             .StartDoc()
             For i = 1 To 50

@@ -18,19 +18,19 @@ Public Class frmToc
         Dim i As Int32
         Dim s As String
         With vp
-            .Orientation = CType(0, ZALVINIA.FenreVia.OrientationSettings)
-            .PageBorder = CType(1, ZALVINIA.FenreVia.PageBorderSettings)
+            .Orientation = ZALVINIA.FenreVia.OrientationSettings.orPortrait
+            .PageBorder = ZALVINIA.FenreVia.PageBorderSettings.pbBottom
             .Footer = "VSPrint7|TOC Sample|%d"
             .SpaceAfter = "8pt"
             .IndentLeft = "0.75in"
-            .Styles.Add("Normal", CType(65535, ZALVINIA.FenreViaStyles.StyleFlagsSettings))
+            .Styles.Add("Normal", ZALVINIA.FenreViaStyles.StyleFlagsSettings.vpsAll)
             .SpaceBefore = "20pt"
             .IndentLeft = 0
             .FontBold = True
             .FontSize = 2 * .FontSize
             ' Heading builds on Normal with no indent, bold text, 20pt space before and double the
             ' font size, which is 24pt with the designer's 12pt.
-            .Styles.Add("Heading", CType(65535, ZALVINIA.FenreViaStyles.StyleFlagsSettings))
+            .Styles.Add("Heading", ZALVINIA.FenreViaStyles.StyleFlagsSettings.vpsAll)
             ' Normal is applied first so the TOC style starts from Normal rather than from
             ' Heading.
             .Styles.Apply("Normal")
@@ -38,8 +38,8 @@ Public Class frmToc
             .IndentLeft = 0
             .FontBold = True
             .TextColor = System.Drawing.ColorTranslator.FromOle(RGB(0, 0, 150))
-            .TableBorder = CType(0, ZALVINIA.FenreVia.TableBorderSettings)
-            .Styles.Add("TOC", CType(65535, ZALVINIA.FenreViaStyles.StyleFlagsSettings))
+            .TableBorder = ZALVINIA.FenreVia.TableBorderSettings.tbNone
+            .Styles.Add("TOC", ZALVINIA.FenreViaStyles.StyleFlagsSettings.vpsAll)
             .StartDoc()
             For i = 1 To 50
                 ' Title
