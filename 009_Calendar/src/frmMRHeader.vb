@@ -48,13 +48,13 @@ Public Class frmMRHeader
     Private Sub RenderHeader()
         With vp
             .FontBold = True
-            .TextColor = System.Drawing.Color.FromArgb(CType(255, Byte), CType(255, Byte), CType(255, Byte))
+            .TextColor = System.Drawing.Color.FromArgb(255, 255, 255)
             ' Each 2880-twip top cell spans two 1440-twip body columns, so "Cols 1 and 2" sits
             ' over columns 1 and 2.
-            .AddTable("^2880|^2880", "", "Cols 1 and 2|Cols 3 and 4", , System.Drawing.Color.FromArgb(CType(50, Byte), CType(50, Byte), CType(50, Byte)))
-            .TextColor = System.Drawing.Color.FromArgb(CType(0, Byte), CType(0, Byte), CType(0, Byte))
+            .AddTable("^2880|^2880", "", "Cols 1 and 2|Cols 3 and 4", , System.Drawing.Color.FromArgb(50, 50, 50))
+            .TextColor = System.Drawing.Color.FromArgb(0, 0, 0)
             ' The semicolon starts a second heading row.
-            .AddTable("^1440|^1440|^1440|^1440", "", "Col 1|Col 2|Col 3|Col 4;AA|BB|CC|DD", , System.Drawing.Color.FromArgb(CType(100, Byte), CType(100, Byte), CType(250, Byte)))
+            .AddTable("^1440|^1440|^1440|^1440", "", "Col 1|Col 2|Col 3|Col 4;AA|BB|CC|DD", , System.Drawing.Color.FromArgb(100, 100, 250))
             .FontBold = False
         End With
     End Sub
