@@ -87,7 +87,7 @@ Partial Public Class frmCalend
         ShowCalendar()
     End Sub
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmCalend_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Today's date
         TheDate = Now
 

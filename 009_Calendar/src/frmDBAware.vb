@@ -10,7 +10,7 @@ Public Class frmDBAware
 
     End Sub
 
-    Private Sub frmRSet_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmDBAware_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         cmbSource.SelectedIndex = 0
     End Sub
 
