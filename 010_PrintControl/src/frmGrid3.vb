@@ -20,7 +20,7 @@ Partial Public Class frmGrid3
         Dim doc As New C1PrintDocument()
         With doc
             ' Change the default units for the document.
-            .DefaultUnit = CType(4, UnitTypeEnum)
+            .DefaultUnit = UnitTypeEnum.Mm
             ' Set the height of the page header to 10 units.
             .PageHeader.Height = 10
             ' Set the height of the page footer to 10 units.
@@ -103,7 +103,7 @@ Partial Public Class frmGrid3
         Dim doc As New C1PrintDocument()
         With doc
             ' Change the default units for the document.
-            .DefaultUnit = CType(4, UnitTypeEnum)
+            .DefaultUnit = UnitTypeEnum.Mm
             ' Set the height of the page header to 10 units.
             .PageHeader.Height = 10
             ' Set the height of the page footer to 10 units.
