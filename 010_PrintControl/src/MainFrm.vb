@@ -25,7 +25,7 @@ Partial Public Class MainFrm
         frm.Show()
     End Sub
 
-    Private Sub MenuItem3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuSample2.Click
+    Private Sub mnuSample2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuSample2.Click
         Dim frm As New frmSample2
         frm.MdiParent = Me
         frm.Show()
