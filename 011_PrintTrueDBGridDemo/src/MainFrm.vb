@@ -33,22 +33,22 @@ Partial Public Class MainFrm
         Dim documentStyle As New C1.C1PrintDocument.C1DocStyle(Me.doc)
         documentStyle.ShapeLine = New C1.C1PrintDocument.LineDef(Color.NavajoWhite, 1)
         documentStyle.ShapeFillColor = Color.PapayaWhip
-        documentStyle.TextAlignHorz = CType(2, C1.C1PrintDocument.AlignHorzEnum)
+        documentStyle.TextAlignHorz = C1.C1PrintDocument.AlignHorzEnum.Right
         documentStyle.Font = New Font("Times New Roman", 14, FontStyle.Bold)
         documentStyle.TextColor = Color.Coral
 
         With Me.doc
 
             ' reserve the room for the page header and footer
-            .DefaultUnit = CType(4, C1.C1PrintDocument.UnitTypeEnum)
+            .DefaultUnit = C1.C1PrintDocument.UnitTypeEnum.Mm
             ' Heights are in the unit set just above and are set before StartDoc, which also fixes
             ' BodyAreaSize.
             .PageHeader.Height = 20
             .PageFooter.Height = 20
-            .PageHeader.RenderText.Style.TextAlignHorz = CType(1, C1.C1PrintDocument.AlignHorzEnum)
+            .PageHeader.RenderText.Style.TextAlignHorz = C1.C1PrintDocument.AlignHorzEnum.Center
             .PageHeader.RenderText.Text = "Printing header...Page [@@PageNo@@] of [@@PageCount@@]"
-            .PageFooter.RenderText.Style.TextAlignHorz = CType(1, C1.C1PrintDocument.AlignHorzEnum)
-            .PageFooter.RenderText.Style.TextAlignVert = CType(1, C1.C1PrintDocument.AlignVertEnum)
+            .PageFooter.RenderText.Style.TextAlignHorz = C1.C1PrintDocument.AlignHorzEnum.Center
+            .PageFooter.RenderText.Style.TextAlignVert = C1.C1PrintDocument.AlignVertEnum.Center
             .PageFooter.RenderText.Text = "Printing footer...Page [@@PageNo@@] of [@@PageCount@@]"
 
             .StartDoc()
@@ -98,7 +98,7 @@ Partial Public Class MainFrm
         With Me.doc
             ' Bands go on layer 0 and layer 1 is restored afterwards, so text rendered later on
             ' the page does not land on the band layer.
-            .PageLayer = CType(0, C1.C1PrintDocument.DocumentPageLayerEnum)
+            .PageLayer = C1.C1PrintDocument.DocumentPageLayerEnum.Background
             Dim width As Double = .BodyAreaSize.Width
             Dim tmp As Double = .PageHeader.Height
             Dim tmp2 As Double = .BodyAreaSize.Height
@@ -109,7 +109,7 @@ Partial Public Class MainFrm
             ' footer 20+H to 40+H.
             .RenderDirectRectangle(0, tmp, width, tmp + tmp2, styleBody)
             .RenderDirectRectangle(0, tmp + tmp2, width, tmp + tmp2 + tmp3, styleFooter)
-            .PageLayer = CType(1, C1.C1PrintDocument.DocumentPageLayerEnum)
+            .PageLayer = C1.C1PrintDocument.DocumentPageLayerEnum.Foreground
         End With
     End Sub
 

@@ -91,37 +91,37 @@ Partial Public Class frmSplits
       Select Case cmbBreak.SelectedIndex
          Case 0
             ' Indexes 1 and 2 map to enum values 2 and 3, so value 1 is never chosen here.
-            pi.PageBreak = CType(0, C1.Win.C1TrueDBGrid.PrintInfo.PageBreaksEnum)
+            pi.PageBreak = C1.Win.C1TrueDBGrid.PrintInfo.PageBreaksEnum.ClipAtPage
          Case 1
-            pi.PageBreak = CType(2, C1.Win.C1TrueDBGrid.PrintInfo.PageBreaksEnum)
+            pi.PageBreak = C1.Win.C1TrueDBGrid.PrintInfo.PageBreaksEnum.OnSplit
          Case 2
-            pi.PageBreak = CType(3, C1.Win.C1TrueDBGrid.PrintInfo.PageBreaksEnum)
+            pi.PageBreak = C1.Win.C1TrueDBGrid.PrintInfo.PageBreaksEnum.OnColumn
       End Select
       Select Case cmbLast.SelectedIndex
          Case 0
             ' Index 1 gives value 2 and index 2 gives value 1, so the list order differs from the
             ' enum order.
-            pi.FillAreaWidth = CType(0, C1.Win.C1TrueDBGrid.PrintInfo.FillEmptyEnum)
+            pi.FillAreaWidth = C1.Win.C1TrueDBGrid.PrintInfo.FillEmptyEnum.None
          Case 1
-            pi.FillAreaWidth = CType(2, C1.Win.C1TrueDBGrid.PrintInfo.FillEmptyEnum)
+            pi.FillAreaWidth = C1.Win.C1TrueDBGrid.PrintInfo.FillEmptyEnum.ExtendLast
          Case 2
-            pi.FillAreaWidth = CType(1, C1.Win.C1TrueDBGrid.PrintInfo.FillEmptyEnum)
+            pi.FillAreaWidth = C1.Win.C1TrueDBGrid.PrintInfo.FillEmptyEnum.ExtendAll
       End Select
 		Select Case cmbVarRow.SelectedIndex
 			Case 0
-            pi.VarRowHeight = CType(0, C1.Win.C1TrueDBGrid.PrintInfo.RowHeightEnum)
+            pi.VarRowHeight = C1.Win.C1TrueDBGrid.PrintInfo.RowHeightEnum.FixedHeight
 			Case 1
-            pi.VarRowHeight = CType(1, C1.Win.C1TrueDBGrid.PrintInfo.RowHeightEnum)
+            pi.VarRowHeight = C1.Win.C1TrueDBGrid.PrintInfo.RowHeightEnum.VariableHeight
 			Case 2
-            pi.VarRowHeight = CType(2, C1.Win.C1TrueDBGrid.PrintInfo.RowHeightEnum)
+            pi.VarRowHeight = C1.Win.C1TrueDBGrid.PrintInfo.RowHeightEnum.RestrictedHeight
 		End Select
 		Select Case cmbWrap.SelectedIndex
 			Case 0
-            pi.WrapText = CType(0, C1.Win.C1TrueDBGrid.PrintInfo.WrapTextEnum)
+            pi.WrapText = C1.Win.C1TrueDBGrid.PrintInfo.WrapTextEnum.GridSetting
 			Case 1
-            pi.WrapText = CType(1, C1.Win.C1TrueDBGrid.PrintInfo.WrapTextEnum)
+            pi.WrapText = C1.Win.C1TrueDBGrid.PrintInfo.WrapTextEnum.Wrap
 			Case 2
-            pi.WrapText = CType(2, C1.Win.C1TrueDBGrid.PrintInfo.WrapTextEnum)
+            pi.WrapText = C1.Win.C1TrueDBGrid.PrintInfo.WrapTextEnum.NoWrap
 		End Select
       ' Convert.ToInt32 rounds halves to even, so 2.5 becomes 2 and 3.5 becomes 4.
       pi.MaxRowHeight = Convert.ToInt32(udMaxHeight.Value)

@@ -32,12 +32,12 @@ Partial Public Class frmViews
 			Case "Inverted"
 				C1TrueDBGrid1.DataView = C1.Win.C1TrueDBGrid.DataViewEnum.Inverted
 			Case "Card"
-				C1TrueDBGrid1.DataView = CType(2, C1.Win.C1TrueDBGrid.DataViewEnum)
+				C1TrueDBGrid1.DataView = C1.Win.C1TrueDBGrid.DataViewEnum.Form
             ' These colors stay after switching to another view, since no other case resets them.
             C1TrueDBGrid1.Splits(0).HeadingStyle.BackColor = Color.IndianRed
             C1TrueDBGrid1.Splits(0).RecordSelectorStyle.BackColor = Color.IndianRed
 			Case "Multiline"
-				C1TrueDBGrid1.DataView = CType(4, C1.Win.C1TrueDBGrid.DataViewEnum)
+				C1TrueDBGrid1.DataView = C1.Win.C1TrueDBGrid.DataViewEnum.MultipleLines
 
 		End Select
 	End Sub
