@@ -100,15 +100,15 @@ Partial Public Class MainFrm
             ' the page does not land on the band layer.
             .PageLayer = C1.C1PrintDocument.DocumentPageLayerEnum.Background
             Dim width As Double = .BodyAreaSize.Width
-            Dim tmp As Double = .PageHeader.Height
-            Dim tmp2 As Double = .BodyAreaSize.Height
-            Dim tmp3 As Double = .PageFooter.Height
+            Dim headerHeight As Double = .PageHeader.Height
+            Dim bodyHeight As Double = .BodyAreaSize.Height
+            Dim footerHeight As Double = .PageFooter.Height
 
-            .RenderDirectRectangle(0, 0, width, tmp, styleHeader)
+            .RenderDirectRectangle(0, 0, width, headerHeight, styleHeader)
             ' Bands stack: with header 20 and body height H, the body spans 20 to 20+H and the
             ' footer 20+H to 40+H.
-            .RenderDirectRectangle(0, tmp, width, tmp + tmp2, styleBody)
-            .RenderDirectRectangle(0, tmp + tmp2, width, tmp + tmp2 + tmp3, styleFooter)
+            .RenderDirectRectangle(0, headerHeight, width, headerHeight + bodyHeight, styleBody)
+            .RenderDirectRectangle(0, headerHeight + bodyHeight, width, headerHeight + bodyHeight + footerHeight, styleFooter)
             .PageLayer = C1.C1PrintDocument.DocumentPageLayerEnum.Foreground
         End With
     End Sub
