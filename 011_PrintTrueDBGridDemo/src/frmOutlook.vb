@@ -32,7 +32,7 @@ Public Class frmOutlook
 
 	Private Sub btnGetData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGetData.Click
 		' Set up the path and new data adapter object
-		Dim strEXESpot As String = "C:\Program files\ComponentOne Studio.NET\Common"
+		Dim strFolder As String = "C:\Program files\ComponentOne Studio.NET\Common"
 		Dim objConn As New System.Data.OleDb.OleDbConnection()
 		Dim daOrders As New System.Data.OleDb.OleDbDataAdapter()
 		Dim dsOrders As New DataSet()
@@ -40,7 +40,7 @@ Public Class frmOutlook
 		' Adjust the string to fit your configuration
 		objConn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Password=""" & _
 			"" & """;User ID=Admin;Data Source=" & _
-			strEXESpot & "\NWIND.MDB" & ";Mode=Share Deny None;Extended Properties=""" & _
+			strFolder & "\NWIND.MDB" & ";Mode=Share Deny None;Extended Properties=""" & _
 			"" & """;Jet OLEDB:System database=""" & _
 			"" & """;Jet OLEDB:Registry Path=""" & _
 			"" & """;Jet OLEDB:Database Password=""" & _
