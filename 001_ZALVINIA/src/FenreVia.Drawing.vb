@@ -17,7 +17,7 @@ Partial Public Class FenreVia
 
 #End Region
 
-#Region " Windows Form Designer generated code "
+#Region " Drawing state, preview and paper sizes "
 
    ''' <summary>
    ''' These hold the left, top, right and bottom of the last direct render. DrawLine uses them as
