@@ -46,7 +46,7 @@ namespace C1.Win.C1Thesaurus
 		internal string replacementWord;
 		private LanguageEnum thesLanguage;
 		private int thesVersion;
-		internal bool replaced;
+		internal bool cancelled;
 		internal ErrorTypeEnum lastError;
 		private Font uiFont;
 		internal string optionCaption;
@@ -102,7 +102,7 @@ namespace C1.Win.C1Thesaurus
 			// the values read from the file header.
 			thesLanguage = LanguageEnum.LangEnglish;
 			thesVersion = 1;
-			replaced = false;
+			cancelled = false;
 			dlgProp = new C1.Win.C1Spell.DialogProperty();
 			lastError = ErrorTypeEnum.NoErrors;
 		}
@@ -487,7 +487,7 @@ namespace C1.Win.C1Thesaurus
 			synonymList = null;
 			synonymCount = 0;
 			replacementWord = "";
-			replaced = false;
+			cancelled = false;
 		}
 
 		private LookupResult ThesCheckProcess(string strChosenWord)
@@ -535,10 +535,10 @@ namespace C1.Win.C1Thesaurus
 			autoDialog.Thesaurus = this;
 			// ShowDialog is modal, so Complete is raised only after the dialog closes.
 			autoDialog.ShowDialog();
-			bool blnIsComplete;
-			if (replaced) blnIsComplete = true;
-			else blnIsComplete = false;
-			CompleteEventArgs ce = new CompleteEventArgs(blnIsComplete);
+			bool blnIsCancelled;
+			if (cancelled) blnIsCancelled = true;
+			else blnIsCancelled = false;
+			CompleteEventArgs ce = new CompleteEventArgs(blnIsCancelled);
 			this.OnComplete(ce);
 		}
 		#endregion

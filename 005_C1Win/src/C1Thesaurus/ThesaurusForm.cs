@@ -365,9 +365,7 @@ namespace C1.Win.C1Thesaurus
 			// Takes the edited combo text, not only the selected item, so the user can type their
 			// own replacement.
 			m_thesaurus.replacementWord = m_combSyn.Text.Trim();
-			// replaced is set false on Replace and true on Cancel; readers of the flag depend on
-			// this exact meaning.
-			m_thesaurus.replaced = false;
+			m_thesaurus.cancelled = false;
 			m_thesaurus.OnChanged( System.EventArgs.Empty);
 
 			Close();
@@ -375,7 +373,7 @@ namespace C1.Win.C1Thesaurus
 
 		private void m_buttCancel_Click(object sender, System.EventArgs e)
 		{
-			m_thesaurus.replaced = true;
+			m_thesaurus.cancelled = true;
 			Close();
 		}
 
