@@ -118,7 +118,7 @@ namespace C1Win.Tests
 			}
 			finally
 			{
-				engine.Close2();
+				engine.Close();
 				File.Delete(path);
 			}
 		}
@@ -145,7 +145,7 @@ namespace C1Win.Tests
 			}
 			finally
 			{
-				engine.Close2();
+				engine.Close();
 				File.Delete(path);
 			}
 		}
@@ -164,7 +164,7 @@ namespace C1Win.Tests
 			engine.ErrorRaised += (s, e) => errors.Add(e.ErrorType);
 			result = engine.Load();
 			Assert.False(engine.IsLoaded);
-			engine.Close2();
+			engine.Close();
 			return errors;
 		}
 

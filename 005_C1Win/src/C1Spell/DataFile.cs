@@ -533,7 +533,7 @@ namespace C1.Win.C1Spell
 			m_reader.BaseStream.Seek(0, SeekOrigin.Begin);
 			return	m_reader.ReadLine();	
 		}
-		public	string	ReadLine2()
+		public	string	ReadLine()
 		{
 			//	check stream reader
 			if( m_reader == null)
@@ -659,7 +659,7 @@ namespace C1.Win.C1Spell
 		/// Closes writers before readers, so a writer's Flush on close runs while the stream is
 		/// still open.
 		/// </summary>
-		public void Close2()
+		public void Close()
 		{		
 			// current open close all stream
 			CloseTextWriter();

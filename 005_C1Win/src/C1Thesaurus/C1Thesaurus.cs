@@ -126,7 +126,7 @@ namespace C1.Win.C1Thesaurus
 				{
 					// Closes the file the engine holds; the reference is dropped afterwards so it
 					// is not closed twice.
-					thesaurusEngine.Close2();
+					thesaurusEngine.Close();
 					thesaurusEngine = null;
 				}
 			}
@@ -503,7 +503,7 @@ namespace C1.Win.C1Thesaurus
 			}
 			// Find stores the matched position inside the engine, and GetSynonyms consumes it.
 			// Find must therefore run right before GetSynonyms for the same word.
-			if (thesaurusEngine.Find(strChosenWord) < 0) return LookupResult.NotFound2;
+			if (thesaurusEngine.Find(strChosenWord) < 0) return LookupResult.NotFound;
 			else return LookupResult.Found;
 		}
 
@@ -514,7 +514,7 @@ namespace C1.Win.C1Thesaurus
 			// After a load failure no NotFound, dialog or Complete event follows. The failure is
 			// visible only through ThesError and LastThesError.
 			if (checkResult == LookupResult.LoadFailed) return;
-			if (checkResult == LookupResult.NotFound2) 
+			if (checkResult == LookupResult.NotFound) 
 			{
 				synonymList = null;
 				synonymCount = 0;
@@ -560,7 +560,7 @@ namespace C1.Win.C1Thesaurus
 		{
 			Found,
 			LoadFailed,			 
-			NotFound2
+			NotFound
 		}
 		#endregion
 	
