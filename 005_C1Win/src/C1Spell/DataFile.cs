@@ -17,7 +17,7 @@ namespace C1.Win.C1Spell
 		BinaryWriter	m_bwriter;	
 		StreamWriter	m_writer;
 		string			m_filePath;
-		bool			m_isCheckLock;
+		bool			m_createReaders;
 
 		#endregion
 
@@ -82,7 +82,7 @@ namespace C1.Win.C1Spell
 
 			// With the flag off only the stream opens, and the caller must create readers and
 			// writers through the Create methods below.
-			if( m_isCheckLock == false)
+			if( m_createReaders == false)
 				return	CheckMode.OK;
 
 			switch( access )
@@ -105,34 +105,34 @@ namespace C1.Win.C1Spell
 
 			return	CheckMode.OK;
 		}
-		public	CheckMode OpenForRead(bool check)
+		public	CheckMode OpenForRead(bool createReaders)
 		{
-			m_isCheckLock = check;
+			m_createReaders = createReaders;
 			return	Open(FileMode.Open,
 				FileAccess.Read, FileShare.Read);
 		}
-		public	CheckMode OpenForWrite(bool check)
+		public	CheckMode OpenForWrite(bool createReaders)
 		{
-			m_isCheckLock = check;
+			m_createReaders = createReaders;
 			return Open(FileMode.Open,
 				FileAccess.Write, FileShare.Write);
 		}
 
-		public	CheckMode CreateOrOpenReadWrite(bool check)
+		public	CheckMode CreateOrOpenReadWrite(bool createReaders)
 		{
-			m_isCheckLock = check;
+			m_createReaders = createReaders;
 			return Open(FileMode.OpenOrCreate, 
 				FileAccess.ReadWrite, FileShare.ReadWrite);
 		}
-		public	CheckMode CreateOrOpenWrite(bool check)
+		public	CheckMode CreateOrOpenWrite(bool createReaders)
 		{
-			m_isCheckLock = check;
+			m_createReaders = createReaders;
 			return Open(FileMode.OpenOrCreate, 
 				FileAccess.Write, FileShare.Write);
 		}
-		public	CheckMode CreateForWrite(bool check)
+		public	CheckMode CreateForWrite(bool createReaders)
 		{
-			m_isCheckLock = check;
+			m_createReaders = createReaders;
 			return Open(FileMode.Create, 
 				FileAccess.Write, FileShare.Write);
 		}
@@ -281,7 +281,7 @@ namespace C1.Win.C1Spell
 		/// A negative start means read at the current position without seeking, which the overloads
 		/// without a start use by passing -1.
 		/// </summary>
-		private object Read(long start, int count, Phase param)
+		private object Read(long start, int count, Phase valueType)
 		{
 			// check stream read
 			if( m_breader == null )
@@ -293,7 +293,7 @@ namespace C1.Win.C1Spell
 			// Unknown Phase values return a plain object, and the caller's unboxing cast then
 			// throws InvalidCastException.
 			object	data = new object();			
-			switch( param )
+			switch( valueType )
 			{
 				case Phase.p_bool:
 					data = m_breader.ReadBoolean();
@@ -392,7 +392,7 @@ namespace C1.Win.C1Spell
 		{
 			Write( start, para, Phase.p_float );
 		}
-		private	void	Write( long start, object para, Phase param )
+		private	void	Write( long start, object para, Phase valueType )
 		{
 			// Unlike reads, every write needs an explicit start; there is no "current position"
 			// form.
@@ -407,7 +407,7 @@ namespace C1.Win.C1Spell
 			m_bwriter.BaseStream.Seek( start, SeekOrigin.Begin);
 
 			//	select data type.
-			switch( param )
+			switch( valueType )
 			{
 				case Phase.p_short:
 					// para must be boxed as exactly this type; for example, an int passed with
@@ -588,8 +588,8 @@ namespace C1.Win.C1Spell
 		/// </summary>
 		public bool		CreateReaders
 		{
-			get{ return m_isCheckLock; }
-			set{ m_isCheckLock = value;}
+			get{ return m_createReaders; }
+			set{ m_createReaders = value;}
 		}
 		#endregion
 		
