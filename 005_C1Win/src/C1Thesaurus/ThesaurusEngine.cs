@@ -12,14 +12,14 @@ namespace C1.Win.C1Thesaurus
 	internal class ThesaurusEngine : DataFile
 	{
 		/// <summary>
-		/// lenOfK: most bytes read for one word. firstLetterBoundary: number of sampled index
-		/// entries. secondLetterBoundary: most 4-byte entries scanned for a word's end marker.
-		/// lenOfL: size of one index entry in bytes.
+		/// maxWordLength: most bytes read for one word. sampleCount: number of sampled index
+		/// entries. maxBlockEntries: most 4-byte entries scanned for a word's end marker.
+		/// entrySize: size of one index entry in bytes.
 		/// </summary>
-		private const int lenOfK = 50;
-		private const int firstLetterBoundary = 512;
-		private const int secondLetterBoundary = 128;
-		private const int lenOfL = 4;
+		private const int maxWordLength = 50;
+		private const int sampleCount = 512;
+		private const int maxBlockEntries = 128;
+		private const int entrySize = 4;
 
 		/// <summary>
 		/// Initializes a new instance of the ThesaurusEngine class for the specified path.
@@ -28,14 +28,14 @@ namespace C1.Win.C1Thesaurus
 		public ThesaurusEngine(string FilePath):base(FilePath)
 		{
 			// The sample index always has 512 slots, and ReadIndex fills all of them.
-			ThesIndex1 = new ThesWordList(firstLetterBoundary);
+			samples = new ThesWordList(sampleCount);
 		}
 
 		private LanguageEnum tfLanguage = LanguageEnum.LangEnglish;
 		private int indicesOffset = 0;
 		private short tfVersion = 0;
-		private ThesWordList ThesIndex1 = null;
-		private int lenOfIndex2File = 0;
+		private ThesWordList samples = null;
+		private int fileLength = 0;
 		private bool IsThesLoaded = false;
 		internal StemEntry currentQuery = null;
 		private int iPosOffsetInFile = 0;
@@ -84,33 +84,33 @@ namespace C1.Win.C1Thesaurus
 		/// </summary>
 		public int Find(string strChosenWord)
 		{
-			int firstLetterIndex = 0;
+			int sampleIndex = 0;
 			string thesWordFromFile = "";
 			iPosOffsetInFile = 0;
 
 			strChosenWord = strChosenWord.Trim();
 			strChosenWord = strChosenWord.ToLower(CultureInfo.InvariantCulture);
 			
-			bool isFound = ThesIndex1.FindIndex(strChosenWord, out firstLetterIndex);
+			bool isFound = samples.FindIndex(strChosenWord, out sampleIndex);
 			// if found, return the position stored for this index entry
 			if (isFound)
 			{
-				iPosOffsetInFile = (int)ThesIndex1.GetOffset(firstLetterIndex);
+				iPosOffsetInFile = (int)samples.GetOffset(sampleIndex);
 				return iPosOffsetInFile;
 			}
 			//not found, get left and right boundarys for 2nd level search
 
-			int leftStartPosition = (int) ThesIndex1.GetOffset(firstLetterIndex);
+			int leftStartPosition = (int) samples.GetOffset(sampleIndex);
 			int rightStartPosition;
 			// The last sample has no right neighbour, so the scan bound is one entry short of the
 			// end of the file.
-			if (firstLetterIndex < (firstLetterBoundary - 1))
+			if (sampleIndex < (sampleCount - 1))
 			{
-				rightStartPosition = (int) ThesIndex1.GetOffset(firstLetterIndex + 1);
+				rightStartPosition = (int) samples.GetOffset(sampleIndex + 1);
 			}
 			else
 			{
-				rightStartPosition = lenOfIndex2File - lenOfL;
+				rightStartPosition = fileLength - entrySize;
 			}
 			isFound = false;
 			
@@ -118,7 +118,7 @@ namespace C1.Win.C1Thesaurus
 			{
 				// The stored position points at the end marker of the previous block; stepping one
 				// 4-byte entry past it reaches the next word's block.
-				leftStartPosition = leftStartPosition + lenOfL;
+				leftStartPosition = leftStartPosition + entrySize;
 				leftStartPosition = GetThesWordFromFile(leftStartPosition, out thesWordFromFile);
 
 				if (string.Compare(strChosenWord, thesWordFromFile, true, CultureInfo.InvariantCulture) == 0)
@@ -158,7 +158,7 @@ namespace C1.Win.C1Thesaurus
 		{			
 			// If the language byte sits at offset 123, the 4-byte index offset and the 2-byte
 			// version end the header at 123 + 1 + 4 + 2 = 130, which the check below requires.
-			int lenOfID = ReadByte(123);
+			int languageCode = ReadByte(123);
 			indicesOffset = ReadInt32();
 			// The stored index offset is one higher than the position used.
 			indicesOffset--;
@@ -180,7 +180,7 @@ namespace C1.Win.C1Thesaurus
 			}
 
 			// Codes outside 0–8 leave the language at its English default.
-			switch (lenOfID)	// the language of the word in this file
+			switch (languageCode)	// the language of the word in this file
 			{
 				case 0:
 					tfLanguage = LanguageEnum.LangEnglish;
@@ -211,24 +211,24 @@ namespace C1.Win.C1Thesaurus
 					break;
 			}
 
-			lenOfIndex2File = (int)GetTextLength();
+			fileLength = (int)GetTextLength();
 			int position = 0;
 			string word = "";
 
-			for (int i = 0; i < firstLetterBoundary; i++)
+			for (int i = 0; i < sampleCount; i++)
 			{
 				// Samples 512 evenly spaced positions. For example, an index area of 1,048,576
 				// bytes gives a step of 2,048. Integer division leaves any remainder at the end
 				// unsampled.
-				position = i * ((lenOfIndex2File - indicesOffset)/firstLetterBoundary) + indicesOffset;
+				position = i * ((fileLength - indicesOffset)/sampleCount) + indicesOffset;
 				position = GetThesWordFromFile(position, out word);
 				// A single unreadable sample fails the whole load.
 				if (position < 0)
 				{
 					return false;
 				}
-				ThesIndex1.SetWord(i, word);
-				ThesIndex1.SetOffset(i, position);
+				samples.SetWord(i, word);
+				samples.SetOffset(i, position);
 			}
 			return true;
 		}
@@ -239,24 +239,24 @@ namespace C1.Win.C1Thesaurus
 		/// </summary>
 		private int GetThesWordFromFile(int Position, out string RetWord)
 		{
-			int LeftLength = 0;
+			int entry = 0;
 			// The position is rounded up to a 4-byte boundary relative to indicesOffset, not the
 			// file start. For example, with indicesOffset 1000, position 1006 becomes 1008.
 			int temp = Position - indicesOffset;
-			while (temp % lenOfL != 0) temp++; // make sure offset is integer of 4
+			while (temp % entrySize != 0) temp++; // make sure offset is integer of 4
 			Position = temp + indicesOffset;
 			SeekBinary(Position);
 
 			int IndexCnt = 0;
 			// A word's block is a run of non-negative 32-bit entries closed by one negative entry.
 			// No negative value within 128 entries is treated as a file error.
-			for (IndexCnt = 0; IndexCnt < secondLetterBoundary; IndexCnt++)
+			for (IndexCnt = 0; IndexCnt < maxBlockEntries; IndexCnt++)
 			{
-				LeftLength = ReadInt32();
-				if (LeftLength < 0) break;
+				entry = ReadInt32();
+				if (entry < 0) break;
 			}//for
 			
-			if (IndexCnt == secondLetterBoundary)	// a file error
+			if (IndexCnt == maxBlockEntries)	// a file error
 			{
 				RetWord = "";
 				return -1;
@@ -264,9 +264,9 @@ namespace C1.Win.C1Thesaurus
 
 			// The end marker encodes the word's text offset as -(offset + 1), so -101 gives 100
 			// and offset 0 stays distinguishable from the marker.
-			int ThesWordOffset = LeftLength* -1 - 1;
+			int ThesWordOffset = entry* -1 - 1;
 			long offset = ThesWordOffset;
-			long readNum = lenOfK;
+			long readNum = maxWordLength;
 
 			byte[] thesWordFromFile;
 			long CanUseNum = 0;
@@ -283,10 +283,10 @@ namespace C1.Win.C1Thesaurus
 		/// </summary>
 		private string GetNullTerminatedString(byte[] bytesStrFromFile, long Offset)
 		{
-			if ( Offset < 0 || Offset >= lenOfK) throw new ArgumentException("Augument Out of Range");
+			if ( Offset < 0 || Offset >= maxWordLength) throw new ArgumentException("Augument Out of Range");
 			string retStr = "";
 			bool found = false;
-			for (int ii = 0 ; ii < lenOfK; ii++)
+			for (int ii = 0 ; ii < maxWordLength; ii++)
 			{
 				if (bytesStrFromFile[Offset + ii] != 0)
 				{
@@ -305,12 +305,12 @@ namespace C1.Win.C1Thesaurus
 			return retStr;
 		}
 
-		internal string BytesToString(byte[] realOffset) 
+		internal string BytesToString(byte[] bytes) 
 		{
 			string retStr = "";
-			for (int ii = 0 ; ii < realOffset.Length; ii++)
+			for (int ii = 0 ; ii < bytes.Length; ii++)
 			{
-				retStr = retStr + ((char)realOffset[ii]).ToString(CultureInfo.InvariantCulture);
+				retStr = retStr + ((char)bytes[ii]).ToString(CultureInfo.InvariantCulture);
 			}
 			retStr = retStr.Trim();
 			return retStr;
@@ -324,8 +324,8 @@ namespace C1.Win.C1Thesaurus
 			currentQuery = new StemEntry(strChosenWord, (long)iPosOffsetInFile);
 			iPosOffsetInFile = 0;
 			
-			bool tryed = currentQuery.LoadDerivedWords(this);
-			if (!tryed)	return null;			
+			bool loaded = currentQuery.LoadDerivedWords(this);
+			if (!loaded)	return null;			
 			
 			return currentQuery.GetWords();
 		}
