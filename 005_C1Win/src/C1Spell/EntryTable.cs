@@ -92,14 +92,14 @@ namespace C1.Win.C1Spell
 			}
 			entries[index] = value;
 		}
-		public void SetEntryData(int index, string IzationalWord, long offset,
+		public void SetEntryData(int index, string word, long offset,
 			long wordLength)
 		{
 			if (index < 0 || index >= count) 
 			{
 				throw(new ArgumentException("Augument Out of Range"));
 			}
-			entries[index].Word = IzationalWord;
+			entries[index].Word = word;
 			entries[index].StartPos = offset;
 			entries[index].EndPos = wordLength;
 		}	
@@ -131,8 +131,8 @@ namespace C1.Win.C1Spell
 		#region find
 		public bool FindIndex(string strWord, out int resultIndex)
 		{
-			WordItem searchIndex = new WordItem(strWord);
-			return BinarySearch(searchIndex, out resultIndex);
+			WordItem searchEntry = new WordItem(strWord);
+			return BinarySearch(searchEntry, out resultIndex);
 		}
 
 		/// <summary>
@@ -140,7 +140,7 @@ namespace C1.Win.C1Spell
 		/// sorts before all entries. For example, searching "cow" between samples "cat" at 5 and
 		/// "dog" at 6 gives 5. Find uses this as the left bound of its scan.
 		/// </summary>
-		public bool BinarySearch(WordItem index, out int resultIndex)
+		public bool BinarySearch(WordItem entry, out int resultIndex)
 		{
 			int middle;
 			int left = 0, right = count;
@@ -152,7 +152,7 @@ namespace C1.Win.C1Spell
 			while (true)
 			{
 				middle = (left + right) / 2;
-				int comp = index.CompareWord(entries[middle]);
+				int comp = entry.CompareWord(entries[middle]);
 				if (comp == 0)
 				{
 					resultIndex = middle;
@@ -174,17 +174,17 @@ namespace C1.Win.C1Spell
 			}//while
 		}
 
-		public int IndexOfEntry(WordItem index)
+		public int IndexOfEntry(WordItem entry)
 		{
 			// Relies on WordItem's comparison. A negative result means the entry is absent, and it
 			// is the bitwise complement of the insertion point.
-			return entries == null ? ~0 : Array.BinarySearch(entries, index);
+			return entries == null ? ~0 : Array.BinarySearch(entries, entry);
 		}
 
 		public int IndexOfWord(string strWord)
 		{
-			WordItem index = new WordItem(strWord);
-			return IndexOfEntry(index);
+			WordItem entry = new WordItem(strWord);
+			return IndexOfEntry(entry);
 		}
 		
 		public bool ContainsWord(string str)

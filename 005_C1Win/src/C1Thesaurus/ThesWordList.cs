@@ -164,11 +164,11 @@ namespace C1.Win.C1Spell
 			return string.Compare (Word, wordItem.Word, true, System.Globalization.CultureInfo.InvariantCulture);
 		}
 
-		int IComparable.CompareTo(object _parms)
+		int IComparable.CompareTo(object obj)
 		{
 			// Throws InvalidCastException if the other object is not a WordItem; a null argument
 			// fails when its Word is read.
-			return CompareWord((WordItem) _parms);
+			return CompareWord((WordItem) obj);
 		}
 
 		#endregion
@@ -196,12 +196,12 @@ namespace C1.Win.C1Thesaurus
 		/// <summary>
 		/// Constant to determine the buffer length for the strings
 		/// </summary>
-		private const int THES_REPLACE_OFFSET_COUNT = 50;
+		private const int THES_REPLACE_DATA_LENGTH = 50;
 
 		/// <summary>
-		/// Constant to determine the offset of the strings
+		/// Size of one index entry in bytes
 		/// </summary>
-		private const int THES_STRING_LEN_POSITION  = 4;
+		private const int THES_ENTRY_SIZE  = 4;
 
 		#endregion
 
@@ -316,14 +316,14 @@ namespace C1.Win.C1Thesaurus
 				throw (new Exception("ThesFile is not initialized."));
 
 			int			findPos	= (int) StartIndex;
-			int			stringLen = 0;
+			int			wordOffset = 0;
 			bool		isEOF	= false;
 
 			while (! isEOF)
 			{
 				// Each pass moves forward 4 bytes before reading, so the first length is read at
 				// StartIndex + 4.
-				findPos += THES_STRING_LEN_POSITION;
+				findPos += THES_ENTRY_SIZE;
 				thesFile.SeekBinary((long) findPos);
 				// Running off the end of the stream ends the list normally and still returns true.
 				if (thesFile.IsBinaryEndOfStream ())
@@ -332,22 +332,22 @@ namespace C1.Win.C1Thesaurus
 					break;
 				}
 
-				stringLen = thesFile.ReadInt32 ();
-				// A zero or negative length marks the end of the related-word list.
-				if (stringLen == 0 || stringLen < 0) // 0 string length or negative string length
+				wordOffset = thesFile.ReadInt32 ();
+				// A zero or negative value marks the end of the related-word list.
+				if (wordOffset == 0 || wordOffset < 0) // 0 or negative offset
 				{
 					isEOF = true;
 					break;
 				}
 
 				// The stored value is one more than the position passed on to ReadBytesAt.
-				stringLen--;
+				wordOffset--;
 				byte[]	replaceData;
 				long	dataLen = 0;
 				string	line = "";
 
 				//	Max replace data string length = 50
-				replaceData = thesFile.ReadBytesAt (stringLen, THES_REPLACE_OFFSET_COUNT, out dataLen);
+				replaceData = thesFile.ReadBytesAt (wordOffset, THES_REPLACE_DATA_LENGTH, out dataLen);
 
 				// An empty read stops at once with false; words read so far stay in the
 				// collection.
@@ -659,15 +659,15 @@ namespace C1.Win.C1Spell
 		public static int CountLines (string str)
 		{
 			int			strLen = (int) str.Length;
-			int			sentenceLen = 0;
+			int			lineCount = 0;
 
 			for (int i = 0; i < strLen; i++)
 			{
 				if (str[i] == '\n')
-					sentenceLen++;
+					lineCount++;
 			}
 	
-			return sentenceLen;
+			return lineCount;
 		}
 
 		/// <summary>
