@@ -10,11 +10,11 @@ namespace C1.Util.Localization
 		/// <summary>
 		/// The tables depend on the culture of the current thread at the time of this call.
 		/// </summary>
-		internal static void LoadStrings(Hashtable normalMessages, Hashtable normalCaptions, Hashtable normalDescriptions, Hashtable normalGroups)
+		internal static void LoadStrings(Hashtable descriptions, Hashtable categories, Hashtable messages, Hashtable groups)
 		{
-			LoadStringsForCulture(normalMessages, normalCaptions, normalDescriptions, normalGroups, System.Globalization.CultureInfo.CurrentCulture.Name);
+			LoadStringsForCulture(descriptions, categories, messages, groups, System.Globalization.CultureInfo.CurrentCulture.Name);
 		}
-		internal static void LoadStringsForCulture(Hashtable normalMessages, Hashtable normalCaptions, Hashtable normalDescriptions, Hashtable normalGroups, string strCarrentCultureName)
+		internal static void LoadStringsForCulture(Hashtable descriptions, Hashtable categories, Hashtable messages, Hashtable groups, string strCarrentCultureName)
 		{
 			// Culture names starting with "en", such as "en-US", return with all tables left
 			// unchanged. Every other culture gets the entries below.
@@ -25,49 +25,49 @@ namespace C1.Util.Localization
 			// to a Description or Category attribute exactly. Hashtable.Add throws
 			// ArgumentException on a duplicate key, including when these tables already hold the
 			// entries from an earlier call.
-			normalMessages.Add("Fired after each synonym is added to the Synonym collection.", "Fired after each synonym is added to the Synonym collection.");
-			normalMessages.Add("Fired after the thesaurus check is performed.", "Fired after the thesaurus check is performed.");
-			normalMessages.Add("Fired to indicate that the user pressed the Replace button on the synonym dialog box.", "Fired to indicate that the user pressed the Replace button on the synonym dialog box.");
-			normalMessages.Add("Fired when an error was occured", "Fired when an error was occured");
-			normalMessages.Add("Fired when the Help button on the synonym dialog box is clicked.", "Fired when the Help button on the synonym dialog box is clicked.");
-			normalMessages.Add("Fired when the Options button on the synonym dialog box is clicked.", "Fired when the Options button on the synonym dialog box is clicked.");
-			normalMessages.Add("Fired when the word being checked is not found in the main thesaurus file.", "Fired when the word being checked is not found in the main thesaurus file.");
-			normalMessages.Add("Returns the code of the last error that occurred on the control.", "Returns the code of the last error that occurred on the control.");
-			normalMessages.Add("Returns the language of the words in the current main thesaurus file.", "Returns the language of the words in the current main thesaurus file.");
-			normalMessages.Add("Returns the synonym chosen as a replacement for the CheckWord method following a thesaurus check.", "Returns the synonym chosen as a replacement for the CheckWord method following a thesaurus check.");
-			normalMessages.Add("Returns the synonym collection found for the word.", "Returns the synonym collection found for the word.");
-			normalMessages.Add("Returns the version the current main thesaurus file.", "Returns the version the current main thesaurus file.");
-			normalMessages.Add("Sets a word to be looked up in the thesaurus.", "Sets a word to be looked up in the thesaurus.");
-			normalMessages.Add("Sets or returns if the Help button is visible on the synonym dialog box.", "Sets or returns if the Help button is visible on the synonym dialog box.");
-			normalMessages.Add("Sets or returns if the Option button is visible on the synonym dialog box.", "Sets or returns if the Option button is visible on the synonym dialog box.");
-			normalMessages.Add("Sets or returns the caption of the Option button on the synonym dialog box.", "Sets or returns the caption of the Option button on the synonym dialog box.");
-			normalMessages.Add("Sets or returns the fully qualified filename of the main thesaurus file.", "Sets or returns the fully qualified filename of the main thesaurus file.");
-			normalMessages.Add("Sets or returns the title, font and location of the synonym dialog box.", "Sets or returns the title, font and location of the synonym dialog box.");
-			normalMessages.Add("Sets or returns whether the synonym dialog box will be used and the language that should be used to display it.", "Sets or returns whether the synonym dialog box will be used and the language that should be used to display it.");
+			descriptions.Add("Fired after each synonym is added to the Synonym collection.", "Fired after each synonym is added to the Synonym collection.");
+			descriptions.Add("Fired after the thesaurus check is performed.", "Fired after the thesaurus check is performed.");
+			descriptions.Add("Fired to indicate that the user pressed the Replace button on the synonym dialog box.", "Fired to indicate that the user pressed the Replace button on the synonym dialog box.");
+			descriptions.Add("Fired when an error was occured", "Fired when an error was occured");
+			descriptions.Add("Fired when the Help button on the synonym dialog box is clicked.", "Fired when the Help button on the synonym dialog box is clicked.");
+			descriptions.Add("Fired when the Options button on the synonym dialog box is clicked.", "Fired when the Options button on the synonym dialog box is clicked.");
+			descriptions.Add("Fired when the word being checked is not found in the main thesaurus file.", "Fired when the word being checked is not found in the main thesaurus file.");
+			descriptions.Add("Returns the code of the last error that occurred on the control.", "Returns the code of the last error that occurred on the control.");
+			descriptions.Add("Returns the language of the words in the current main thesaurus file.", "Returns the language of the words in the current main thesaurus file.");
+			descriptions.Add("Returns the synonym chosen as a replacement for the CheckWord method following a thesaurus check.", "Returns the synonym chosen as a replacement for the CheckWord method following a thesaurus check.");
+			descriptions.Add("Returns the synonym collection found for the word.", "Returns the synonym collection found for the word.");
+			descriptions.Add("Returns the version the current main thesaurus file.", "Returns the version the current main thesaurus file.");
+			descriptions.Add("Sets a word to be looked up in the thesaurus.", "Sets a word to be looked up in the thesaurus.");
+			descriptions.Add("Sets or returns if the Help button is visible on the synonym dialog box.", "Sets or returns if the Help button is visible on the synonym dialog box.");
+			descriptions.Add("Sets or returns if the Option button is visible on the synonym dialog box.", "Sets or returns if the Option button is visible on the synonym dialog box.");
+			descriptions.Add("Sets or returns the caption of the Option button on the synonym dialog box.", "Sets or returns the caption of the Option button on the synonym dialog box.");
+			descriptions.Add("Sets or returns the fully qualified filename of the main thesaurus file.", "Sets or returns the fully qualified filename of the main thesaurus file.");
+			descriptions.Add("Sets or returns the title, font and location of the synonym dialog box.", "Sets or returns the title, font and location of the synonym dialog box.");
+			descriptions.Add("Sets or returns whether the synonym dialog box will be used and the language that should be used to display it.", "Sets or returns whether the synonym dialog box will be used and the language that should be used to display it.");
 			#endregion
 
 			#region normal category
 			// Category names used by the Category attributes on the component's properties.
-			normalCaptions.Add("Dialog", "Dialog");
-			normalCaptions.Add("Misc", "Misc");
+			categories.Add("Dialog", "Dialog");
+			categories.Add("Misc", "Misc");
 			#endregion
 
 			#region normal message
 			// Texts read through Localizer.GetString, such as the error descriptions set in
 			// ErrorHandler and the default Options caption.
-			normalDescriptions.Add("(No Synonyms)", "(No Synonyms)");
-			normalDescriptions.Add("About VelteNor C1Thesaurus...", "About VelteNor C1Thesaurus...");
-			normalDescriptions.Add("Cannot open thesaurus file.", "Cannot open thesaurus file.");
-			normalDescriptions.Add("Invalid thesaurus file.", "Invalid thesaurus file.");
-			normalDescriptions.Add("Options...", "Options...");
-			normalDescriptions.Add("Thesaurus", "Thesaurus");
-			normalDescriptions.Add("Thesaurus file not found.", "Thesaurus file not found.");
-			normalDescriptions.Add("Wrong thesaurus version.", "Wrong thesaurus version.");
+			messages.Add("(No Synonyms)", "(No Synonyms)");
+			messages.Add("About VelteNor C1Thesaurus...", "About VelteNor C1Thesaurus...");
+			messages.Add("Cannot open thesaurus file.", "Cannot open thesaurus file.");
+			messages.Add("Invalid thesaurus file.", "Invalid thesaurus file.");
+			messages.Add("Options...", "Options...");
+			messages.Add("Thesaurus", "Thesaurus");
+			messages.Add("Thesaurus file not found.", "Thesaurus file not found.");
+			messages.Add("Wrong thesaurus version.", "Wrong thesaurus version.");
 
 			#endregion
 
 			#region group
-			// The dialog's strings go into their own table, stored in normalGroups under the key
+			// The dialog's strings go into their own table, stored in groups under the key
 			// "AutoDlg".
 			Hashtable dialog = new Hashtable();
 			dialog.Add("&Cancel", "&Cancel");
@@ -79,7 +79,7 @@ namespace C1.Util.Localization
 			dialog.Add("Looked Up:", "Looked Up:");
 			dialog.Add("Synonyms:", "Synonyms:");
 			dialog.Add("Thesaurus", "Thesaurus");
-			normalGroups.Add("AutoDlg", dialog);
+			groups.Add("AutoDlg", dialog);
 			#endregion
 		}
 	}
