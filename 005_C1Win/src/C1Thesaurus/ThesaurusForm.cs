@@ -252,7 +252,7 @@ namespace C1.Win.C1Thesaurus
 			Font = m_thesaurus.DialogProp.Font;
 		}
 
-		private void m_InitCombo()
+		private void InitCombo()
 		{		
 			SetBtnText();
 
@@ -395,7 +395,7 @@ namespace C1.Win.C1Thesaurus
 			if( m_bShowOpen == false )
 			{
 				m_bShowOpen = true;
-				m_InitCombo();
+				InitCombo();
 			}
 		}
 		#endregion
