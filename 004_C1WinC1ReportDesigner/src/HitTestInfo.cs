@@ -326,8 +326,7 @@ namespace C1.Win.C1ReportDesigner
 		internal void SnapToGrid()
 		{
 			// The grid may move the point, so X and Y afterwards report the snapped position.
-			Point pt = _owner._grid.SnapToGrid(this);
-			_pt = pt;
+			_pt = _owner._grid.SnapToGrid(this);
 		}
 
 		internal int SectionType

@@ -41,9 +41,7 @@ namespace C1.Win.C1ReportDesigner
 			{
 				if (_group == null)
 					return string.Empty;
-				string name = _group.Name;
-				string expr = _group.GroupBy;
-				return string.Format("{0} ({1})", name, expr);
+				return string.Format("{0} ({1})", _group.Name, _group.GroupBy);
 			}
 		}
 

@@ -83,8 +83,7 @@ namespace C1.Win.C1ReportDesigner.Util
 				trackPos = e.NewValue;
 				Message m = Message.Create(owner.Handle, bar == 0 ? (int)Msgs.WM_HSCROLL : (int)Msgs.WM_VSCROLL,
 					(IntPtr)(int)e.Type, bars[bar].Handle);
-				object[] args = { m };
-				_wndProc.Invoke(owner, args);
+				_wndProc.Invoke(owner, new object[] { m });
 				e.NewValue = bars[bar].Value;
 			}
 

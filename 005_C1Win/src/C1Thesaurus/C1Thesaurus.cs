@@ -149,7 +149,7 @@ namespace C1.Win.C1Thesaurus
 			get {return strMainThesFile;}
 			// Stored trimmed; a null value throws NullReferenceException. An empty value makes
 			// LoadMainThesFile fall back to the default file in the system directory.
-			set {string strTemp = value; strMainThesFile =  strTemp.Trim();}
+			set {strMainThesFile = value.Trim();}
 		}
 		/// <summary>
 		/// Returns the synonym collection found for the word.
@@ -231,7 +231,7 @@ namespace C1.Win.C1Thesaurus
 		{
 			get {return optionCaption;}
 			// Stored trimmed; a null value throws NullReferenceException.
-			set {string strTemp = value; strTemp = strTemp.Trim(); optionCaption = strTemp;}
+			set {optionCaption = value.Trim();}
 		}
 
 		/// <summary>
@@ -498,8 +498,7 @@ namespace C1.Win.C1Thesaurus
 			// previous load has failed.
 			if (!blnIsMainThesFileLoaded) 
 			{
-				bool blnFileFound = this.LoadMainThesFile();
-				if (!blnFileFound) return LookupResult.LoadFailed;
+				if (!this.LoadMainThesFile()) return LookupResult.LoadFailed;
 			}
 			// Find stores the matched position inside the engine, and GetSynonyms consumes it.
 			// Find must therefore run right before GetSynonyms for the same word.

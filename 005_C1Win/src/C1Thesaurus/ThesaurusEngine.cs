@@ -265,12 +265,10 @@ namespace C1.Win.C1Thesaurus
 			// The end marker encodes the word's text offset as -(offset + 1), so -101 gives 100
 			// and offset 0 stays distinguishable from the marker.
 			int ThesWordOffset = entry* -1 - 1;
-			long offset = ThesWordOffset;
-			long readNum = maxWordLength;
 
 			byte[] thesWordFromFile;
 			long CanUseNum = 0;
-			thesWordFromFile = ReadBytesAt(offset, readNum, out CanUseNum);
+			thesWordFromFile = ReadBytesAt(ThesWordOffset, maxWordLength, out CanUseNum);
 			RetWord = GetNullTerminatedString(thesWordFromFile, 0);
 			RetWord = RetWord.Trim();
 			// Returns the position of the end marker, which Find steps over.

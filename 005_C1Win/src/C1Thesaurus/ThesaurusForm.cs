@@ -300,10 +300,9 @@ namespace C1.Win.C1Thesaurus
 				{				
 					m_combSyn.Items.Add( m_thesaurus.Synonyms[i] );	
 									
-					bool	bCancel = false;
 					// One event per synonym just after it is added; a handler setting Cancel stops
 					// the list at the items added so far, including the current one.
-					SuggestionEventArgs e = new SuggestionEventArgs( i, bCancel );
+					SuggestionEventArgs e = new SuggestionEventArgs( i, false );
 					m_thesaurus.OnSuggestion( e);
 					if( e.Cancel == true )
 						break;
