@@ -538,7 +538,7 @@ namespace C1.Win.C1ReportDesigner.Util
 			{
 				CreateParams cp = base.CreateParams;
 
-				cp.Style |= (int)(unchecked((int)(Win32.Styles.WS_CLIPCHILDREN|Win32.Styles.WS_CLIPSIBLINGS)));
+				cp.Style |= unchecked((int)(Win32.Styles.WS_CLIPCHILDREN|Win32.Styles.WS_CLIPSIBLINGS));
 
 				// Based on our border style, set the window style
 				switch (_borderStyle)

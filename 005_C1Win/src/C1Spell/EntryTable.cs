@@ -35,7 +35,7 @@ namespace C1.Win.C1Spell
 
 			count = iSize;
 			// Every slot gets its own WordItem so the Set methods can write into it directly.
-			entries = new WordItem[(uint)count];
+			entries = new WordItem[count];
 			for (int i = 0; i < count; i++)
 			{
 				entries[i] = new WordItem();

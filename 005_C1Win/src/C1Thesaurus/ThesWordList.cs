@@ -324,7 +324,7 @@ namespace C1.Win.C1Thesaurus
 				// Each pass moves forward 4 bytes before reading, so the first length is read at
 				// StartIndex + 4.
 				findPos += THES_ENTRY_SIZE;
-				thesFile.SeekBinary((long) findPos);
+				thesFile.SeekBinary(findPos);
 				// Running off the end of the stream ends the list normally and still returns true.
 				if (thesFile.IsBinaryEndOfStream ())
 				{
@@ -658,7 +658,7 @@ namespace C1.Win.C1Spell
 		/// <returns>int</returns>
 		public static int CountLines (string str)
 		{
-			int			strLen = (int) str.Length;
+			int			strLen = str.Length;
 			int			lineCount = 0;
 
 			for (int i = 0; i < strLen; i++)

@@ -319,7 +319,7 @@ namespace C1.Win.C1Thesaurus
 			// Zero means no match has been stored since the last call. The position is cleared
 			// after use, so each call needs its own preceding Find.
 			if (iPosOffsetInFile == 0)  return null;	//not found
-			currentQuery = new StemEntry(strChosenWord, (long)iPosOffsetInFile);
+			currentQuery = new StemEntry(strChosenWord, iPosOffsetInFile);
 			iPosOffsetInFile = 0;
 			
 			bool loaded = currentQuery.LoadDerivedWords(this);
