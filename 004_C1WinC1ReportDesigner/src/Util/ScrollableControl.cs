@@ -619,7 +619,7 @@ namespace C1.Win.C1ReportDesigner.Util
 				case SB_BOTTOM:
 					// Uses the int maximum and relies on the scroll bar clamping it to its
 					// maximum.
-					scrollTo = 0x7fffffff; break;
+					scrollTo = int.MaxValue; break;
 					// Scroll lines
 				case SB_LINEDOWN:
 					scrollTo += smallChange; break;

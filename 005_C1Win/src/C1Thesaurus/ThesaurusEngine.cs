@@ -272,7 +272,7 @@ namespace C1.Win.C1Thesaurus
 			RetWord = GetNullTerminatedString(thesWordFromFile, 0);
 			RetWord = RetWord.Trim();
 			// Returns the position of the end marker, which Find steps over.
-			return Position + IndexCnt * 4;
+			return Position + IndexCnt * entrySize;
 		}
 
 		/// <summary>
