@@ -20,7 +20,7 @@ namespace C1.Win.C1ReportDesigner
 		private Point _marqueeOffset;		// mouse offset in dragged selection
 		private static Cursor _curCopy;
 		private static Cursor _curDrag;
-		private bool _ctl;
+		private bool _copy;
 		private bool _allowMove;
 		private bool _allowCopy;
 		// Mouse state
@@ -303,7 +303,7 @@ namespace C1.Win.C1ReportDesigner
 			}
 
 			// reset cursors
-			_ctl = false;
+			_copy = false;
 			// Both flags go back to true so the next drag starts with no move or copy restriction.
 			_allowMove = _allowCopy = true;
 			_owner.SetTempCursor(null);
@@ -435,7 +435,7 @@ namespace C1.Win.C1ReportDesigner
 			_owner.SaveUndoState();
 
 			// for copy operation, clone fields and reselect
-			if (_ctl)
+			if (_copy)
 			{
 				// Copies are added to the report and replace the originals in the selection in
 				// place, so index i still pairs each field with marquee rectangle i below.
@@ -457,7 +457,7 @@ namespace C1.Win.C1ReportDesigner
 				_owner.SetFieldRect(fld, rc, newType);
 			}
 			// invalidate
-			if (_ctl)
+			if (_copy)
 				_owner.FireSelectionChanged();
 			else
 				_owner.FireValuesChanged();
@@ -470,14 +470,14 @@ namespace C1.Win.C1ReportDesigner
 			if (_state != MouseStateEnum.MoveField)
 				return;
 			// use control?
-			_ctl = ((Control.ModifierKeys & Keys.Control) == 0) ? false : true;
+			_copy = ((Control.ModifierKeys & Keys.Control) == 0) ? false : true;
 			// must use control?
 			if (_allowMove && !_allowCopy)
-				_ctl = false;
+				_copy = false;
 			else if (!_allowMove && _allowCopy)
-				_ctl = true;
+				_copy = true;
 			// set cursor
-			_owner.SetTempCursor((_ctl) ? _curCopy : _curDrag);
+			_owner.SetTempCursor((_copy) ? _curCopy : _curDrag);
 		}
 		#endregion
 
