@@ -2,8 +2,6 @@ using System;
 using System.Drawing;
 using C1.Win.C1Report;
 using C1.Win.C1ReportDesigner.Util;
-using TD = C1.Win.C1Report.TraceDetail;
-using TC = C1.Win.C1Report.TraceCategory;
 
 namespace C1.Win.C1ReportDesigner
 {

@@ -1,7 +1,5 @@
 using System;
 using C1.Win.C1Report;
-using TD = C1.Win.C1Report.TraceDetail;
-using TC = C1.Win.C1Report.TraceCategory;
 
 namespace C1.Win.C1ReportDesigner
 {

@@ -8,12 +8,6 @@ using System.Drawing;
 
 namespace C1.Win.C1Report
 {
-	/// <summary>Trace levels (named by the designer's using aliases only).</summary>
-	public enum TraceDetail { }
-
-	/// <summary>Trace categories (named by the designer's using aliases only).</summary>
-	public enum TraceCategory { }
-
 	/// <summary>Section types; the value is the index in <see cref="C1Report.Sections"/>.
 	/// Group i has its header at 5 + 2i and its footer at 6 + 2i.</summary>
 	public enum SectionTypeEnum
