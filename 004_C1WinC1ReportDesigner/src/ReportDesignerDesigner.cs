@@ -21,9 +21,8 @@ namespace C1.Win.C1ReportDesigner
 			base.Initialize(component);
 
 			// add verb to show About box
-			string ss = C1.Util.Localization.C1Localizer.GetString("About C1ReportDesigner...");
 			// The verb appears in the control's design-time context menu and property grid.
-			this.Verbs.Add(new DesignerVerb(ss, new EventHandler(this.ShowAboutBox)));
+			this.Verbs.Add(new DesignerVerb(C1.Util.Localization.C1Localizer.GetString("About C1ReportDesigner..."), new EventHandler(this.ShowAboutBox)));
 		}
 
 		void ShowAboutBox(object sender, EventArgs e)
