@@ -121,7 +121,7 @@ namespace App.Data
 			//-------------------------
 			AggregateExpression aggregate = new AggregateExpression(expression, type);
 			AggregateEvaluator evaluator = new AggregateEvaluator(aggregate, rowset);
-			evaluator.UC();
+			evaluator.Prepare();
 
 			// filter logic
 			//-------------------------
@@ -132,14 +132,11 @@ namespace App.Data
 			{
 				AggregateExpression filterExpression = new AggregateExpression(filter, typeof(bool));
 				filterEvaluator = new AggregateEvaluator(filterExpression, rowset);
-				filterEvaluator.UC();
+				filterEvaluator.Prepare();
 			}
 
 			// execute the command
-			object result = evaluator.UF(filterEvaluator);
-
-			// done
-			return result;
+			return evaluator.Compute(filterEvaluator);
 		}
 
 		/// <summary>
@@ -237,7 +234,7 @@ namespace App.Data
 			foreach(BaseDataTableSource control in sources)
 			{
 				// Bound sources hear of the add before the editing logic does.
-				control.yw(this);
+				control.OnPreAddNew(this);
 			}
 
 			// notify the editing logic

@@ -100,7 +100,7 @@ namespace App.Data
 			ArrayList keyColumns = new ArrayList();
 			// One reference column per chain node forms the primary key, so each combination of
 			// joined rows can appear only once.
-			for(ParentRelationNode node = CompositeTable.RootRelation; node != null; node = node.chx())
+			for(ParentRelationNode node = CompositeTable.RootRelation; node != null; node = node.NextNode())
 				keyColumns.Add(storage.Columns[node.Index]);
 
 			if(keyColumns.Count != 0)
@@ -160,7 +160,7 @@ namespace App.Data
 		internal override void RemoveStorageAt(int index)
 		{
 			// pass message to composite rowset
-			Items.VS(index);
+			Items.RemoveSilently(index);
 			CompositeTable.RemoveStorageRow(index);
 		}
 
@@ -283,7 +283,7 @@ namespace App.Data
 			{
 				for(int k = 0; k < notification.FieldCount; k++)
 				{
-					ChildRelationInfo info = notification.TO(k) as ChildRelationInfo;
+					ChildRelationInfo info = notification.GetField(k) as ChildRelationInfo;
 					if(info != null)
 					{
 						// get referencing rowset x field number
@@ -292,10 +292,10 @@ namespace App.Data
 						{
 							int field = source.SourceColumn.No;
 
-							int index = item == null ? -1 : source.chb(item.RowIndex);
-							DataItem related = index == -1 ? null : (DataItem)source.dvo.Items[index];
+							int index = item == null ? -1 : source.GetSourceIndex(item.RowIndex);
+							DataItem related = index == -1 ? null : (DataItem)source.SourceRowset.Items[index];
 
-							notification.Propagate(source.dvo, related, field, phase, true, false);
+							notification.Propagate(source.SourceRowset, related, field, phase, true, false);
 						}
 					}
 				}
@@ -305,7 +305,7 @@ namespace App.Data
 			{
 				foreach(ChildRelation link in rootNode.ChildRowset.ChildLinks)
 				{
-					if(link is RelationNode && notification.TP(link))
+					if(link is RelationNode && notification.PassesThrough(link))
 					{
 						int index = item == null ? -1 : link.GetChildIndex(item.RowIndex);
 						DataItem related = index == -1 ? null : (DataItem)link.ChildRowset.Items[index];

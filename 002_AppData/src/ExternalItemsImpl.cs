@@ -7,7 +7,7 @@ namespace App.Data {
         internal ParentRelationNode(Rowset ownerRowset, Rowset referencedRowset, App.Data.SchemaObjects.TableView entity,
                     int rowNoOrdinal, System.Data.DataRelation referencedRelation, string refName) :
             base(ownerRowset, referencedRowset, entity, rowNoOrdinal, referencedRelation) {
-            dvt = refName;
+            RelationName = refName;
         }
         /// <summary>
         /// Always true, whatever the row.
@@ -27,8 +27,8 @@ namespace App.Data {
         /// recurses into child nodes with the referenced row as their child row.
         /// </summary>
         internal override void PropagateValues(int rowIndex, StorageRow childRow) {
-            StorageRow ownerRow = dvr.GetDataRow(rowIndex);
-            SimpleTable2 referencedTable = (SimpleTable2)(object)ChildRowset;
+            StorageRow ownerRow = OwnerRowset.GetDataRow(rowIndex);
+            SimpleTable2 referencedTable = (SimpleTable2)ChildRowset;
             int referencedIndex = (int)ownerRow[Index];
             DataItem referencedItem = (DataItem)referencedTable.Items[referencedIndex];
             StorageRow referencedRow = referencedItem.StorageRow;
@@ -36,10 +36,10 @@ namespace App.Data {
                 // The relation can point either way: when the referenced storage is the parent
                 // table, values flow from the child columns into the parent columns, otherwise the
                 // reverse.
-                bool isParentTable = chu.ParentTable == ChildRowset.Storage;
-                for (int i = 0; i < chu.ParentColumns.Length; i++) {
-                    System.Data.DataColumn sourceColumn = isParentTable ? chu.ChildColumns[i] : chu.ParentColumns[i];
-                    System.Data.DataColumn targetColumn = isParentTable ? chu.ParentColumns[i] : chu.ChildColumns[i];
+                bool isParentTable = StorageRelation.ParentTable == ChildRowset.Storage;
+                for (int i = 0; i < StorageRelation.ParentColumns.Length; i++) {
+                    System.Data.DataColumn sourceColumn = isParentTable ? StorageRelation.ChildColumns[i] : StorageRelation.ParentColumns[i];
+                    System.Data.DataColumn targetColumn = isParentTable ? StorageRelation.ParentColumns[i] : StorageRelation.ChildColumns[i];
                     // A non-empty source value overwrites the target. Only when the source is
                     // empty does the target's value flow back, so a value set on either side is
                     // never lost.
@@ -49,8 +49,8 @@ namespace App.Data {
                         childRow[sourceColumn] = referencedRow[targetColumn];
                 }
             }
-            for (int i = 0; i < cht.Count; i++) {
-                RelationNode childNode = (RelationNode)cht[i];
+            for (int i = 0; i < Children.Count; i++) {
+                RelationNode childNode = (RelationNode)Children[i];
                 childNode.PropagateValues(rowIndex, referencedRow);
             }
         }
@@ -59,22 +59,22 @@ namespace App.Data {
         /// owner is repointed to it and the new row is dropped; otherwise the new row is committed.
         /// </summary>
         internal override void ResolveChildRow(int rowIndex, StorageRow childRow) {
-            DataItem ownerItem = (DataItem)dvr.Items[rowIndex];
+            DataItem ownerItem = (DataItem)OwnerRowset.Items[rowIndex];
             StorageRow ownerRow = ownerItem.StorageRow;
-            SimpleTable2 referencedTable = (SimpleTable2)(object)ChildRowset;
+            SimpleTable2 referencedTable = (SimpleTable2)ChildRowset;
             int referencedIndex = (int)ownerRow[Index];
             DataItem referencedItem = (DataItem)referencedTable.Items[referencedIndex];
             StorageRow referencedRow = referencedItem.StorageRow;
-            // Rows whose add-new has already finished skip the merge and only pass the resolve
-            // down to child nodes.
-            if (referencedItem.IsAddNewFinished) {
+            // Only a row whose add-new was left to the owner's commit is merged or committed
+            // here; other rows only pass the resolve down to child nodes.
+            if (referencedItem.IsAddNewDeferred) {
                 if (childRow != null) {
-                    bool isParentTable = chu.ParentTable == ChildRowset.Storage;
-                    for (int i = 0; i < chu.ParentColumns.Length; i++) {
+                    bool isParentTable = StorageRelation.ParentTable == ChildRowset.Storage;
+                    for (int i = 0; i < StorageRelation.ParentColumns.Length; i++) {
                         if (isParentTable)
-                            referencedRow[chu.ParentColumns[i]] = childRow[chu.ChildColumns[i]];
+                            referencedRow[StorageRelation.ParentColumns[i]] = childRow[StorageRelation.ChildColumns[i]];
                         else
-                            referencedRow[chu.ChildColumns[i]] = childRow[chu.ParentColumns[i]];
+                            referencedRow[StorageRelation.ChildColumns[i]] = childRow[StorageRelation.ParentColumns[i]];
                     }
                     // Key columns were just written, so the table version is synced before the key
                     // lookup below.
@@ -91,9 +91,9 @@ namespace App.Data {
                     existingRow = existingItem.StorageRow;
                     // A row with the same key is reused only if every child column also matches;
                     // one differing column makes it count as new.
-                    if (chu != null) {
-                        for (int i = 0; i < chu.ChildColumns.Length; i++) {
-                            System.Data.DataColumn column = chu.ChildColumns[i];
+                    if (StorageRelation != null) {
+                        for (int i = 0; i < StorageRelation.ChildColumns.Length; i++) {
+                            System.Data.DataColumn column = StorageRelation.ChildColumns[i];
                             if (!existingRow[column].Equals(referencedRow[column]))
                                 existingIndex = -1;
                         }
@@ -102,7 +102,7 @@ namespace App.Data {
                 if (existingIndex == -1) {
                     // Committing a new row needs add-new to be allowed; otherwise the operation is
                     // refused instead of silently adding a row.
-                    if (!dvv)
+                    if (!AllowAddDelete)
                         throw new DisabledOperationException(referencedTable.DataTable, OperationEnum.AddNew);
                     referencedTable.CommitRow(referencedIndex);
                 } else {
@@ -128,7 +128,7 @@ namespace App.Data {
                         bool editFailed = false;
                         // Only the top node of the chain ends the owner's pending edit; nested
                         // nodes leave that to it.
-                        if (chx() == null) {
+                        if (NextNode() == null) {
                             try {
                                 if (ownerRow.HasVersion(System.Data.DataRowVersion.Proposed)) {
                                     editEnded = true;
@@ -152,8 +152,8 @@ namespace App.Data {
                     } catch (System.Exception) {
                         // At the top level any failure is reported as a data operation error on
                         // the owner row; nested nodes rethrow it unchanged.
-                        if (chx() == null)
-                            throw new InvalidDataOperationException(ErrorMessages.bwq, dvr.DataTable, (DataField)null, ownerItem.UserRow);
+                        if (NextNode() == null)
+                            throw new InvalidDataOperationException(ErrorMessages.CannotMergeRow, OwnerRowset.DataTable, (DataField)null, ownerItem.UserRow);
                         throw;
                     }
                     // Removing the duplicate moves each later row down one position, so stored
@@ -164,17 +164,17 @@ namespace App.Data {
                         referencedTable.SetRowIndex(i, i - 1);
                     // Other nodes further up the chain that use the same referenced rowset store
                     // indexes into it too, so their stored index is also lowered by one.
-                    for (ParentRelationNode node = chx(); node != null; node = node.chx()) {
+                    for (ParentRelationNode node = NextNode(); node != null; node = node.NextNode()) {
                         if (node.ChildRowset == ChildRowset)
                             ownerRow[node.Index] = (int)ownerRow[node.Index] - 1;
                     }
                     if (valuesCopied)
-                        referencedTable.RaiseListChanged(System.ComponentModel.ListChangedType.ItemChanged, existingIndex, ChangeSource.Related, dvr, (DataItem)dvr.Items[rowIndex], null, this);
+                        referencedTable.RaiseListChanged(System.ComponentModel.ListChangedType.ItemChanged, existingIndex, ChangeSource.Related, OwnerRowset, (DataItem)OwnerRowset.Items[rowIndex], null, this);
                 }
                 referencedItem.EndAddNew();
             }
-            for (int i = 0; i < cht.Count; i++) {
-                RelationNode childNode = (RelationNode)cht[i];
+            for (int i = 0; i < Children.Count; i++) {
+                RelationNode childNode = (RelationNode)Children[i];
                 childNode.ResolveChildRow(rowIndex, referencedRow);
             }
         }
@@ -182,7 +182,7 @@ namespace App.Data {
             if (notification is AddNewAction) {
                 // An add-new notice counts as top-level only for the node at the head of the
                 // chain.
-                return chx() == null;
+                return NextNode() == null;
             }
             return base.IsTopLevelFor(notification);
         }
@@ -190,30 +190,30 @@ namespace App.Data {
             // Only item-changed and item-deleted notices with a row, arriving at the top-level
             // node, are mapped onto the composite view here; everything else uses the base
             // handling.
-            if (request.bpv == null || (request.bpx != System.ComponentModel.ListChangedType.ItemChanged && request.bpx != System.ComponentModel.ListChangedType.ItemDeleted || chx() != null)) {
+            if (request.Item == null || (request.Type != System.ComponentModel.ListChangedType.ItemChanged && request.Type != System.ComponentModel.ListChangedType.ItemDeleted || NextNode() != null)) {
                 return base.TranslateChange(request);
             }
-            CompositeTableRowset compositeRowset = (CompositeTableRowset)(object)dvr;
+            CompositeTableRowset compositeRowset = (CompositeTableRowset)OwnerRowset;
             CompositeTableView view = compositeRowset.View;
-            ChildRelationInfo relationInfo = request.bqa == null ? null : (object)request.bqa as ChildRelationInfo;
-            ChildRelationInfo parentInfo = relationInfo == null ? null : (object)relationInfo.SourceColumn as ChildRelationInfo;
-            if ((object)view == (object)request.bpy && request.bpz != null) {
+            ChildRelationInfo relationInfo = request.Field == null ? null : request.Field as ChildRelationInfo;
+            ChildRelationInfo parentInfo = relationInfo == null ? null : relationInfo.SourceColumn as ChildRelationInfo;
+            if (view == request.OriginRowset && request.OriginItem != null) {
                 // A notice that started in this node or its parent relation is re-raised on the
                 // same view item rather than looked up by row index.
-                if ((object)request.bqb == (object)this || parentInfo != null && (object)parentInfo.dvo == (object)ChildRowset) {
-                    return new ChangeRequest(view, request.bpz, ChangeSource.Related, request.bpx, request.bpy, request.bpz, request.bqa, request.bqb);
+                if (request.Relation == this || parentInfo != null && parentInfo.SourceRowset == ChildRowset) {
+                    return new ChangeRequest(view, request.OriginItem, ChangeSource.Related, request.Type, request.OriginRowset, request.OriginItem, request.Field, request.Relation);
                 }
             }
-            int viewIndex = __n7b4e2c4953969294d33eb9cd(request.bpv.RowIndex);
+            int viewIndex = FindReferringRow(request.Item.RowIndex);
             // A row that is not in the view yields no notice at all.
             if (viewIndex == -1) {
                 return null;
             }
-            return new ChangeRequest(view, (DataItem)view.Items[viewIndex], ChangeSource.Related, request.bpx, request.bpy, request.bpz, request.bqa, request.bqb);
+            return new ChangeRequest(view, (DataItem)view.Items[viewIndex], ChangeSource.Related, request.Type, request.OriginRowset, request.OriginItem, request.Field, request.Relation);
         }
         internal void ReloadParentRow(Rowset rowset, int rowIndex, bool first, bool second) {
-            SimpleTable2 referencedTable = (SimpleTable2)(object)ChildRowset;
-            StorageRow ownerRow = dvr.GetDataRow(rowIndex);
+            SimpleTable2 referencedTable = (SimpleTable2)ChildRowset;
+            StorageRow ownerRow = OwnerRowset.GetDataRow(rowIndex);
             int referencedIndex = (int)ownerRow[Index];
             referencedTable.RemoveChild(rowset, referencedIndex, first, second);
         }
@@ -228,12 +228,12 @@ namespace App.Data {
                     int rowNoOrdinal, int timestampOrdinal, System.Data.DataRelation referencedRelation, string refName) :
             base(ownerRowset, referencedRowset, entity, rowNoOrdinal, referencedRelation) {
             this.timestampOrdinal = timestampOrdinal;
-            dvt = refName;
+            RelationName = refName;
         }
-        internal override void __n5371e1a064f3cfff62decbc1(int rowIndex) {
+        internal override void RefreshCachedIndex(int rowIndex) {
             // An index of -1 means every owner row is refreshed.
             if (rowIndex == -1) {
-                for (int i = 0; i < dvr.Items.Count; i++)
+                for (int i = 0; i < OwnerRowset.Items.Count; i++)
                     ComputeTimestamp(i);
                 return;
             }
@@ -249,22 +249,22 @@ namespace App.Data {
         /// </summary>
         internal override long ComputeTimestamp(int rowIndex) {
             long timestamp = ChildRowset.ChangeStamp;
-            long sourceTimestamp = chs.ComputeTimestamp(rowIndex);
+            long sourceTimestamp = ParentNode.ComputeTimestamp(rowIndex);
             if (sourceTimestamp > timestamp)
                 timestamp = sourceTimestamp;
-            long storedTimestamp = dvr.GetInt64Value(rowIndex, timestampOrdinal);
+            long storedTimestamp = OwnerRowset.GetInt64Value(rowIndex, timestampOrdinal);
             // The value -2 marks a cleared cache and never counts as a match, so cleared rows are
             // always recomputed.
             if (storedTimestamp != -2 && storedTimestamp == timestamp)
                 return timestamp;
-            StorageRow ownerRow = dvr.GetDataRow(rowIndex);
+            StorageRow ownerRow = OwnerRowset.GetDataRow(rowIndex);
             int oldIndex = (int)ownerRow[Index];
             int newIndex = -1;
-            int sourceIndex = chs.GetChildIndex(rowIndex);
+            int sourceIndex = ParentNode.GetChildIndex(rowIndex);
             if (sourceIndex != -1) {
-                DataItem sourceItem = (DataItem)chs.ChildRowset.Items[sourceIndex];
+                DataItem sourceItem = (DataItem)ParentNode.ChildRowset.Items[sourceIndex];
                 StorageRow sourceRow = sourceItem.StorageRow;
-                System.Data.DataRow[] parentRows = sourceRow.GetParentRows(chu);
+                System.Data.DataRow[] parentRows = sourceRow.GetParentRows(StorageRelation);
                 StorageRow parentRow = null;
                 // Only the first live parent row is used; when there are none, the stored index
                 // becomes -1.
@@ -277,7 +277,7 @@ namespace App.Data {
                 if (parentRow != null)
                     newIndex = parentRow.StorageIndex;
             }
-            StorageRow targetRow = dvr.GetDataRow(rowIndex);
+            StorageRow targetRow = OwnerRowset.GetDataRow(rowIndex);
             targetRow[Index] = newIndex;
             targetRow[timestampOrdinal] = timestamp;
             // While the owner row is being edited, the edit moves from the old referenced row to
@@ -304,11 +304,11 @@ namespace App.Data {
                 item.StorageRow[timestampOrdinal] = -2L;
                 return true;
             }
-            foreach (DataItem ownerItem in dvr.Items) {
+            foreach (DataItem ownerItem in OwnerRowset.Items) {
                 ownerItem.StorageRow[Index] = -1;
                 ownerItem.StorageRow[timestampOrdinal] = -2L;
             }
-            return dvr.Items.Count != 0;
+            return OwnerRowset.Items.Count != 0;
         }
         internal override void ResetRowKeys(StorageRow row) {
             row[Index] = -1;
@@ -321,18 +321,18 @@ namespace App.Data {
             ResetRowKeys(row);
         }
         internal override void PropagateValues(int rowIndex, StorageRow childRow) {
-            DataItem referencedItem = chm(rowIndex);
+            DataItem referencedItem = GetReferencedItem(rowIndex);
             if (referencedItem == null)
                 return;
-            for (int i = 0; i < cht.Count; i++) {
-                RelationNode childNode = (RelationNode)cht[i];
+            for (int i = 0; i < Children.Count; i++) {
+                RelationNode childNode = (RelationNode)Children[i];
                 childNode.PropagateValues(rowIndex, referencedItem.StorageRow);
             }
         }
         internal override void ResolveChildRow(int rowIndex, StorageRow childRow) {
-            DataItem referencedItem = chm(rowIndex);
-            for (int i = 0; i < cht.Count; i++) {
-                RelationNode childNode = (RelationNode)cht[i];
+            DataItem referencedItem = GetReferencedItem(rowIndex);
+            for (int i = 0; i < Children.Count; i++) {
+                RelationNode childNode = (RelationNode)Children[i];
                 childNode.ResolveChildRow(rowIndex, referencedItem == null ? null : referencedItem.StorageRow);
             }
         }

@@ -59,7 +59,7 @@ namespace App.Data
 		/// <summary>
 		/// Removes the item at the index without a notice; the rowset raises its own.
 		/// </summary>
-		internal void VS(int index)
+		internal void RemoveSilently(int index)
 		{
 			list.RemoveAt(index);
 		}
@@ -154,7 +154,7 @@ namespace App.Data
 
 		public override bool IsReadOnly
 		{
-			get { return column.ReadOnly || column.duy.ReadOnly; }
+			get { return column.ReadOnly || column.Rowset.ReadOnly; }
 		}
 
 		public override object GetValue(object component)

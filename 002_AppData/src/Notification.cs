@@ -90,12 +90,12 @@ namespace App.Data
 		/// </summary>
 		private static void Finish(RowsetSession session, RowEventSink sink, bool done)
 		{
-			if (sink.dqe != null && sink.dqe.dra != 0)
+			if (sink.UndoLog != null && sink.UndoLog.Count != 0)
 			{
 				if (!done)
-					new UndoAction(session, sink.dqe, ActionPhase.All).TG();
+					new UndoAction(session, sink.UndoLog, ActionPhase.All).Run();
 				else if (session.IsBatching)
-					session.RecordUndo(sink.dqe);
+					session.RecordUndo(sink.UndoLog);
 			}
 			ArrayList raised = new ArrayList();
 			while (sink.Queue.Count != 0)
@@ -112,15 +112,15 @@ namespace App.Data
 		{
 			foreach (ChangeRequest done in raised)
 			{
-				if (done.bpu == request.bpu && done.bpv == request.bpv && done.bpx == request.bpx)
+				if (done.Rowset == request.Rowset && done.Item == request.Item && done.Type == request.Type)
 					return;
 			}
 			raised.Add(request);
-			int index = request.bpv == null ? -1 : request.bpu.Items.IndexOf(request.bpv);
+			int index = request.Item == null ? -1 : request.Rowset.Items.IndexOf(request.Item);
 			// A notice about an item that has left the list since tells the list to reload.
-			ListChangedType type = request.bpv != null && index == -1 ? ListChangedType.Reset : request.bpx;
-			request.bpu.RaiseListChangedCore(type, index, request.bpw, request.bpy, request.bpz, request.bqa, request.bqb, false);
-			foreach (ChildRelation link in request.bpu.EditLinks)
+			ListChangedType type = request.Item != null && index == -1 ? ListChangedType.Reset : request.Type;
+			request.Rowset.RaiseListChangedCore(type, index, request.Source, request.OriginRowset, request.OriginItem, request.Field, request.Relation, false);
+			foreach (ChildRelation link in request.Rowset.EditLinks)
 			{
 				ChangeRequest translated = link.TranslateChange(request);
 				if (translated != null)
@@ -144,9 +144,9 @@ namespace App.Data
 				}
 				return;
 			}
-			if (sink.dqe == null)
-				sink.dqe = new UndoLog();
-			sink.dqe.Add(item, field, oldValue);
+			if (sink.UndoLog == null)
+				sink.UndoLog = new UndoLog();
+			sink.UndoLog.Add(item, field, oldValue);
 		}
 
 		/// <summary>Tells the rowset and its item (null for the whole rowset) of the change to field (-1 for the whole row).</summary>
@@ -161,13 +161,13 @@ namespace App.Data
 		}
 
 		/// <summary>The field at the index among the fields the change names.</summary>
-		internal virtual FieldDefinition TO(int index)
+		internal virtual FieldDefinition GetField(int index)
 		{
 			throw new ArgumentOutOfRangeException("index");
 		}
 
 		/// <summary>Whether the change is passed on through the link.</summary>
-		internal virtual bool TP(ChildRelation link)
+		internal virtual bool PassesThrough(ChildRelation link)
 		{
 			return link.IsTopLevelFor(this);
 		}
@@ -225,7 +225,7 @@ namespace App.Data
 			get { return 1; }
 		}
 
-		internal override FieldDefinition TO(int k)
+		internal override FieldDefinition GetField(int k)
 		{
 			if (k != 0)
 				throw new ArgumentOutOfRangeException("k");

@@ -817,9 +817,9 @@ namespace App.Data
 			foreach (ChildRelation link in editLinks)
 			{
 				RowsetReference reference = link as RowsetReference;
-				for (int i = 0; reference != null && i < reference.dvr.Items.Count; i++)
+				for (int i = 0; reference != null && i < reference.OwnerRowset.Items.Count; i++)
 				{
-					StorageRow row = reference.dvr.GetDataRow(i);
+					StorageRow row = reference.OwnerRowset.GetDataRow(i);
 					if ((int)row[reference.Index] < index)
 						continue;
 					bool editing = row.HasVersion(System.Data.DataRowVersion.Proposed);
@@ -1243,7 +1243,7 @@ namespace App.Data
 			{
 				string name = (string)refNames[i];
 				System.Type type = (System.Type)refTypes[i];
-				System.Data.DataColumn column = storage.Columns.Add(name, type);
+				storage.Columns.Add(name, type);
 			}
 
 			//bidning or effective binding DataTable types could be different, so we need to set the key after the snapshot columns were set up
@@ -1256,7 +1256,7 @@ namespace App.Data
 					field = (App.Data.FieldDefinition)enumerator.Current;
 					if (field is App.Data.ColumnField)
 					{
-						App.Data.ColumnField columnField = (App.Data.ColumnField)(object)field;
+						App.Data.ColumnField columnField = (App.Data.ColumnField)field;
 						System.Data.DataColumn dataColumn = storage.Columns[columnField.StorageColumn];
 						dataColumn.Unique = columnField.IsUnique;
 

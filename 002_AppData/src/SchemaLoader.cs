@@ -340,7 +340,7 @@ namespace App.Data
 												Hookup((Rowset) item.Key,(DataFetcher) item.Value,conds,virtualFetchInfo);
 											}
 										}
-										catch (Exception exeception)
+										catch (Exception exception)
 										{
 											// If any hookup fails, every connection holding a
 											// transaction is rolled back. Rollback errors are
@@ -357,8 +357,8 @@ namespace App.Data
 													catch{}
 												}
 											}
-											ex = exeception;
-											throw exeception;
+											ex = exception;
+											throw exception;
 										}
 										try
 										{
@@ -376,7 +376,7 @@ namespace App.Data
 									}
 									finally
 									{
-										Exception exception2 = null;
+										Exception closeError = null;
 										// Every opened connection is closed even if an earlier
 										// Close throws. A close error is rethrown only when no
 										// fetch or commit error is already in flight, and then
@@ -387,14 +387,14 @@ namespace App.Data
 											{
 												((Connection) open[ix]).Close();
 											}
-											catch(Exception exception4)
+											catch(Exception exception)
 											{ 
-												if (exception2 == null) 
-													exception2 = exception4;
+												if (closeError == null) 
+													closeError = exception;
 											}
 										}
-										if ((ex == null) && (exception2 != null))
-												throw exception2;
+										if ((ex == null) && (closeError != null))
+												throw closeError;
 									}
 								}
 								finally
@@ -480,10 +480,10 @@ namespace App.Data
 			diagSession.AddDataTable(rt,vdt);
 
 			SchemaContext gen = new SchemaContext(diagSession,null,rt,vdt,null);
-			SchemaBuilder vUF = new SchemaBuilder(gen,null,null,null,0,0);
-			vUF.AddTableField(rt);
+			SchemaBuilder builder = new SchemaBuilder(gen,null,null,null,0,0);
+			builder.AddTableField(rt);
 			ArrayList primaryKeys = new ArrayList();
-			foreach(TableColumn pUnit in ((ColumnList) vUF.m_maps[0]).m_units)
+			foreach(TableColumn pUnit in ((ColumnList) builder.m_maps[0]).m_units)
 			{
 				ColumnField column = (ColumnField) vdt.AddField(pUnit.m_tableField);
 				diagSession.AddTableColumn((SimpleTable) pUnit.m_tableField.Table,pUnit.m_tableField,column);
@@ -501,16 +501,16 @@ namespace App.Data
 		/// </summary>
 		private string GetColumnsString(System.Data.DataColumn[] columns)
 		{
-			ArrayList ali = new ArrayList();
+			ArrayList columnNames = new ArrayList();
 			for(int i=0;i<columns.Length;i++)
 			{
 				System.Data.DataColumn c = columns[i];
-				ali.Add(c.Table.TableName+"."+c.ColumnName);
+				columnNames.Add(c.Table.TableName+"."+c.ColumnName);
 			}
-			ali.Sort();
+			columnNames.Sort();
 			string names = "";
-			for(int i=0;i<ali.Count;i++)
-				names += ali[i];
+			for(int i=0;i<columnNames.Count;i++)
+				names += columnNames[i];
 			return names;
 		}
 
@@ -680,17 +680,17 @@ namespace App.Data
 
 			foreach(TableViewField tvField in node.Fields)
 			{
-				FieldDefinition oUF;
+				FieldDefinition field;
 				if(tvField.TableField != null)
 				{
 					ColumnField column = diagSession.GetTableColumn(rt,tvField.TableField) as ColumnField;
-					oUF = gen.AddRelatedField(tvField,column);
+					field = gen.AddRelatedField(tvField,column);
 				}
 				else
 				{
-					oUF = gen.AddViewField(tvField);
+					field = gen.AddViewField(tvField);
 				}
-				diagSession.AddMapping(node,tvField,oUF);
+				diagSession.AddMapping(node,tvField,field);
 
 			}
 			gen.Bind(diagSession.RowsetSession,diagSession.InternalDataSet);

@@ -89,6 +89,8 @@ namespace C1.Win.C1ReportDesigner
 			// save default values
 			_pt.X = x;
 			_pt.Y = y;
+			_sec = -1;
+			_fld = -1;
 
 			// no report (shouldn't happen in designer) -> no hits
 			if (_owner._report == null)
@@ -324,8 +326,7 @@ namespace C1.Win.C1ReportDesigner
 		internal void SnapToGrid()
 		{
 			// The grid may move the point, so X and Y afterwards report the snapped position.
-			Point pt = _owner._grid.SnapToGrid(this);
-			_pt = pt;
+			_pt = _owner._grid.SnapToGrid(this);
 		}
 
 		internal int SectionType

@@ -1,8 +1,6 @@
 using System.Collections;
 using System.Drawing;
 using C1.Win.C1Report;
-using TD = C1.Win.C1Report.TraceDetail;
-using TC = C1.Win.C1Report.TraceCategory;
 
 namespace C1.Win.C1ReportDesigner
 {
@@ -41,9 +39,7 @@ namespace C1.Win.C1ReportDesigner
 			{
 				if (_group == null)
 					return string.Empty;
-				string name = _group.Name;
-				string expr = _group.GroupBy;
-				return string.Format("{0} ({1})", name, expr);
+				return string.Format("{0} ({1})", _group.Name, _group.GroupBy);
 			}
 		}
 

@@ -1,8 +1,6 @@
 using System;
 using System.Collections;
 using C1.Win.C1Report;
-using TD = C1.Win.C1Report.TraceDetail;
-using TC = C1.Win.C1Report.TraceCategory;
 
 namespace C1.Win.C1ReportDesigner
 {
@@ -118,13 +116,21 @@ namespace C1.Win.C1ReportDesigner
 				return false;
 
 			// if this is first redo after an undo, don't go too far!
+			bool wasRedoing = _redoing;
 			if (!_redoing)
 				_ptr++;
 			_redoing = true;
 
 			// make sure we can do the redo
 			if (!this.CanRedo)
+			{
+				if (!wasRedoing)
+				{
+					_ptr--;
+					_redoing = false;
+				}
 				return false;
+			}
 
 			// perform the redo and adjust pointer for next time
 			bool ret = RestoreState(_ptr + 1);

@@ -36,7 +36,7 @@ namespace App.Data.InternalImpl {
             // After the rowsets are switched, the notification mode is taken again from the owning
             // data set.
             if (dataSet != null)
-                notificationMode = dataSet.djc;
+                notificationMode = dataSet.NotificationMode;
         }
         internal void ReleaseRowsets() {
             foreach (Rowset rowset in rowsets)
@@ -131,7 +131,7 @@ namespace App.Data.InternalImpl {
                 foreach (Rowset rowset in rowsets) {
                     rowset.Clear();
                     if (rowset.DiagramBinding != null)
-                        rowset.DiagramBinding.RU();
+                        rowset.DiagramBinding.Clear();
                 }
             } finally {
                 EnforceConstraints = enforceConstraints;
@@ -140,7 +140,7 @@ namespace App.Data.InternalImpl {
         internal void ResetViews() {
             foreach (Rowset rowset in rowsets) {
                 if (rowset.DiagramBinding != null)
-                    rowset.DiagramBinding.RU();
+                    rowset.DiagramBinding.Clear();
             }
         }
         /// <summary>
@@ -203,7 +203,7 @@ namespace App.Data.InternalImpl {
             foreach (RowEventSink context in threadContexts) {
                 // A thread with no registered context reads None as its state, and writes are
                 // ignored.
-                if ((object)context.dqc == (object)thread)
+                if (context.OwnerThread == thread)
                     return context;
             }
             return null;
@@ -213,13 +213,13 @@ namespace App.Data.InternalImpl {
                 RowEventSink context = GetCurrentThreadContext();
                 if (context == null)
                     return ActionFlags.None;
-                return context.dqf;
+                return context.Flags;
             }
             set {
                 RowEventSink context = GetCurrentThreadContext();
                 if (context == null)
                     return;
-                context.dqf = value;
+                context.Flags = value;
             }
         }
         internal void PushState(ActionFlags state) {
@@ -236,7 +236,7 @@ namespace App.Data.InternalImpl {
             CurrentState = (ActionFlags)stateStack.Pop();
         }
         internal void RecordUndo(UndoLog log) {
-            undoLog.U0(log);
+            undoLog.Append(log);
         }
         [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Never)]
         public System.Collections.IList IRowsets {
@@ -265,15 +265,15 @@ namespace App.Data.InternalImpl {
                     // the log is cleared before the commit action runs.
                     bool batchEnded = isBatching && !value;
                     isBatching = value;
-                    if (batchEnded && undoLog.dra != 0) {
+                    if (batchEnded && undoLog.Count != 0) {
                         RowEventSink context = GetCurrentThreadContext();
-                        if (context != null && context.dqe != null) {
-                            RecordUndo(context.dqe);
-                            context.dqe = null;
+                        if (context != null && context.UndoLog != null) {
+                            RecordUndo(context.UndoLog);
+                            context.UndoLog = null;
                         }
                         UndoAction action = new UndoAction(this, undoLog, ActionPhase.Commit);
-                        undoLog.U1();
-                        action.TG();
+                        undoLog.Clear();
+                        action.Run();
                     }
                 } finally {
                     Unlock();

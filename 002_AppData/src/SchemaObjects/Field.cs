@@ -252,7 +252,7 @@ namespace App.Data.SchemaObjects
 				
 				// A name the OleDb type table does not know is stored as -1, which reads back as
 				// "Variant".
-				_mNativeDbType = (OleDbFieldType == null) ? (int)-1 : (int)((System.Data.OleDb.OleDbType)OleDbFieldType);
+				_mNativeDbType = (OleDbFieldType == null) ? -1 : (int)((System.Data.OleDb.OleDbType)OleDbFieldType);
 			}
 		}
 
@@ -1047,7 +1047,7 @@ namespace App.Data.SchemaObjects
 			C1.Util.Xml.Serialization.Serializer s = new C1.Util.Xml.Serialization.Serializer();
 			
 			System.Xml.XmlTextWriter xmlTextWriter;
-			s.Serialize(ms, (object) this, null, out xmlTextWriter);//serialized
+			s.Serialize(ms, this, null, out xmlTextWriter);//serialized
 			
 			Type t = this.GetType();
 			// The stream is rewound so deserialization reads the XML that was just written.

@@ -46,7 +46,7 @@ namespace App.Data.SchemaObjects
 		/// <param name="index">Zero-based index in <paramref name="array"/> at which copying begins.</param>
 		public void CopyTo(JoinCondition[] array, int index)
 		{
-			((ICollection)List).CopyTo(array, index);
+			List.CopyTo(array, index);
 		}
 
 		/// <summary>
@@ -73,8 +73,6 @@ namespace App.Data.SchemaObjects
 		/// <internalonly/>
 		protected override void OnRemoveComplete(int index, object value)
 		{
-			JoinCondition join = (JoinCondition)value;
-
 			// References to a removed condition are cleared after it leaves the list.
 			SchemaManager.ResetJoinConditionRefs((JoinCondition)value);
 		}

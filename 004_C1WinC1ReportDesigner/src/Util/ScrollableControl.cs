@@ -89,6 +89,7 @@ namespace C1.Win.C1ReportDesigner.Util
 				_scrollBars = value;
 				_sbHorz = (_scrollBars == System.Windows.Forms.ScrollBars.Horizontal || _scrollBars == System.Windows.Forms.ScrollBars.Both);
 				_sbVert = (_scrollBars == System.Windows.Forms.ScrollBars.Vertical || _scrollBars == System.Windows.Forms.ScrollBars.Both);
+				_clientSize = new System.Drawing.Size(-1, -1);
 				ScrollSize = _scrollSize;
 				Invalidate();
 			}
@@ -424,6 +425,7 @@ namespace C1.Win.C1ReportDesigner.Util
 				// Size and position changed while redraw was off are applied now.
 				if (_redraw)
 				{
+					_clientSize = new System.Drawing.Size(-1, -1);
 					ScrollSize = _scrollSize;
 					ScrollPosition = _scrollPos;
 					Invalidate();
@@ -536,7 +538,7 @@ namespace C1.Win.C1ReportDesigner.Util
 			{
 				CreateParams cp = base.CreateParams;
 
-				cp.Style |= (int)(unchecked((int)(Win32.Styles.WS_CLIPCHILDREN|Win32.Styles.WS_CLIPSIBLINGS)));
+				cp.Style |= unchecked((int)(Win32.Styles.WS_CLIPCHILDREN|Win32.Styles.WS_CLIPSIBLINGS));
 
 				// Based on our border style, set the window style
 				switch (_borderStyle)
@@ -617,7 +619,7 @@ namespace C1.Win.C1ReportDesigner.Util
 				case SB_BOTTOM:
 					// Uses the int maximum and relies on the scroll bar clamping it to its
 					// maximum.
-					scrollTo = 0x7fffffff; break;
+					scrollTo = int.MaxValue; break;
 					// Scroll lines
 				case SB_LINEDOWN:
 					scrollTo += smallChange; break;

@@ -17,7 +17,7 @@ namespace C1.Win.C1Spell
 		BinaryWriter	m_bwriter;	
 		StreamWriter	m_writer;
 		string			m_filePath;
-		bool			m_isCheckLock;
+		bool			m_createReaders;
 
 		#endregion
 
@@ -82,7 +82,7 @@ namespace C1.Win.C1Spell
 
 			// With the flag off only the stream opens, and the caller must create readers and
 			// writers through the Create methods below.
-			if( m_isCheckLock == false)
+			if( m_createReaders == false)
 				return	CheckMode.OK;
 
 			switch( access )
@@ -105,34 +105,34 @@ namespace C1.Win.C1Spell
 
 			return	CheckMode.OK;
 		}
-		public	CheckMode OpenForRead(bool check)
+		public	CheckMode OpenForRead(bool createReaders)
 		{
-			m_isCheckLock = check;
+			m_createReaders = createReaders;
 			return	Open(FileMode.Open,
 				FileAccess.Read, FileShare.Read);
 		}
-		public	CheckMode OpenForWrite(bool check)
+		public	CheckMode OpenForWrite(bool createReaders)
 		{
-			m_isCheckLock = check;
+			m_createReaders = createReaders;
 			return Open(FileMode.Open,
 				FileAccess.Write, FileShare.Write);
 		}
 
-		public	CheckMode CreateOrOpenReadWrite(bool check)
+		public	CheckMode CreateOrOpenReadWrite(bool createReaders)
 		{
-			m_isCheckLock = check;
+			m_createReaders = createReaders;
 			return Open(FileMode.OpenOrCreate, 
 				FileAccess.ReadWrite, FileShare.ReadWrite);
 		}
-		public	CheckMode CreateOrOpenWrite(bool check)
+		public	CheckMode CreateOrOpenWrite(bool createReaders)
 		{
-			m_isCheckLock = check;
+			m_createReaders = createReaders;
 			return Open(FileMode.OpenOrCreate, 
 				FileAccess.Write, FileShare.Write);
 		}
-		public	CheckMode CreateForWrite(bool check)
+		public	CheckMode CreateForWrite(bool createReaders)
 		{
-			m_isCheckLock = check;
+			m_createReaders = createReaders;
 			return Open(FileMode.Create, 
 				FileAccess.Write, FileShare.Write);
 		}
@@ -281,7 +281,7 @@ namespace C1.Win.C1Spell
 		/// A negative start means read at the current position without seeking, which the overloads
 		/// without a start use by passing -1.
 		/// </summary>
-		private object Read(long start, int count, Phase param)
+		private object Read(long start, int count, Phase valueType)
 		{
 			// check stream read
 			if( m_breader == null )
@@ -293,7 +293,7 @@ namespace C1.Win.C1Spell
 			// Unknown Phase values return a plain object, and the caller's unboxing cast then
 			// throws InvalidCastException.
 			object	data = new object();			
-			switch( param )
+			switch( valueType )
 			{
 				case Phase.p_bool:
 					data = m_breader.ReadBoolean();
@@ -392,7 +392,7 @@ namespace C1.Win.C1Spell
 		{
 			Write( start, para, Phase.p_float );
 		}
-		private	void	Write( long start, object para, Phase param )
+		private	void	Write( long start, object para, Phase valueType )
 		{
 			// Unlike reads, every write needs an explicit start; there is no "current position"
 			// form.
@@ -407,7 +407,7 @@ namespace C1.Win.C1Spell
 			m_bwriter.BaseStream.Seek( start, SeekOrigin.Begin);
 
 			//	select data type.
-			switch( param )
+			switch( valueType )
 			{
 				case Phase.p_short:
 					// para must be boxed as exactly this type; for example, an int passed with
@@ -484,6 +484,7 @@ namespace C1.Win.C1Spell
 			if( m_reader == null)
 				throw new	Exception("StreamReader is not initialized.");
 
+			m_reader.DiscardBufferedData();
 			return	m_reader.BaseStream.Seek(0, SeekOrigin.Begin);
 		}
 		public	long	SeekTextEnd()
@@ -492,6 +493,7 @@ namespace C1.Win.C1Spell
 			if( m_reader == null)
 				throw new	Exception("StreamReader is not initialized.");
 
+			m_reader.DiscardBufferedData();
 			return	m_reader.BaseStream.Seek( 0, SeekOrigin.End);
 		}
 		public long 	SeekText(long position)
@@ -503,6 +505,7 @@ namespace C1.Win.C1Spell
 			if( m_reader == null)
 				throw new	Exception("StreamReader is not initialized.");
 
+			m_reader.DiscardBufferedData();
 			return	m_reader.BaseStream.Seek(position, SeekOrigin.Begin );		
 		
 		}
@@ -524,12 +527,13 @@ namespace C1.Win.C1Spell
 			if( m_reader == null)
 				throw new	Exception("StreamReader is not initialized.");
 
-			// Seeking the base stream does not clear the StreamReader buffer, so after earlier
-			// reads ReadLine may return buffered text instead of the first line.
+			// Seeking the base stream does not clear the StreamReader buffer, so the buffer is
+			// discarded before reading the first line.
+			m_reader.DiscardBufferedData();
 			m_reader.BaseStream.Seek(0, SeekOrigin.Begin);
 			return	m_reader.ReadLine();	
 		}
-		public	string	ReadLine2()
+		public	string	ReadLine()
 		{
 			//	check stream reader
 			if( m_reader == null)
@@ -584,8 +588,8 @@ namespace C1.Win.C1Spell
 		/// </summary>
 		public bool		CreateReaders
 		{
-			get{ return m_isCheckLock; }
-			set{ m_isCheckLock = value;}
+			get{ return m_createReaders; }
+			set{ m_createReaders = value;}
 		}
 		#endregion
 		
@@ -652,16 +656,16 @@ namespace C1.Win.C1Spell
 			}
 		}
 		/// <summary>
-		/// Closes readers before writers, so a writer's Flush on close runs after the stream is
-		/// closed and may throw if data is still buffered.
+		/// Closes writers before readers, so a writer's Flush on close runs while the stream is
+		/// still open.
 		/// </summary>
-		public void Close2()
+		public void Close()
 		{		
 			// current open close all stream
-			CloseTextReader();
-			CloseBinaryReader();
 			CloseTextWriter();
 			CloseBinaryWriter();
+			CloseTextReader();
+			CloseBinaryReader();
 			
 			//	current close file stream
 			if( m_stream != null)

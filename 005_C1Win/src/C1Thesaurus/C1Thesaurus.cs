@@ -46,7 +46,7 @@ namespace C1.Win.C1Thesaurus
 		internal string replacementWord;
 		private LanguageEnum thesLanguage;
 		private int thesVersion;
-		internal bool replaced;
+		internal bool cancelled;
 		internal ErrorTypeEnum lastError;
 		private Font uiFont;
 		internal string optionCaption;
@@ -102,7 +102,7 @@ namespace C1.Win.C1Thesaurus
 			// the values read from the file header.
 			thesLanguage = LanguageEnum.LangEnglish;
 			thesVersion = 1;
-			replaced = false;
+			cancelled = false;
 			dlgProp = new C1.Win.C1Spell.DialogProperty();
 			lastError = ErrorTypeEnum.NoErrors;
 		}
@@ -126,7 +126,7 @@ namespace C1.Win.C1Thesaurus
 				{
 					// Closes the file the engine holds; the reference is dropped afterwards so it
 					// is not closed twice.
-					thesaurusEngine.Close2();
+					thesaurusEngine.Close();
 					thesaurusEngine = null;
 				}
 			}
@@ -149,7 +149,7 @@ namespace C1.Win.C1Thesaurus
 			get {return strMainThesFile;}
 			// Stored trimmed; a null value throws NullReferenceException. An empty value makes
 			// LoadMainThesFile fall back to the default file in the system directory.
-			set {string strTemp = value; strMainThesFile =  strTemp.Trim();}
+			set {strMainThesFile = value.Trim();}
 		}
 		/// <summary>
 		/// Returns the synonym collection found for the word.
@@ -231,7 +231,7 @@ namespace C1.Win.C1Thesaurus
 		{
 			get {return optionCaption;}
 			// Stored trimmed; a null value throws NullReferenceException.
-			set {string strTemp = value; strTemp = strTemp.Trim(); optionCaption = strTemp;}
+			set {optionCaption = value.Trim();}
 		}
 
 		/// <summary>
@@ -487,7 +487,7 @@ namespace C1.Win.C1Thesaurus
 			synonymList = null;
 			synonymCount = 0;
 			replacementWord = "";
-			replaced = false;
+			cancelled = false;
 		}
 
 		private LookupResult ThesCheckProcess(string strChosenWord)
@@ -498,12 +498,11 @@ namespace C1.Win.C1Thesaurus
 			// previous load has failed.
 			if (!blnIsMainThesFileLoaded) 
 			{
-				bool blnFileFound = this.LoadMainThesFile();
-				if (!blnFileFound) return LookupResult.LoadFailed;
+				if (!this.LoadMainThesFile()) return LookupResult.LoadFailed;
 			}
 			// Find stores the matched position inside the engine, and GetSynonyms consumes it.
 			// Find must therefore run right before GetSynonyms for the same word.
-			if (thesaurusEngine.Find(strChosenWord) < 0) return LookupResult.NotFound2;
+			if (thesaurusEngine.Find(strChosenWord) < 0) return LookupResult.NotFound;
 			else return LookupResult.Found;
 		}
 
@@ -514,7 +513,7 @@ namespace C1.Win.C1Thesaurus
 			// After a load failure no NotFound, dialog or Complete event follows. The failure is
 			// visible only through ThesError and LastThesError.
 			if (checkResult == LookupResult.LoadFailed) return;
-			if (checkResult == LookupResult.NotFound2) 
+			if (checkResult == LookupResult.NotFound) 
 			{
 				synonymList = null;
 				synonymCount = 0;
@@ -535,10 +534,10 @@ namespace C1.Win.C1Thesaurus
 			autoDialog.Thesaurus = this;
 			// ShowDialog is modal, so Complete is raised only after the dialog closes.
 			autoDialog.ShowDialog();
-			bool blnIsComplete;
-			if (replaced) blnIsComplete = true;
-			else blnIsComplete = false;
-			CompleteEventArgs ce = new CompleteEventArgs(blnIsComplete);
+			bool blnIsCancelled;
+			if (cancelled) blnIsCancelled = true;
+			else blnIsCancelled = false;
+			CompleteEventArgs ce = new CompleteEventArgs(blnIsCancelled);
 			this.OnComplete(ce);
 		}
 		#endregion
@@ -560,7 +559,7 @@ namespace C1.Win.C1Thesaurus
 		{
 			Found,
 			LoadFailed,			 
-			NotFound2
+			NotFound
 		}
 		#endregion
 	

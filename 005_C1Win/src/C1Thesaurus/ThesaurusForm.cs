@@ -252,7 +252,7 @@ namespace C1.Win.C1Thesaurus
 			Font = m_thesaurus.DialogProp.Font;
 		}
 
-		private void m_InitCombo()
+		private void InitCombo()
 		{		
 			SetBtnText();
 
@@ -300,17 +300,17 @@ namespace C1.Win.C1Thesaurus
 				{				
 					m_combSyn.Items.Add( m_thesaurus.Synonyms[i] );	
 									
-					bool	bCancel = false;
 					// One event per synonym just after it is added; a handler setting Cancel stops
 					// the list at the items added so far, including the current one.
-					SuggestionEventArgs e = new SuggestionEventArgs( i, bCancel );
+					SuggestionEventArgs e = new SuggestionEventArgs( i, false );
 					m_thesaurus.OnSuggestion( e);
 					if( e.Cancel == true )
 						break;
 				}
 
-				// Raises if Synonyms is empty, because index 0 does not exist.
-				m_combSyn.SelectedIndex	= 0;
+				// Selects the first synonym when the list has any.
+				if( m_combSyn.Items.Count > 0 )
+					m_combSyn.SelectedIndex	= 0;
 			}
 
 			m_combSyn.Focus();
@@ -364,9 +364,7 @@ namespace C1.Win.C1Thesaurus
 			// Takes the edited combo text, not only the selected item, so the user can type their
 			// own replacement.
 			m_thesaurus.replacementWord = m_combSyn.Text.Trim();
-			// replaced is set false on Replace and true on Cancel; readers of the flag depend on
-			// this exact meaning.
-			m_thesaurus.replaced = false;
+			m_thesaurus.cancelled = false;
 			m_thesaurus.OnChanged( System.EventArgs.Empty);
 
 			Close();
@@ -374,7 +372,7 @@ namespace C1.Win.C1Thesaurus
 
 		private void m_buttCancel_Click(object sender, System.EventArgs e)
 		{
-			m_thesaurus.replaced = true;
+			m_thesaurus.cancelled = true;
 			Close();
 		}
 
@@ -396,7 +394,7 @@ namespace C1.Win.C1Thesaurus
 			if( m_bShowOpen == false )
 			{
 				m_bShowOpen = true;
-				m_InitCombo();
+				InitCombo();
 			}
 		}
 		#endregion
