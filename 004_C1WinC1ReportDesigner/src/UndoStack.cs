@@ -116,7 +116,6 @@ namespace C1.Win.C1ReportDesigner
 				return false;
 
 			// if this is first redo after an undo, don't go too far!
-			bool wasRedoing = _redoing;
 			if (!_redoing)
 				_ptr++;
 			_redoing = true;
@@ -124,11 +123,9 @@ namespace C1.Win.C1ReportDesigner
 			// make sure we can do the redo
 			if (!this.CanRedo)
 			{
-				if (!wasRedoing)
-				{
-					_ptr--;
-					_redoing = false;
-				}
+				// only a first redo, which stepped _ptr on, gets here: step back
+				_ptr--;
+				_redoing = false;
 				return false;
 			}
 
