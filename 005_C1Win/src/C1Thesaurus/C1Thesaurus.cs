@@ -534,10 +534,7 @@ namespace C1.Win.C1Thesaurus
 			autoDialog.Thesaurus = this;
 			// ShowDialog is modal, so Complete is raised only after the dialog closes.
 			autoDialog.ShowDialog();
-			bool blnIsCancelled;
-			if (cancelled) blnIsCancelled = true;
-			else blnIsCancelled = false;
-			CompleteEventArgs ce = new CompleteEventArgs(blnIsCancelled);
+			CompleteEventArgs ce = new CompleteEventArgs(cancelled);
 			this.OnComplete(ce);
 		}
 		#endregion
