@@ -38,7 +38,7 @@ Public Class C1ObjectConverter : Inherits TypeConverter
 
     Public Overloads Overrides Function ConvertTo(ByVal context As ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object, ByVal destinationType As System.Type) As Object
         If destinationType Is GetType(String) Then
-            Return value.ToString()
+            Return If(value Is Nothing, String.Empty, value.ToString())
         End If
         Return MyBase.ConvertTo(context, culture, value, destinationType)
     End Function
