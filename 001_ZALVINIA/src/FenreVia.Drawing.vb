@@ -404,7 +404,10 @@ End Function
 
       If Not shade Then
          With s.Borders
-            .Left.Empty = (.Right.Empty = .Top.Empty = .Bottom.Empty)
+            .Left.Empty = True
+            .Right.Empty = True
+            .Top.Empty = True
+            .Bottom.Empty = True
          End With
          s.BackColor = System.Drawing.Color.Transparent
       Else
