@@ -427,7 +427,7 @@ Partial Public Class FenreVia
      DescriptionAttribute("Returns or sets the style of the brush used to fill graphical objects.")> _
     Public Property BrushStyle() As BrushStyleSettings
         Get
-            If Doc.Style.BackColor.Equals(Color.Transparent) Then
+            If Doc.Style.ShapeFillColor.Equals(Color.Transparent) Then
                 Return BrushStyleSettings.bsTransparent
             Else
                 Return BrushStyleSettings.bsSolid
@@ -594,9 +594,9 @@ Partial Public Class FenreVia
             Return Doc.CurrentColumn + 1
         End Get
         Set(ByVal Value As Integer)
-            ' Each pass calls NewColumn until the one-based column matches Value. The loop has
-            ' no other exit, and a Value equal to the current column does nothing.
-            While (Doc.CurrentColumn + 1) <> Value
+            ' Each pass calls NewColumn until the one-based column matches Value. A Value
+            ' outside 1 to the column count, or equal to the current column, does nothing.
+            While (Doc.CurrentColumn + 1) <> Value AndAlso Value >= 1 AndAlso Value <= Doc.ColumnCount
                 Doc.NewColumn()
             End While
         End Set
