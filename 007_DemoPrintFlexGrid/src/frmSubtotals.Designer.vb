@@ -64,7 +64,7 @@ Partial Public Class frmSubtotals
         '
         Me.Label1.Location = New System.Drawing.Point(16, 16)
         Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(368, 16)
+        Me.Label1.Size = New System.Drawing.Size(256, 16)
         Me.Label1.TabIndex = 5
         Me.Label1.Text = "Show group level:"
         Me.Label1.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
@@ -101,17 +101,17 @@ Partial Public Class frmSubtotals
         '
         'Button2
         '
-        Me.Button2.Location = New System.Drawing.Point(480, 8)
+        Me.Button2.Location = New System.Drawing.Point(520, 8)
         Me.Button2.Name = "Button2"
-        Me.Button2.Size = New System.Drawing.Size(128, 23)
+        Me.Button2.Size = New System.Drawing.Size(52, 23)
         Me.Button2.TabIndex = 8
         Me.Button2.Text = "Preview"
         '
         'Button1
         '
-        Me.Button1.Location = New System.Drawing.Point(344, 8)
+        Me.Button1.Location = New System.Drawing.Point(464, 8)
         Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(128, 23)
+        Me.Button1.Size = New System.Drawing.Size(52, 23)
         Me.Button1.TabIndex = 8
         Me.Button1.Text = "Print...."
         '

@@ -82,6 +82,11 @@ Public Class GridSampleTests
             main.Show()
             Dim frm = Open(main, Function() New frmSubtotals)
             Dim fg = Find(Of C1FlexGrid)(frm, "fg")
+            ' A click on the middle of each level button reaches that button, not a control over it.
+            For Each name In {"btnLevel1", "btnLevel2", "btnLevel3"}
+                Dim button = Find(Of Button)(frm, name)
+                Assert.Same(button, button.Parent.GetChildAtPoint(New Point(button.Left + button.Width \ 2, button.Top + button.Height \ 2)))
+            Next
             Find(Of Button)(frm, "btnLevel1").PerformClick()
             ' Grand total, then only product totals.
             Assert.Equal(-1, fg.Rows(RowAt(fg, 1)).Node.Level)
