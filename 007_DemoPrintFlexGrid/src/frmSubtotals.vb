@@ -103,13 +103,13 @@ Partial Public Class frmSubtotals
 
     Private Sub fg_CellChanged(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles fg.CellChanged
         Dim cs As CellStyle
-        If fg.MouseRow > 0 AndAlso fg.MouseCol > 0 Then
+        If e.Row > 0 AndAlso e.Col > 0 Then
             ' Subtotal rows are skipped so they keep their level styles.
-            If fg.Rows(fg.MouseRow).IsNode Then Exit Sub
-            If Val(fg(fg.MouseRow, fg.MouseCol)) >= 50000 Then
+            If fg.Rows(e.Row).IsNode Then Exit Sub
+            If Val(fg(e.Row, e.Col)) >= 50000 Then
                 cs = fg.Styles("LargeValue")
             End If
-            fg.SetCellStyle(fg.MouseRow, fg.MouseCol, cs)
+            fg.SetCellStyle(e.Row, e.Col, cs)
         End If
     End Sub
 

@@ -122,7 +122,7 @@ namespace C1.Win.C1FlexGrid
                 }
                 rows.List[row].Data[column] = value;
                 Invalidate();
-                if (CellChanged != null) CellChanged(this, new RowColEventArgs());
+                if (CellChanged != null) CellChanged(this, new RowColEventArgs(row, col));
             }
         }
 
@@ -457,7 +457,7 @@ namespace C1.Win.C1FlexGrid
         void StartEdit()
         {
             if (Row < Rows.Fixed || col < Cols.Fixed || Row >= Rows.Count || col >= Cols.Count || !cols.List[col].AllowEditing) return;
-            var args = new RowColEventArgs();
+            var args = new RowColEventArgs(Row, col);
             if (BeforeEdit != null) BeforeEdit(this, args);
             if (args.Cancel) return;
             var depths = new List<int>();

@@ -21,6 +21,9 @@ namespace C1.Win.C1FlexGrid
 
     public class RowColEventArgs : EventArgs
     {
+        public RowColEventArgs(int row, int col) { Row = row; Col = col; }
+        public int Row { get; }
+        public int Col { get; }
         public bool Cancel { get; set; }
     }
     public delegate void RowColEventHandler(object sender, RowColEventArgs e);

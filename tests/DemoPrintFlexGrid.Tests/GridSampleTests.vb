@@ -133,14 +133,20 @@ Public Class GridSampleTests
             Dim r As Integer = RowAt(fg, line, 3)
             Assert.False(fg.Rows(r).IsNode)
             Dim cellX As Integer = ColX(fg, 3) + 3, cellY As Integer = line * fg.Rows.DefaultSize + 3
-            For Each value In {"60000", "100"}
+            For Each value In {"60000", "100", "70000"}
                 Send(fg, "OnMouseMove", Mouse(cellX, cellY))
                 Send(fg, "OnMouseDown", Mouse(cellX, cellY))
-                Send(fg, "OnDoubleClick", EventArgs.Empty)
+                If value = "70000" Then
+                    ' Edited from the keyboard, the pointer resting on another row's Region.
+                    Send(fg, "OnMouseMove", Mouse(ColX(fg, 1) + 3, cellY + fg.Rows.DefaultSize))
+                    Send(fg, "OnKeyDown", New KeyEventArgs(Keys.F2))
+                Else
+                    Send(fg, "OnDoubleClick", EventArgs.Empty)
+                    ' The editor opens under the pointer, which so leaves the grid for it.
+                    Cursor.Position = fg.PointToScreen(New Point(cellX, cellY))
+                    Send(fg, "OnMouseLeave", EventArgs.Empty)
+                End If
                 Dim editor = CType(fg.Controls(0), TextBox)
-                ' The editor opens under the pointer, which so leaves the grid for it.
-                Cursor.Position = fg.PointToScreen(New Point(cellX, cellY))
-                Send(fg, "OnMouseLeave", EventArgs.Empty)
                 editor.Text = value
                 Send(editor, "OnKeyDown", New KeyEventArgs(Keys.Enter))
                 Assert.Equal(CDec(value), fg(r, 3))
@@ -149,7 +155,7 @@ Public Class GridSampleTests
                 Using bmp As New Bitmap(fg.Width, fg.Height)
                     fg.DrawToBitmap(bmp, New Rectangle(Point.Empty, fg.Size))
                     Dim pixel As Color = bmp.GetPixel(cellX + 1, cellY)
-                    Assert.Equal(If(value = "60000", Color.Gold.ToArgb(), SystemColors.Window.ToArgb()), pixel.ToArgb())
+                    Assert.Equal(If(value <> "100", Color.Gold.ToArgb(), SystemColors.Window.ToArgb()), pixel.ToArgb())
                 End Using
             Next
         End Using
