@@ -58,6 +58,7 @@ Public Class frmDBAware
 
         ' Moving to the last record and back makes RecordCount cover every row, and GetRows then
         ' reads from the first record.
+        If rs.BOF And rs.EOF Then Exit Sub
         rs.MoveLast()
         rs.MoveFirst()
 
@@ -86,7 +87,7 @@ Public Class frmDBAware
                 Select Case rs.Fields(c).Type
                     Case ADODB.DataTypeEnum.adBigInt, _
                         ADODB.DataTypeEnum.adUnsignedTinyInt, _
-                        ADODB.DataTypeEnum.adChar, _
+                        ADODB.DataTypeEnum.adTinyInt, _
                         ADODB.DataTypeEnum.adCurrency, _
                         ADODB.DataTypeEnum.adDecimal, _
                         ADODB.DataTypeEnum.adDouble, _

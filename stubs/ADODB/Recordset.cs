@@ -13,8 +13,8 @@ namespace ADODB
     public enum DataTypeEnum
     {
         adSmallInt = 2, adInteger = 3, adSingle = 4, adDouble = 5, adCurrency = 6, adDate = 7,
-        adBoolean = 11, adDecimal = 14, adUnsignedTinyInt = 17, adBigInt = 20, adBinary = 128,
-        adChar = 129, adNumeric = 131, adVarWChar = 202, adLongVarChar = 201
+        adBoolean = 11, adDecimal = 14, adTinyInt = 16, adUnsignedTinyInt = 17, adBigInt = 20, adBinary = 128,
+        adNumeric = 131, adVarWChar = 202, adLongVarChar = 201
     }
 
     public enum CommandTypeEnum { adCmdText = 1 }
@@ -45,6 +45,9 @@ namespace ADODB
 
         public Fields Fields { get; } = new Fields();
         public int RecordCount => rows.Count;
+        /// <summary>Nothing here moves before the first record, so BOF holds only when there is none.</summary>
+        public bool BOF => rows.Count == 0;
+        public bool EOF => position >= rows.Count;
 
         public void MoveFirst() { position = 0; }
         public void MoveLast() { position = Math.Max(rows.Count - 1, 0); }
