@@ -403,12 +403,7 @@ End Function
       s.Padding.All = 0
 
       If Not shade Then
-         With s.Borders
-            .Left.Empty = True
-            .Right.Empty = True
-            .Top.Empty = True
-            .Bottom.Empty = True
-         End With
+         s.Borders.AllEmpty = True
          s.BackColor = System.Drawing.Color.Transparent
       Else
          ' When shaded, all four borders use the style's shape line.
