@@ -106,7 +106,7 @@ Partial Public Class FenreVia
       vspi = vspi.vppaRightBottom
     ElseIf (c1a.AlignHorz = ImageAlignHorzEnum.Left And c1a.AlignVert = ImageAlignVertEnum.Middle) Then
       vspi = vspi.vppaLeftMiddle
-    ElseIf (c1a.AlignHorz = ImageAlignHorzEnum.Center And c1a.AlignVert = ImageAlignVertEnum.Middle) Then
+    ElseIf (c1a.AlignHorz = ImageAlignHorzEnum.Center And c1a.AlignVert = ImageAlignVertEnum.Middle And c1a.BestFit = False) Then
       vspi = vspi.vppaCenterMiddle
     ElseIf (c1a.AlignHorz = ImageAlignHorzEnum.Right And c1a.AlignVert = ImageAlignVertEnum.Middle) Then
       vspi = vspi.vppaRightMiddle
@@ -268,10 +268,11 @@ Partial Public Class FenreVia
       End If
       .lblTextDevice.Text = ds
       Dim ps As String = m_ATextPage
-      p1 = ps.IndexOf("%s")
+      p1 = ps.IndexOf("%d")
       If (p1 >= 0) Then
         ps = ps.Substring(0, p1) + Doc.CurrentPage.ToString() + ps.Substring(p1 + 2)
       End If
+      .lblTextPage.Text = ps
 
       If (m_AbortPos = AbortWindowPosSettings.awScreenCenter) Then
         .StartPosition = FormStartPosition.CenterScreen

@@ -185,7 +185,7 @@ Partial Public Class FenreVia
                 For entryIndex = 0 To entries.Count - 1
                     entry = CType(entries(entryIndex), OutlineEntry)
                     prefix = Strings.Left(entry.Text, Text.Length)
-                    If prefix = Text Then
+                    If String.Compare(prefix, Text, Not CaseSensitive) = 0 Then
                         ' A match records the full tag text and its position in the page's outline
                         ' list, and leaves the tag's page area in X1, Y1, X2 and Y2. A later Draw
                         ' without new coordinates therefore works on that area.
@@ -919,8 +919,8 @@ Partial Public Class FenreVia
     Browsable(False)> _
     Public ReadOnly Property PageHeight() As Double
         Get
-            ' Taken from the paper size, converted by ConvHInDoc.
-            Return Val(ConvHInDoc(Doc.PageSettings.PaperSize.Height))
+            ' Taken from the paper size, turned with the orientation, converted by ConvHInDoc.
+            Return Val(ConvHInDoc(If(Doc.PageSettings.Landscape, Doc.PageSettings.PaperSize.Width, Doc.PageSettings.PaperSize.Height)))
         End Get
     End Property
 
@@ -929,8 +929,8 @@ Partial Public Class FenreVia
     Description("Returns the page width, in twips.")> _
     Public ReadOnly Property PageWidth() As Double
         Get
-            ' Taken from the paper size, converted by ConvHInDoc.
-            Return Val(ConvHInDoc(Doc.PageSettings.PaperSize.Width))
+            ' Taken from the paper size, turned with the orientation, converted by ConvHInDoc.
+            Return Val(ConvHInDoc(If(Doc.PageSettings.Landscape, Doc.PageSettings.PaperSize.Height, Doc.PageSettings.PaperSize.Width)))
         End Get
     End Property
 

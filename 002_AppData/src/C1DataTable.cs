@@ -371,8 +371,8 @@ namespace App.Data
 		{
 			get
 			{
-				// Returns every column of the rowset; an empty array when columns are not prepared
-				// yet.
+				// Returns the rowset's key columns (its ColumnArray); an empty array when they are not
+				// prepared yet.
 				FieldDefinition[] keyColumns = rowset.ColumnArray;
 				if(keyColumns == null)
 					return new DataField[0];

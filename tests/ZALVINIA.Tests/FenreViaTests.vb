@@ -76,6 +76,8 @@ Public Class FenreViaTests
             Assert.Equal(2000.0, CDbl(vp.TableCell(TableCellSettings.tcColWidth, , 2)), 3)
             Assert.Equal(80.0, CDbl(vp.TableCell(TableCellSettings.tcRowBorderAbove, 2)), 1)
             Assert.Equal(Color.Blue, vp.TableCell(TableCellSettings.tcRowBorderColor, 2))
+            vp.TableCell(TableCellSettings.tcPictureAlign, 1, 1) = AlignSettings.vppaZoom
+            Assert.Equal(AlignSettings.vppaZoom, vp.TableCell(TableCellSettings.tcPictureAlign, 1, 1))
             Assert.Equal(3, vp.TableCell(TableCellSettings.tcRows))
             Assert.Equal(3, vp.TableCell(TableCellSettings.tcCols))
             cells.Clear()
@@ -198,6 +200,8 @@ Public Class FenreViaTests
             Dim area As New RectangleF(CSng(vp.X1), CSng(vp.Y1), CSng(vp.X2 - vp.X1), CSng(vp.Y2 - vp.Y1))
             Assert.Equal("Details of the plan", vp.RetrieveTag(area.Left, area.Top, area.Right, area.Bottom, 2))
             Assert.Equal(1, vp.FindTag("Intro"))
+            Assert.Equal(1, vp.FindTag("intro"))
+            Assert.Equal(-1, vp.FindTag("intro", True))
             Assert.Equal(-1, vp.FindTag("Missing"))
         End Using
     End Sub
@@ -280,6 +284,8 @@ Public Class FenreViaTests
             vp.EndDoc()
             Assert.Equal(Val(vp.PageWidth), vp.PageWidth)
             Assert.True(vp.PageHeight > vp.PageWidth AndAlso vp.PageWidth > 10000)
+            vp.Orientation = OrientationSettings.orLandscape
+            Assert.True(vp.PageWidth > vp.PageHeight)
         End Using
     End Sub
 
@@ -336,6 +342,10 @@ Public Class FenreViaTests
             vp.Paragraph = "Printed words"
             vp.EndDoc()
             Assert.NotEqual(0, vp.PrintDoc())
+            vp.AbortWindow = True
+            vp.PrintDoc()
+            Dim abortPage As Control = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.Text = vp.AbortCaption).Controls.Find("lblTextPage", False)(0)
+            Assert.Equal("Now printing Page 1 of", abortPage.Text)
             Assert.Equal(ReadyStateSettings.vpstPrinting, vp.ReadyState)
         End Using
     End Sub
